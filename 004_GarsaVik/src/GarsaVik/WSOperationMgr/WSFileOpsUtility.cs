@@ -1,0 +1,112 @@
+using System;
+using TalveRa.DataStructures;
+using System.Web.Services.Protocols;
+
+namespace GarsaVik.WSOperationMgr
+{
+    public sealed class WSFileOpsUtility
+    {
+
+        /// <summary>
+        /// Totals the sizes of the items found under the folder at path and counts them. size is in
+        /// kilobytes and is written even when a call fails, so it holds whatever was summed before
+        /// the failure. doccount starts at 0.
+        /// </summary>
+        public static int CalculateSizeOnURL(ref CContext cContext, string path, ref float  size,ref int doccount )
+        {
+            float totalsize = 0;
+            doccount = 0;
+            try
+            {
+                //Get filemanager and search manager
+                GarsaVik.WebserviceWrappers.FileManagerServiceWrapper fileManager = GarsaVik.Helper.WSManager.GetFileManager(ref cContext);
+                GarsaVik.Webservices.Search.SearchManagerService searchManager = GarsaVik.Helper.WSManager.GetSearchManager(ref cContext);
+
+                //Preparing theattribute array and resolving the path to the Item object
+                GarsaVik.Webservices.Search.AttributeRequest[] requestAttributes = new GarsaVik.Webservices.Search.AttributeRequest[1];
+                requestAttributes[0] = new GarsaVik.Webservices.Search.AttributeRequest();
+                requestAttributes[0].attributeName = "SIZE";
+
+                // resolvePath is given forward slashes, so a path like \Docs\Reports is sent as
+                // /Docs/Reports.
+                string strFolderUNCPath = path.Replace("\\", "/");
+                GarsaVik.Webservices.Item folderItem = fileManager.resolvePath(strFolderUNCPath, null);
+
+                long[] restrictionids = new long[1];
+                // A null result from resolvePath throws NullReferenceException here. The catch
+                // below handles it, leaving size and doccount at 0.
+                restrictionids[0] = folderItem.id;
+
+                // Preparing the search expression. Checking for any name under the folder 
+                GarsaVik.Webservices.Search.SearchExpression expression = new GarsaVik.Webservices.Search.SearchExpression();
+                expression.leftOperand = "NAME";
+                expression.@operator = "EQUAL";
+                expression.rightOperand = "*.*";
+
+                //Preparing search options
+                GarsaVik.Webservices.Search.NamedValue[] searchOptions = new GarsaVik.Webservices.Search.NamedValue[2];
+                GarsaVik.Webservices.Search.NamedValue nvMultiFolderRestriction = new GarsaVik.Webservices.Search.NamedValue();
+                nvMultiFolderRestriction.name = "OPT.MULTILEVEL_FOLDER_RESTRICTION";
+                nvMultiFolderRestriction.value = "TRUE";
+                searchOptions[0] = nvMultiFolderRestriction;
+
+                GarsaVik.Webservices.Search.NamedValue nvFolderRestrictions = new GarsaVik.Webservices.Search.NamedValue();
+                nvFolderRestrictions.name = "OPT.FOLDER_RESTRICTION";
+                // This option's value is a long array of folder ids, not a string. Only the
+                // resolved folder is listed.
+                nvFolderRestrictions.value = restrictionids;
+                searchOptions[1] = nvFolderRestrictions;
+
+                //Calling the search method
+                GarsaVik.Webservices.Search.NamedValue[] returnValue = searchManager.search(expression, searchOptions, requestAttributes);
+
+                for (int i = 0; i < returnValue.Length; i++)
+                {
+                    // Only the entry named SEARCH_RESULTS is read. Any other returned entries are
+                    // ignored.
+                    if (returnValue[i].name.Equals("SEARCH_RESULTS"))
+                    {
+                        // If value is not a Search.Item array this cast throws
+                        // InvalidCastException, which the catch below handles.
+                        GarsaVik.Webservices.Search.Item[] items = (GarsaVik.Webservices.Search.Item[])returnValue[i].value;
+                        if (items != null)
+                        {
+                            for (int j = 0; j < items.Length; j++)
+                            {
+                                // Every returned attribute is added. Only SIZE is requested, so
+                                // this is one value per item.
+                                foreach (GarsaVik.Webservices.Search.NamedValue val in items[j].requestedAttributes)
+                                {
+                                    // The division is integer before the float conversion, so each
+                                    // size is cut to whole kilobytes: 1500 bytes adds 1 and 1000
+                                    // adds 0. Convert.ToInt32 throws OverflowException above
+                                    // Int32.MaxValue, which ends the loop through the catch below.
+                                    float tmpSize = Convert.ToInt32(val.value) / 1024;
+                                    totalsize = totalsize + tmpSize;
+                                }
+                            }
+                            // Counts the items returned, whether or not they carried a size.
+                            doccount = items.Length;
+                        }
+                    }
+                }
+            }
+            catch (SoapException ex)
+            {
+                ex.ToString();
+            }
+            catch (Exception ex)
+            {
+                ex.ToString();
+            }
+            finally
+            {
+                // Runs on every path, so the caller always receives the sum reached so far.
+                size = totalsize;
+            }
+            // This code is returned on every path, including after a caught exception.
+            return (int)GarsaVik.WSOperationMgr.WSCalcSizeAndDocCountOpResult.E_CALCULATE_SIZE_SUCCESSFULL;
+
+        }
+    }
+}
