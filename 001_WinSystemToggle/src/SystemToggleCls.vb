@@ -191,6 +191,7 @@ Public Class SystemToggleCls
 
 	Private Sub prepPrinterReset()
 		PrinterUtils.setDefaultPrinter(m_helper.m_binder.getLocal("OriginalPrinter"))
+		m_helper.m_resetPrinter = False
 	End Sub
 
 	''' <summary>

@@ -1,0 +1,10 @@
+#!/bin/bash
+# Builds everything and runs all tests, with the registry (HOME, MONO_REGISTRY_PATH) in a
+# temporary folder and a virtual X display for the dialogs.
+set -euo pipefail
+cd "$(dirname "$0")"
+dotnet build Program.slnx
+tmp=$(mktemp -d)
+mkdir -p "$tmp/home" "$tmp/machine"
+export MONO_IOMAP=all DOTNET_CLI_HOME="${DOTNET_CLI_HOME:-$HOME}" HOME="$tmp/home" MONO_REGISTRY_PATH="$tmp/machine"
+xvfb-run -a dotnet test Program.slnx --no-build
