@@ -42,5 +42,11 @@ namespace TalveRa.Define
         /// </summary>
         public const int WSF_UNKNOWN = 25499;
 
+        /// <summary>
+        /// Plain success of the discovery and sign-on calls, and the sign-on form's failure.
+        /// </summary>
+        public const int NOERROR = 0;
+        public const int ERROR_ODWS_UI_SSOCLASS = 0x61c2;
+
     }
 }

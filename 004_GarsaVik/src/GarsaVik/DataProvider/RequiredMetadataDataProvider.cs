@@ -17,7 +17,6 @@ using TalveRa.Define;
 
 using ATTRS = TalveRa.Define.Attributes;
 
-using CP = TalveRa.Define.CheckoutPath;
 
 
 namespace GarsaVik.DataProvider
@@ -156,12 +155,12 @@ namespace GarsaVik.DataProvider
 
                     if (item.getType() == "CATEGORY_CLASS")
                     {
-                        if (0 > catList.BinarySearch(item.getId()))
+                        if (!catList.Contains(item.getId()))
                             catList.Add(item.getId());
                     }
                     else 
                     {
-                        if (0 > recList.BinarySearch(item.getId()))
+                        if (!recList.Contains(item.getId()))
                             recList.Add(item.getId());
                     }
                 }
@@ -169,25 +168,26 @@ namespace GarsaVik.DataProvider
                 if (catList.Count > 0)
                 { 
                     ArrayList missingReqCategories = null;
+                    Item[] catClasses = wrapper.getItems((long[])catList.ToArray(typeof(long)), CategoryDataObject.CLASS_ATTRIBUTES_REQ);
 
                     //If Document is NOT NEW, then the Required Categories verification must NOT be done for this document.
                     //Otherwise the RequiredMetadataDataProvider would incorrectly give a new instance of REQUIRED CATEGORY, even
                     //if this document already possessed this REQ_CATEGORY
                     if (ctx.FILEID != -1)
                     {
-                        missingReqCategories = CategoryUtils.getCategoriesWithMissingAttribute(ref cContext, ctx.FILEID, (Item[])catList.ToArray(typeof(Item)));
+                        missingReqCategories = CategoryUtils.getCategoriesWithMissingAttribute(ref cContext, ctx.FILEID, catClasses);
                     }
                     
                     if (null != missingReqCategories && missingReqCategories.Count > 0)
                     {
                         // As in the no-conflict branch, a null or empty filter result keeps the
-                        // full catList.
-                        catList = missingReqCategories;
+                        // full list of classes.
+                        catClasses = (Item[])missingReqCategories.ToArray(typeof(Item));
                     }
                     
-                    if (catList != null && catList.Count > 0)
+                    if (catClasses != null && catClasses.Length > 0)
                     {
-                        MetadataDataObject[] res = CategoryDataObject.newCategories(ref wrapper, contextId, (long[]) catList.ToArray(typeof(long)));
+                        MetadataDataObject[] res = CategoryDataObject.newCategories(ref wrapper, contextId, catClasses);
                         AddtoArrayList(ref specSets, res);
                     }                      
                 }

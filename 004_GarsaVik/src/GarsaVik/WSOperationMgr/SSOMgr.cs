@@ -32,7 +32,7 @@ namespace GarsaVik.WSOperationMgr
             m_objCtx = cContext;
             m_bShowSSOWindow = bShowSSOWindow;
 
-            int nret = ODWSFramework.GlobalVariable.ErrorCode.ERROR_ODWS_UI_SSOCLASS;
+            int nret = TalveRa.Define.ErrorCode.ERROR_ODWS_UI_SSOCLASS;
             try
             {
                 // The form needs its own message loop, so it runs on a new thread while the caller
@@ -51,11 +51,11 @@ namespace GarsaVik.WSOperationMgr
                 m_BlockEvent.WaitOne();
 
                 sCookie = m_sCookie;
-                nret = ODWSFramework.GlobalVariable.ErrorCode.NOERROR;
+                nret = TalveRa.Define.ErrorCode.NOERROR;
             }
             catch (Exception)
             {
-                nret = ODWSFramework.GlobalVariable.ErrorCode.ERROR_ODWS_UI_SSOCLASS;
+                nret = TalveRa.Define.ErrorCode.ERROR_ODWS_UI_SSOCLASS;
             }
 
             return nret;
@@ -92,7 +92,7 @@ namespace GarsaVik.WSOperationMgr
             m_UrlPath = sUrlPath;
             m_bShowSSOWindow = bShowSSOWindow;
 
-            int nret = ODWSFramework.GlobalVariable.ErrorCode.ERROR_ODWS_UI_SSOCLASS;
+            int nret = TalveRa.Define.ErrorCode.ERROR_ODWS_UI_SSOCLASS;
             try
             {
                 // start new thread
@@ -108,11 +108,11 @@ namespace GarsaVik.WSOperationMgr
                 m_BlockEvent.WaitOne();
 
                 sCookie = m_sCookie;
-                nret = ODWSFramework.GlobalVariable.ErrorCode.NOERROR;
+                nret = TalveRa.Define.ErrorCode.NOERROR;
             }
             catch (Exception)
             {
-                nret = ODWSFramework.GlobalVariable.ErrorCode.ERROR_ODWS_UI_SSOCLASS;
+                nret = TalveRa.Define.ErrorCode.ERROR_ODWS_UI_SSOCLASS;
             }
 
             return nret;

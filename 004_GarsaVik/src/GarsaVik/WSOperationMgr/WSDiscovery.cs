@@ -18,7 +18,7 @@ namespace GarsaVik.WSOperationMgr
         /// </summary>
         public int DiscoverWebService(ref CContext ctx)
         {
-            int nRet = ODWSFramework.GlobalVariable.ErrorCode.NOERROR;
+            int nRet = TalveRa.Define.ErrorCode.NOERROR;
 
             try
             {

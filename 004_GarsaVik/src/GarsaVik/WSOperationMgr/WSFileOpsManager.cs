@@ -9,8 +9,6 @@ using GarsaVik.Webservices;
 using GarsaVik.WSException;
 using GarsaVik.WebserviceWrappers;
 using TalveRa.Define;
-using TalveRa.WORKERTHREAD;
-using TalveRa.Helper;
 using TalveRa.Interface;
 using TalveRa.WSException;
 using TalveRa.DataStructures;
@@ -312,7 +310,11 @@ SAFE_EXIT:
 
 				Item destFolder = fileMgr.resolvePath(strDest, null);
 				if(destFolder == null)
+				{
+					if(ctx.WINDOW != null)
+						((CTalvato)ctx.WINDOW).CloseUserForm();
 					return 25014;
+				}
 				ctx.SELECTIONID = destFolder.id; 
 
 				// NAME and DESTFOLDER are kept in savedParam so that a retry after a conflict

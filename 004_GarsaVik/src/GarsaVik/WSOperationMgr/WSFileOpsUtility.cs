@@ -109,4 +109,12 @@ namespace GarsaVik.WSOperationMgr
 
         }
     }
+
+    /// <summary>
+    /// Result of CalculateSizeOnURL, in the framework's codes.
+    /// </summary>
+    public enum WSCalcSizeAndDocCountOpResult
+    {
+        E_CALCULATE_SIZE_SUCCESSFULL = TalveRa.Define.ErrorCode.WSF_SUCCESS
+    }
 }

@@ -57,4 +57,13 @@ namespace GarsaVik.WSOperationMgr
             return iResult;
         }
     }
+
+    /// <summary>
+    /// Results of GetUserHomeFolder, in the framework's codes.
+    /// </summary>
+    public enum WSUserConfigOpResult
+    {
+        E_SUCCESSFULL = TalveRa.Define.ErrorCode.WSF_SUCCESS,
+        E_GET_USER_HOME_FOLDER_FAILED = TalveRa.Define.ErrorCode.WSF_FAILURE
+    }
 }

@@ -21,7 +21,7 @@ namespace GarsaVik.WebserviceWrappers
 			
 			m_RecordMgrSrv		= new GarsaVik.Webservices.RecordsManagerService(strWSDirtectoryURL);
 
-			m_RecordMgrSrv.UserAgent = GarsaVik.Version.ODriveVersion.ODRIVEVERSIONSTR;
+			m_RecordMgrSrv.UserAgent = global::Version.ODriveVersion.ODRIVEVERSIONSTR;
 
 			if (m_cContext.COOKIECNT != null)
 				m_RecordMgrSrv.CookieContainer	= m_cContext.COOKIECNT;

@@ -21,7 +21,7 @@ namespace GarsaVik.WebserviceWrappers
 			
 			m_UsrMgrSrv		= new GarsaVik.Webservices.UserManagerService(strWSDirtectoryURL);
 
-			m_UsrMgrSrv.UserAgent = GarsaVik.Version.ODriveVersion.ODRIVEVERSIONSTR;
+			m_UsrMgrSrv.UserAgent = global::Version.ODriveVersion.ODRIVEVERSIONSTR;
 			
 			if (m_cContext.COOKIECNT != null)
 				m_UsrMgrSrv.CookieContainer	= m_cContext.COOKIECNT;

@@ -21,7 +21,7 @@ namespace GarsaVik.WebserviceWrappers
 			
 			m_WrkFlowMgrSrv		= new GarsaVik.Webservices.WorkflowManagerService(strWSDirtectoryURL);
 
-			m_WrkFlowMgrSrv.UserAgent = GarsaVik.Version.ODriveVersion.ODRIVEVERSIONSTR;
+			m_WrkFlowMgrSrv.UserAgent = global::Version.ODriveVersion.ODRIVEVERSIONSTR;
 
 			if (m_cContext.COOKIECNT != null)
 				m_WrkFlowMgrSrv.CookieContainer	= m_cContext.COOKIECNT;

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Threading;
 using System.Drawing;
 using TalveRa.DataStructures;
-using ODWSFramework.GlobalVariable;
 
 using GarsaVik.DataProvider.Data;
 

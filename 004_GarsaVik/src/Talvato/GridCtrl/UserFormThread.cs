@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using System.Threading;
 using TalveRa.DataStructures;
-using ODWSFramework.GlobalVariable;
 
 using GarsaVik.DataProvider.Data;
 

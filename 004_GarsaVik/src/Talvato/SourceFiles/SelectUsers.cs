@@ -6,7 +6,7 @@ using System.Windows.Forms;
 using System.Resources;
 using System.IO;
 using Talvato.GridCtrl;
-using TalveRa.Interfaces;
+using TalveRa.Interface;
 using TalveRa.DataStructures;
 using TalveRa;
 

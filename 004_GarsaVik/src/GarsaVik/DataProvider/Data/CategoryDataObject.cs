@@ -18,6 +18,7 @@ using AttributeRequest = GarsaVik.Webservices.AttributeRequest;
 
 namespace GarsaVik.DataProvider.Data
 {
+	using Define = TalveRa.Define;
 	/// <summary>
 	/// One category as editable metadata, built from the category's class and its attribute
 	/// definitions, with the context's attribute overrides applied.
@@ -360,9 +361,8 @@ namespace GarsaVik.DataProvider.Data
 				{
 					HybridDictionary hashMapData = new HybridDictionary();
 
-					// UNIQUE_KEY carries the pseudo id while ID carries the class id.
 					hashMapData.Add(UNIQUE_KEY, "" + catIds[clsIndex]);	        
-					hashMapData.Add(ID, item.id);
+					hashMapData.Add(ID, catIds[clsIndex]);
 					hashMapData.Add(NAME, displayName);
 					hashMapData.Add(ATTRIBUTES, attributes);
 					hashMapData.Add(CATEGORY_PARENT, parentClassName);

@@ -4,14 +4,12 @@ using System.Collections.Specialized;
 
 using GarsaVik.Helper;
 using GarsaVik.WebserviceWrappers;
-using Define = TalveRa.Define.Attributes;
-using DateHelper = TalveRa.Helper.DateHelper;
 using TalveRa.DataStructures;
-using TalveRa.Websvc.v1;
 using TalveRa.Define;
 
 namespace GarsaVik.DataProvider.Data
 {
+    using Define = TalveRa.Define.Attributes;
     /// <summary>
     /// Id, name and type are read from the wrapped item; the data dictionary starts empty.
     /// </summary>

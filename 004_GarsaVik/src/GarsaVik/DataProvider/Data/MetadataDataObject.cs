@@ -9,6 +9,7 @@ using NamedValue = GarsaVik.Webservices.NamedValue;
 
 namespace GarsaVik.DataProvider.Data
 {
+	using Define = TalveRa.Define;
 	public class MetadataDataObject : DataObject
 	{
 		public static string UNIQUE_KEY = Define.Attributes.UNIQUE_KEY;
@@ -20,6 +21,21 @@ namespace GarsaVik.DataProvider.Data
 		public static string VISIBLE_ATTRIBUTES_DATA = "VISIBLE_ATTRIBUTES_DATA";
 		public static string PROMPT_ATTRIBUTES = "PROMPT_ATTRIBUTES";
 		public static string PROMPT_ATTRIBUTES_DATA = "PROMPT_ATTRIBUTES_DATA";
+		/// <summary>
+		/// Attribute types: the first six are the server's ATTRIBUTE_TYPE_* codes; the dialogs'
+		/// CAttributeData.SEAB_GVT_CVT_META_TYPES use the same numbers (FILENAME is the path type,
+		/// HOURS the time period type).
+		/// </summary>
+		public const int ATTR_DATE_TYPE = 1;
+		public const int ATTR_STRING_TYPE = 2;
+		public const int ATTR_DECIMAL_TYPE = 3;
+		public const int ATTR_INT_TYPE = 4;
+		public const int ATTR_BOOLEAN_TYPE = 5;
+		public const int ATTR_USER_TYPE = 6;
+		public const int ATTR_FILE_TYPE = 9;
+		public const int ATTR_FOLDER_TYPE = 10;
+		public const int ATTR_TIMEPERIOD_TYPE = 11;
+		public const int ATTR_PATH_WITH_VALIDATION_TYPE = 13;
 		/// <summary>
 		/// Shared counter for ids of categories not yet on the server: -1, -2, and so on.
 		/// setAttributes reads an id at or below zero as unsaved.

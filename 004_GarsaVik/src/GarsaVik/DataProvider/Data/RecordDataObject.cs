@@ -6,12 +6,12 @@ using System.Collections.Specialized;
 using GarsaVik.Helper;
 using GarsaVik.Webservices;
 using GarsaVik.WebserviceWrappers;
-using Define = TalveRa.Define.Attributes;
 using Options = TalveRa.Define.Options;
 using FdkConstants = TalveRa.Define.FdkConstants;
 
 namespace GarsaVik.DataProvider.Data
 {
+    using Define = TalveRa.Define.Attributes;
     /// <summary>
     /// Record metadata wrapper. The class id passed to the base is the record category id, and the
     /// attribute list holds AttributeDataObject entries.

@@ -1,10 +1,10 @@
 using System;
 using System.Collections.Specialized;
 
-using Define = TalveRa.Define.Attributes;
 
 namespace GarsaVik.DataProvider.Data
 {
+    using Define = TalveRa.Define.Attributes;
     /// <summary>
     /// Wraps a user. Id and user name come from the constructor; first name, last name and email
     /// are read from the data dictionary.

@@ -3,13 +3,13 @@ using System.Collections.Specialized;
 
 using GarsaVik.Webservices;
 using GarsaVik.Helper;
-using Define = TalveRa.Define.Attributes;
 using FdkConstants = TalveRa.Define.FdkConstants;
 using TalveRa.DataStructures;
 using TalveRa;
 
 namespace GarsaVik.DataProvider.Data
 {
+    using Define = TalveRa.Define.Attributes;
     /// <summary>
     /// One workflow parameter. The class id is the workflow id and is sent along when the server
     /// validates a value.

@@ -6,12 +6,12 @@ using GarsaVik.Webservices;
 using GarsaVik.WebserviceWrappers;
 using GarsaVik.Helper;
 using TalveRa;
-using Define = TalveRa.Define.Attributes;
 using FdkConstants = TalveRa.Define.FdkConstants;
 using TalveRa.DataStructures;
 
 namespace GarsaVik.DataProvider.Data
 {
+    using Define = TalveRa.Define.Attributes;
     /// <summary>
     /// A workflow configuration whose ATTRIBUTES list holds only the parameters the user has to
     /// see.

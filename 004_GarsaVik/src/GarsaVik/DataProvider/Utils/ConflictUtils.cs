@@ -2,7 +2,6 @@ using System;
 using System.Collections.Specialized;
 
 using TalveRa.Define;
-using TalveRa.Converter;
 using TalveRa.DataStructures;
 using TalveRa.WSException;
 using GarsaVik.WebserviceWrappers;

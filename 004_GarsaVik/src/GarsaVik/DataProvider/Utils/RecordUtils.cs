@@ -1,7 +1,6 @@
 using System;
 using System.Collections;
 
-using TalveRa.Converter;
 using TalveRa.Define;
 using TalveRa.DataStructures;
 using TalveRa.WSException;
