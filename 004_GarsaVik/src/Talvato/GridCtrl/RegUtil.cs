@@ -11,8 +11,14 @@ namespace Talvato.GridCtrl
         [DllImport("hhctrl.ocx", EntryPoint = "HtmlHelpW", CharSet = CharSet.Unicode)]
         static extern int HtmlHelp(IntPtr hwndCaller, string strHelpFilePath, uint command, uint data);
 
+        /// <summary>
+        /// Opens the topic of the help file that lies beside this assembly, talvato.{language}.chm.
+        /// </summary>
         public static void ShowHelpFile(IntPtr hWnd, string strTopic)
         {
+            string strHelpFile = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location),
+                                                        String.Format(Macro.RESOURCE_NAME, GetInstalledLanguage()) + ".chm");
+            HtmlHelp(hWnd, strHelpFile + "::/" + strTopic, HH_DISPLAY_TOPIC, 0);
         }
 
         /// <summary>

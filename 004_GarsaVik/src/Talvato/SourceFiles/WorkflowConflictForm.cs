@@ -381,6 +381,9 @@ namespace Talvato.SourceFiles
 		
 		private void FindUser_Click(object sender, System.EventArgs e) 
 		{
+			// The button's tag holds its row in the upper 16 bits, as in MetadataConflictForm.
+			uint nRowCol = (uint)((System.Windows.Forms.Button)sender).Tag;
+			int nRow = (int)((nRowCol & 0xFFFF0000) >> 16);
 			// Kept in a field while the picker is open so WndProc can close it along with this
 			// form, and cleared afterwards.
 			m_oSearchUsers = new SelectUsers(ref m_objCtx);
@@ -412,10 +415,9 @@ namespace Talvato.SourceFiles
 						{
 							continue;
 						}
-                        // Every user row with a string edit cell gets the picked user, not only
-                        // the row whose button was clicked. Both the stored value and any live
-                        // edit box are set so the text shows at once.
-                        if (attributeObj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER && cGridControl.GetCell(i, j).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL)
+                        // Only the row whose button was clicked gets the picked user. Both the
+                        // stored value and any live edit box are set so the text shows at once.
+                        if (i == nRow && attributeObj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER && cGridControl.GetCell(i, j).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL)
 						{
 							cGridControl.GetCell(i, j).Value = m_oSearchUsers.User;
 							if(cGridControl.GetCell(i, j).TextCtrl != null)
@@ -430,8 +432,24 @@ namespace Talvato.SourceFiles
 			}
 		}
 		
+		/// <summary>
+		/// Lets the user pick a folder for the path parameter whose button was clicked; the value
+		/// cell left of the button gets the chosen path.
+		/// </summary>
 		private void Browse_Click(object sender, System.EventArgs e) 
 		{
+			uint nRowCol = (uint)((System.Windows.Forms.Button)sender).Tag;
+			int nRow = (int)((nRowCol & 0xFFFF0000) >> 16);
+			int nCol = (int)((nRowCol & 0x0000FFFF) - 1);
+
+			if(m_oFolderBrowserDialog.ShowDialog(this) == DialogResult.OK)
+			{
+				cGridControl.GetCell(nRow, nCol).Value = m_oFolderBrowserDialog.SelectedPath;
+				if(cGridControl.GetCell(nRow, nCol).TextCtrl != null)
+				{
+					cGridControl.GetCell(nRow, nCol).TextCtrl.Text = m_oFolderBrowserDialog.SelectedPath;
+				}
+			}
 		}
 		
 		
@@ -886,6 +904,7 @@ namespace Talvato.SourceFiles
 
 					for(int j = 0; j < numberOfCols; j++)
 					{
+						cGridControl.GetCell(curRow, j).RowCol = (uint) (curRow << 16 | j);
 						cGridControl.GetCell(curRow, j).CellFont = (Font) this.Font.Clone();
 
 						switch(j) 
