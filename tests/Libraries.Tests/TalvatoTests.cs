@@ -49,7 +49,8 @@ public class TalvatoTests
 
     static Form OpenForm(string typeName)
     {
-        return Until(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == typeName && f.Visible));
+        // The dialog's thread changes the list while it is read: a failed read is retried.
+        return Until(() => { try { return Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == typeName && f.Visible); } catch (InvalidOperationException) { return null; } });
     }
 
     // The value cell's control of a row once the grid has drawn it.

@@ -6,8 +6,8 @@ namespace Talvato.SourceFiles
 {
 	/// <summary>
 	/// The wait bar of the conflict dialogs: a sunken box filled in ProgressBarColor from the left
-	/// in proportion to Value between Minimum and Maximum. CWaitThread moves it from its own
-	/// thread, so a new value only invalidates the control.
+	/// in proportion to Value between Minimum and Maximum. CWaitThread moves, shows and hides it
+	/// from its own thread, so those changes are handed to the dialog's thread.
 	/// </summary>
 	public class ProgressCtrl : System.Windows.Forms.Control
 	{
@@ -54,7 +54,7 @@ namespace Talvato.SourceFiles
 			set
 			{
 				m_nValue = Math.Max(m_nMinimum, Math.Min(m_nMaximum, value));
-				Invalidate();
+				OnDialogThread(Invalidate);
 			}
 		}
 
@@ -62,6 +62,31 @@ namespace Talvato.SourceFiles
 		{
 			get { return m_clrBar; }
 			set { m_clrBar = value; Invalidate(); }
+		}
+
+		protected override void SetVisibleCore(bool value)
+		{
+			OnDialogThread(() => base.SetVisibleCore(value));
+		}
+
+		/// <summary>
+		/// Runs the change on the thread that owns the control; once the dialog has closed there
+		/// is nothing left to change.
+		/// </summary>
+		private void OnDialogThread(MethodInvoker oChange)
+		{
+			if (!InvokeRequired)
+			{
+				oChange();
+				return;
+			}
+			try
+			{
+				BeginInvoke(oChange);
+			}
+			catch (InvalidOperationException)
+			{
+			}
 		}
 
 		protected override void OnPaint(PaintEventArgs e)
