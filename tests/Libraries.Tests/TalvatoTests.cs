@@ -60,8 +60,10 @@ public class TalvatoTests
         return Until(() => (Control)form.Invoke((Func<Control>)(() => grid.GetRowCount() > row ? ctrl(grid.GetCell(row, 1)) : null)));
     }
 
+    // Clicks once the dialog is no longer busy: a click while it shows the wait cursor is ignored.
     static void Click(Form form, string button)
     {
+        Until(() => (string)form.Invoke((Func<string>)(() => form.Cursor == Cursors.WaitCursor ? null : "")));
         form.BeginInvoke((MethodInvoker)(() => ((Button)form.Controls[button]).PerformClick()));
     }
 
@@ -88,7 +90,7 @@ public class TalvatoTests
         // A required value left empty keeps the first page and says so.
         Click(form, "m_btnNext");
         Form box = OpenForm("MessageBoxForm");
-        Assert.Contains("Title", box.Controls.Cast<Control>().Select(c => c.Text).Concat(new[] { box.Text }).Aggregate((a, b) => a + b) + GetMessage(box));
+        Assert.Equal("Enter a valid value for: Title", GetMessage(box));
         box.Invoke((MethodInvoker)box.Close);
 
         form.Invoke((MethodInvoker)(() => { title.Text = "Plan"; ((CustomTextBox)CellControl(form, 2, c => c.CustTextCtrl)).Text = "12"; }));
