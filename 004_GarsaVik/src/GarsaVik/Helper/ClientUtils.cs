@@ -31,11 +31,11 @@ namespace GarsaVik.Helper
         }
 
         /// <summary>
-        /// A step succeeded when it is done (25000) or handed to a workflow (25007).
+        /// A step succeeded when it is done (NOERROR 0, or 25000) or handed to a workflow (25007).
         /// </summary>
         public static bool IsSuccessErrorCode(int iErr)
         {
-            return iErr == ErrorCode.WSF_SUCCESS || iErr == ErrorCode.WSF_SUBMITTEDFORWRKFLW;
+            return iErr == ErrorCode.NOERROR || iErr == ErrorCode.WSF_SUCCESS || iErr == ErrorCode.WSF_SUBMITTEDFORWRKFLW;
         }
 
         /// <summary>
