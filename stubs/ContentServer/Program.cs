@@ -76,7 +76,7 @@ namespace ContentServer
                     status = 500;
                     answer = Soap.Fault(f);
                 }
-                Console.WriteLine(method + " -> " + status + (status == 500 ? " " + answer : ""));
+                Console.WriteLine(method + " -> " + status);
             }
             else
             {
