@@ -327,7 +327,8 @@ namespace ContentServer
                 if (!values.TryGetValue(name, out v) || v == null || "".Equals(v)) v = store.Raw(p, "WORKFLOW_PARAMETER_DEFAULT_VALUE");
                 if (v == null && true.Equals(store.Raw(p, "WORKFLOW_PARAMETER_REQUIRED")))
                     throw new FdkFault("WorkflowParameterRequired", "Workflow parameter " + name + " is required");
-                if (v != null) values[name] = ValidateParameter(Store.Id(workflow), name, Convert.ToString(v, CultureInfo.InvariantCulture));
+                if (v == null || "".Equals(v)) values.Remove(name);
+                else values[name] = ValidateParameter(Store.Id(workflow), name, Convert.ToString(v, CultureInfo.InvariantCulture));
             }
             XmlElement request = store.NewItem(null, "REQUEST", Store.Name(workflow));
             store.Set(request, "WORKFLOW_CONFIGURATION_OPERATION", operation);
@@ -352,6 +353,8 @@ namespace ContentServer
             if (param == null) throw new FdkFault("WorkflowParameterInvalid", "No parameter " + paramName);
             long l; double d; DateTime t; bool b;
             bool ok;
+            if (value.Length == 0 && !true.Equals(store.Raw(param, "WORKFLOW_PARAMETER_REQUIRED")))
+                return value;
             switch ((string)store.Raw(param, "WORKFLOW_PARAMETER_VALIDATOR_NAME"))
             {
                 case "NumberRangeValidator":
@@ -360,7 +363,7 @@ namespace ContentServer
                         && (store.Raw(param, "MAX") == null || l <= L(store.Raw(param, "MAX")));
                     break;
                 case "DecimalNumberRangeValidator": ok = double.TryParse(value, NumberStyles.Float, CultureInfo.InvariantCulture, out d); break;
-                case "TimePeriodValidator": ok = long.TryParse(value, NumberStyles.None, CultureInfo.InvariantCulture, out l); break;
+                case "TimePeriodValidator": ok = Regex.IsMatch(value, "^[0-9]+ (Seconds|Hours|Days)$"); break;
                 case "DateValidator": ok = DateTime.TryParse(value, CultureInfo.InvariantCulture, DateTimeStyles.None, out t); break;
                 case "BooleanValidator": ok = bool.TryParse(value, out b); break;
                 case "UserValidator": ok = store.All("USER").Exists(u => Store.Name(u) == value); break;
