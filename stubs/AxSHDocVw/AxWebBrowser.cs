@@ -2,12 +2,13 @@
 // browser, which can't be had off Windows. Holds only what the program uses: OcxState,
 // Navigate2(ref URL, ref Flags, ref TargetFrameName, ref PostData, ref Headers) and the
 // NavigateComplete2 event. Navigate2 fetches the page over HTTP (keeping the cookies the server
-// sets), shows its text and, once the page has arrived, raises NavigateComplete2 with its URL on
-// the control's thread.
+// sets, also in wininet's store), shows its text and, once the page has arrived, raises
+// NavigateComplete2 with its URL on the control's thread.
 using System;
 using System.ComponentModel;
 using System.IO;
 using System.Net;
+using System.Runtime.InteropServices;
 using System.Threading;
 using System.Windows.Forms;
 
@@ -31,6 +32,9 @@ namespace AxSHDocVw
     {
         private readonly TextBox m_oPage = new TextBox();
         private readonly CookieContainer m_oCookies = new CookieContainer();
+
+        [DllImport("wininet.dll", CharSet = CharSet.Auto)]
+        private static extern bool InternetSetCookie(string lpszUrl, string lpszCookieName, string lpszCookieData);
 
         public event DWebBrowserEvents2_NavigateComplete2EventHandler NavigateComplete2;
 
@@ -74,6 +78,10 @@ namespace AxSHDocVw
                 {
                     strFinalUrl = oResponse.ResponseUri.ToString();
                     strText = oReader.ReadToEnd();
+                    // As the real browser, it keeps them in wininet's store, where the program
+                    // reads them with InternetGetCookie.
+                    foreach (Cookie oCookie in oResponse.Cookies)
+                        InternetSetCookie(strFinalUrl, null, oCookie.Name + "=" + oCookie.Value + "; path=" + oCookie.Path);
                 }
             }
             catch (Exception oEx)

@@ -60,6 +60,7 @@ namespace ContentServer
                 ctx.Response.AppendHeader("Set-Cookie", "ODBSAMLToken1=" + token + "; Path=/");
                 type = "text/html";
                 answer = "<html><head><title>Signed in</title></head><body>Signed in.</body></html>";
+                Console.WriteLine("sign-in -> " + status);
             }
             else if (ctx.Request.HttpMethod == "POST" && path.StartsWith("/content/ws/"))
             {

@@ -106,4 +106,12 @@ public class GarsaVikTests : IDisposable
         Assert.True(ClientUtils.IsSuccessErrorCode(25007));
         Assert.False(ClientUtils.IsSuccessErrorCode(25002));
     }
+
+    [Fact]
+    public void SignOnReturnsTheSessionCookieTheSignInPageSets()
+    {
+        string cookie = null;
+        Assert.Equal(0, new SSOMgr().GetSSOCookie(ref ctx, ref cookie, false));
+        Assert.Matches("^ODBSAMLToken1=[^;]+$", cookie);
+    }
 }

@@ -26,7 +26,7 @@ using TalveRa.DataStructures;
     
     // Need to get User Information
     [DllImport("wininet.dll", SetLastError = true, CharSet = CharSet.Auto)]
-    static extern bool InternetGetCookie(string lpszUrlName, string lpszCookieName, [Out] String lpszCookieData, [MarshalAs(UnmanagedType.U4)] out int lpdwSize);
+    static extern bool InternetGetCookie(string lpszUrlName, string lpszCookieName, System.Text.StringBuilder lpszCookieData, [MarshalAs(UnmanagedType.U4)] ref int lpdwSize);
 
     // Needed to send Windows Messages
     [DllImport("user32.dll")]
@@ -130,6 +130,7 @@ using TalveRa.DataStructures;
       InitializeComponent();
       InitializeSSOFormComponents();
       m_oInitilized = oInitEvent;
+      m_oEvent = oInitEvent;
       m_objCtx = cContext;
       m_oSessionctx = ctx;
       sCookie = m_sCookie;
@@ -232,19 +233,21 @@ using TalveRa.DataStructures;
             sUrl = m_sUrlPath;
         }
 
-        // Buffer of 5120 characters, prefilled with '\0'.
-        int nSize = 5120; //MAX_COOKIE.
-        string sCookies = new String( '\0', nSize );
-        int nS;
-        bool bOkay = InternetGetCookie( sUrl, null, sCookies, out nS );
-        // Only when the first call returns false is nS used to size a second buffer. Then the
-        // result is stored, the waiting caller is signalled and this thread's message loop ends.
-        // Otherwise the dialog stays open for the next navigation.
-        if ( ! (bool)bOkay )
+        // Buffer of 5120 characters. When that is too small, nS comes back with the size needed
+        // and a second buffer of that size is used. Once the cookies are read they are stored,
+        // the waiting caller is signalled and this thread's message loop ends. Without cookies
+        // for the URL yet, the dialog stays open for the next navigation.
+        int nS = 5120; //MAX_COOKIE.
+        System.Text.StringBuilder sCookies = new System.Text.StringBuilder( nS );
+        bool bOkay = InternetGetCookie( sUrl, null, sCookies, ref nS );
+        if ( ! bOkay && nS > sCookies.Capacity )
         {
-          sCookies = new String( '\0', nS );	
-          InternetGetCookie( sUrl, null, sCookies, out nS );
-          m_sCookie = sCookies;
+          sCookies = new System.Text.StringBuilder( nS );
+          bOkay = InternetGetCookie( sUrl, null, sCookies, ref nS );
+        }
+        if ( bOkay )
+        {
+          m_sCookie = sCookies.ToString();
           m_oEvent.Set();
           Application.ExitThread(); 
         }
