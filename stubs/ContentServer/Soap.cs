@@ -155,7 +155,7 @@ namespace ContentServer
 
             public string Value(string name, object v)
             {
-                if (v == null) return "<" + name + (prefix == "a1" ? " xsi:null=\"1\"" + Decl : " xsi:nil=\"true\"") + " />";
+                if (v == null) return "<" + name + (prefix == "a1" ? " xsi:null=\"1\"" : " xsi:nil=\"true\"") + " />";
                 if (v is Struct || v is SoapArray)
                 {
                     // The client's SoapFormatter reads only "ref-<n>" ids.
@@ -163,7 +163,7 @@ namespace ContentServer
                     pending.Append(v is Struct ? Struct((Struct)v, id) : Array((SoapArray)v, id));
                     return "<" + name + " href=\"#" + id + "\" />";
                 }
-                return "<" + name + " xsi:type=\"" + XsdType(v) + "\"" + (prefix == "a1" ? Decl : "") + ">" + Text(v) + "</" + name + ">";
+                return "<" + name + " xsi:type=\"" + XsdType(v) + "\">" + Text(v) + "</" + name + ">";
             }
 
             public string Struct(Struct s, string id)
