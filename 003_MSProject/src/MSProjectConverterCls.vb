@@ -8,6 +8,7 @@ Public Class MSProjectConverterCls
 
     Public Sub New(ByRef helper As ConversionHelper)
         m_helper = helper
+        loadPrivateSettings()
         CommunicationUtils.updateStatus("!csNativeConverterLoaded,MSProject")
         ' Removed first so the output check after printing sees only a file written by this run.
         FileUtils.deleteFile(m_helper.m_printerPortPath)
