@@ -9,6 +9,5 @@ Public Class OIXForm
 
     Public Sub New()
         m_oix = New AxOUTSIDEXLib.Axoixctrl()
-        Controls.Add(m_oix)
     End Sub
 End Class

@@ -9,11 +9,10 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Text;
-using System.Windows.Forms;
 
 namespace AxOUTSIDEXLib
 {
-    public class Axoixctrl : Control
+    public class Axoixctrl
     {
         const int ErrorCannotOpen = 1, PageWidth = 612, PageHeight = 792, CharWidth = 6, LineHeight = 12;
 
