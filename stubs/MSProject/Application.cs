@@ -6,6 +6,7 @@
 // serves the file's document properties.
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Management;
@@ -79,19 +80,19 @@ namespace MSProject
                 for (int a = 0; a < across; a++)
                 {
                     var page = new StringBuilder("36 36 540 720 rectclip\n36 756 translate\n");
-                    if (scale < 1) page.AppendFormat("{0:0.####} {0:0.####} scale\n", scale);
-                    if (a > 0) page.AppendFormat("{0} 0 translate\n", -a * PageWidth);
+                    if (scale < 1) page.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {0:0.####} scale\n", scale);
+                    if (a > 0) page.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 translate\n", -a * PageWidth);
                     int row = 0;
                     foreach (string line in lines.Skip(d * RowsPerPage).Take(RowsPerPage))
-                        page.AppendFormat("0 {0} moveto ({1}) show\n", -LineHeight * ++row, Escape(line));
+                        page.AppendFormat(CultureInfo.InvariantCulture, "0 {0} moveto ({1}) show\n", -LineHeight * ++row, Escape(line));
                     pages.Add(page.ToString());
                 }
             pages = pages.Skip(Math.Max(FromPage, 1) - 1).ToList();
 
             var ps = new StringBuilder("%!PS-Adobe-3.0\n");
-            ps.AppendFormat("%%Title: {0}\n%%Creator: Microsoft Project\n%%Pages: {1}\n%%EndComments\n", ActiveProject.Title, pages.Count);
+            ps.AppendFormat(CultureInfo.InvariantCulture, "%%Title: {0}\n%%Creator: Microsoft Project\n%%Pages: {1}\n%%EndComments\n", ActiveProject.Title, pages.Count);
             for (int i = 0; i < pages.Count; i++)
-                ps.AppendFormat("%%Page: {0} {0}\ngsave\n/Courier findfont 10 scalefont setfont\n{1}grestore\nshowpage\n", i + 1, pages[i]);
+                ps.AppendFormat(CultureInfo.InvariantCulture, "%%Page: {0} {0}\ngsave\n/Courier findfont 10 scalefont setfont\n{1}grestore\nshowpage\n", i + 1, pages[i]);
             ps.Append("%%EOF\n");
             File.WriteAllText(port, ps.ToString());
             return true;

@@ -6,6 +6,7 @@
 // (FIFlags) recognises is read in the FallbackFormat's character set, or shown as hexadecimal.
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Text;
@@ -83,14 +84,14 @@ namespace AxOUTSIDEXLib
             int pages = (lines.Count + rows - 1) / rows;
 
             var ps = new StringBuilder("%!PS-Adobe-3.0\n");
-            ps.AppendFormat("%%Title: {0}\n%%Pages: {1}\n%%BoundingBox: {2:0} {3:0} {4:0} {5:0}\n%%EndComments\n",
+            ps.AppendFormat(CultureInfo.InvariantCulture, "%%Title: {0}\n%%Pages: {1}\n%%BoundingBox: {2:0} {3:0} {4:0} {5:0}\n%%EndComments\n",
                 Path.GetFileName(viewedPath), pages, left, bottom, PageWidth - right, PageHeight - top);
             for (int p = 0; p < pages; p++)
             {
-                ps.AppendFormat("%%Page: {0} {0}\n/Courier findfont 10 scalefont setfont\n", p + 1);
+                ps.AppendFormat(CultureInfo.InvariantCulture, "%%Page: {0} {0}\n/Courier findfont 10 scalefont setfont\n", p + 1);
                 int row = 0;
                 foreach (string line in lines.Skip(p * rows).Take(rows))
-                    ps.AppendFormat("{0:0.##} {1:0.##} moveto ({2}) show\n", left, PageHeight - top - LineHeight * ++row,
+                    ps.AppendFormat(CultureInfo.InvariantCulture, "{0:0.##} {1:0.##} moveto ({2}) show\n", left, PageHeight - top - LineHeight * ++row,
                         line.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)"));
                 ps.Append("showpage\n");
             }
