@@ -52,6 +52,7 @@ namespace System.Management
             key.SetValue("Attributes", attributes, RegistryValueKind.DWord);
             if (props["DefaultPaperType"] != null)
                 key.SetValue("PaperSize", Convert.ToString(props["DefaultPaperType"]));
+            key.Flush();
             key.Close();
         }
 
@@ -148,26 +149,29 @@ namespace System.Management
 
         internal static string DefaultName()
         {
-            RegistryKey key = Registry.CurrentUser.OpenSubKey(WINDOWS);
-            string device = key == null ? "" : (string)key.GetValue("Device", "");
-            return device.Split(',')[0];
+            using (RegistryKey key = Registry.CurrentUser.OpenSubKey(WINDOWS))
+                return (key == null ? "" : (string)key.GetValue("Device", "")).Split(',')[0];
         }
 
         internal static void SetDefault(string name, string port)
         {
-            Registry.CurrentUser.CreateSubKey(WINDOWS).SetValue("Device", name + ",winspool," + port);
+            using (RegistryKey key = Registry.CurrentUser.CreateSubKey(WINDOWS))
+            {
+                key.SetValue("Device", name + ",winspool," + port);
+                key.Flush();
+            }
         }
 
         internal static List<ManagementObject> All()
         {
             var list = new List<ManagementObject>();
-            RegistryKey printers = Registry.LocalMachine.OpenSubKey(PRINTERS);
-            if (printers == null)
-                return list;
+            string[] names;
+            using (RegistryKey printers = Registry.LocalMachine.OpenSubKey(PRINTERS))
+                names = printers == null ? new string[0] : printers.GetSubKeyNames();
             string def = DefaultName();
-            foreach (string keyName in printers.GetSubKeyNames())
+            foreach (string keyName in names)
             {
-                RegistryKey key = printers.OpenSubKey(keyName);
+                RegistryKey key = Key(keyName, false);
                 var o = new ManagementObject { className = "Win32_Printer" };
                 string name = (string)key.GetValue("Name", keyName);
                 o.props["Name"] = name;
@@ -176,6 +180,7 @@ namespace System.Management
                 o.props["Default"] = string.Equals(name, def, StringComparison.OrdinalIgnoreCase);
                 o.props["Direct"] = (Convert.ToInt32(key.GetValue("Attributes", 0)) & DIRECT) != 0;
                 o.props["DefaultPaperType"] = key.GetValue("PaperSize");
+                key.Close();
                 list.Add(o);
             }
             return list;

@@ -54,15 +54,18 @@ Public Module ConverterRun
     End Function
 
     ''' <summary>Installs a printer as Windows keeps it in the registry, optionally as the default.
-    ''' Keys are closed at once: Mono re-reads a closed key, so what a converter wrote is seen.</summary>
+    ''' Mono writes a key's values later unless flushed, and re-reads a key only once it is closed:
+    ''' both are done at once, so the converters and the test see each other's values.</summary>
     Public Sub AddPrinter(ByVal name As String, Optional ByVal makeDefault As Boolean = False)
         Using key As RegistryKey = Registry.LocalMachine.CreateSubKey("SYSTEM\CurrentControlSet\Control\Print\Printers\" & name)
             key.SetValue("Name", name)
             key.SetValue("Port", "LPT1:")
+            key.Flush()
         End Using
         If makeDefault Then
             Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows NT\CurrentVersion\Windows")
                 key.SetValue("Device", name & ",winspool,LPT1:")
+                key.Flush()
             End Using
         End If
     End Sub
