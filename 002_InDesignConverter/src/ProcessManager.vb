@@ -104,9 +104,9 @@ Public Class ProcessManager
     End Function
 
     ''' <summary>
-    ''' m_pid is rewritten for every post PID, so only the last entry decides. It is set to that PID
-    ''' if the entry is absent from the pre list, otherwise to -1. With pre {100} and post {100,
-    ''' 200} the result is 200. With an empty post list, m_pid keeps its previous value.
+    ''' m_pid is set to the first post PID absent from the pre list, otherwise to -1. With pre {100}
+    ''' and post {200, 100} the result is 200. With an empty post list, m_pid keeps its previous
+    ''' value.
     ''' </summary>
     Protected Sub findRunningPID()
         Dim newApplication As Boolean, alreadyInList As Boolean
@@ -132,6 +132,7 @@ Public Class ProcessManager
             Next
             If (newApplication = False) Then
                 m_pid = CInt(postPid)
+                Exit For
             Else
                 m_pid = -1
             End If

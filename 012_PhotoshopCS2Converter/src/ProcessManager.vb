@@ -92,9 +92,9 @@ Public Class ProcessManager
         Return m_pid
     End Function
     ''' <summary>
-    ''' Each outer pass overwrites m_pid, so only the last post-launch PID decides the result. With
-    ''' pre {100}, post {100, 240} gives 240 and post {240, 100} gives -1. An empty post list leaves
-    ''' m_pid unchanged.
+    ''' m_pid is the first post-launch PID absent from the pre list, otherwise -1. With pre {100},
+    ''' post {100, 240} and post {240, 100} both give 240. An empty post list leaves m_pid
+    ''' unchanged.
     ''' </summary>
     Protected Sub findRunningPID()
         Dim pid As String
@@ -128,6 +128,7 @@ Public Class ProcessManager
 
             If (Not found) Then
                 m_pid = CInt(pid)
+                Exit For
             Else
                 m_pid = -1
             End If
