@@ -837,7 +837,7 @@ namespace OutsideIn
                 }
                 if (exportstatus.BPDFOneToMany)
                 {
-                    this.m_StatusFlags |= ExportStatusFlags.InlineImageFound;
+                    this.m_StatusFlags |= ExportStatusFlags.PDFOneToMany;
                 }
             }
             this.m_nSubDocsFailed = ((int)exportstatus.DwFailedSubDocs);
@@ -939,7 +939,7 @@ namespace OutsideIn
                 }
                 if (exportstatus.BPDFOneToMany)
                 {
-                    this.m_StatusFlags |= ExportStatusFlags.InlineImageFound;
+                    this.m_StatusFlags |= ExportStatusFlags.PDFOneToMany;
                 }
             }
             // Counts are summed across files, for example pages 3 then 5 give 8. Flags are only
