@@ -11,7 +11,7 @@ namespace OutsideIn
     /// process link and the document handle there. A sub document shares its parent's process
     /// and opens from the parent's document handle.
     /// </summary>
-    internal abstract class DocumentImpl
+    internal abstract class DocumentImpl : OptionsCache
     {
         protected const int FIXED_TIMEOUT = 60000;
 
@@ -152,7 +152,7 @@ namespace OutsideIn
         public virtual OptionsCache AddSourceFile(string filename)
         {
             AddSource(IO_FILETYPE.Name, Path.GetFullPath(filename), null);
-            return (OptionsCache)this;
+            return this;
         }
 
         public virtual OptionsCache AddSourceFile(FileInfo file)
@@ -163,33 +163,33 @@ namespace OutsideIn
         public virtual OptionsCache AddSourceFile(Stream file)
         {
             AddSource(IO_FILETYPE.Stream, null, file);
-            return (OptionsCache)this;
+            return this;
         }
 
         public virtual OptionsCache AddSourceFile(Stream file, string Filename)
         {
             AddSource(IO_FILETYPE.Stream, Filename, file);
-            return (OptionsCache)this;
+            return this;
         }
 
         public OptionsCache SetDestinationFile(string filename)
         {
             m_dstFileType = IO_FILETYPE.Name;
             m_dstFile = Path.GetFullPath(filename);
-            return (OptionsCache)this;
+            return this;
         }
 
         public OptionsCache SetDestinationFile(Stream file)
         {
             m_dstFileType = IO_FILETYPE.Stream;
             m_dstStream = file;
-            return (OptionsCache)this;
+            return this;
         }
 
         public OptionsCache SetDestinationFormat(FileFormat format)
         {
             m_dstFileId = format;
-            return (OptionsCache)this;
+            return this;
         }
 
         public bool TIFFMultiPage

@@ -74,6 +74,10 @@ namespace ExportEngine
                 {
                     answer = new[] { "ERR", e.Code.ToString(), e.Message };
                 }
+                catch (Exception e) when (e is IOException || e is UnauthorizedAccessException)
+                {
+                    answer = new[] { "ERR", "1", e.Message };
+                }
                 catch (Exception e)
                 {
                     answer = new[] { "ERR", "4", e.Message };

@@ -56,6 +56,7 @@ namespace OILink
             if (IsAlive())
             {
                 m_process.Kill();
+                m_process.WaitForExit();
             }
         }
 
