@@ -5,13 +5,15 @@
 // A source is read as text (pages break at a form feed and every 50 lines); a ZIP archive shows
 // as the list of its entries, which are its sub documents and archive nodes. Exports write a small
 // PDF (Helvetica text, key/value pairs in its Info, highlighted lines marked yellow, redactions
-// replaced by their label) or an 8-bit grey TIFF with a dark block for each character.
+// replaced by their label; written by stubs/InDesign/PdfFile.cs) or an 8-bit grey TIFF with a dark
+// block for each character.
 using System;
 using System.Collections.Generic;
 using System.IO;
 using System.IO.Compression;
 using System.Linq;
 using System.Text;
+using StandIn;
 
 namespace ExportEngine
 {
@@ -275,7 +277,7 @@ namespace ExportEngine
             else
             {
                 double scaling = double.Parse(Option(FONT_SCALING_OPTION, h, exp.DocHandle) ?? "100");
-                File.WriteAllBytes(exp.Path, Encoding.ASCII.GetBytes(Pdf(exp, 10 * scaling / 100)));
+                WritePdf(exp, 10 * scaling / 100);
             }
             return new[]
             {
@@ -293,18 +295,16 @@ namespace ExportEngine
             return "(" + new string(s.Select(c => c > 126 ? '?' : c).ToArray()).Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)") + ")";
         }
 
-        static string Pdf(Export exp, double size)
+        static void WritePdf(Export exp, double size)
         {
-            List<string> objs = new List<string>
-            {
-                "<< /Type /Catalog /Pages 2 0 R >>",
-                null,
-                "<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica >>",
-                "<< /Producer (ExportEngine) " + string.Join(" ", exp.Info.Select(kv =>
-                    "/" + string.Concat(kv.Key.Select(c => char.IsLetterOrDigit(c) && c < 128 ? c.ToString() : "#" + ((int)c & 0xFF).ToString("X2"))) + " " + PdfString(kv.Value))) + " >>"
-            };
+            PdfFile pdf = new PdfFile();
+            pdf.Put(1, "/Type /Catalog /Pages 2 0 R");
+            pdf.Put(3, "/Type /Font /Subtype /Type1 /BaseFont /Helvetica");
+            pdf.Put(4, "/Producer (ExportEngine) " + string.Join(" ", exp.Info.Select(kv =>
+                "/" + string.Concat(kv.Key.Select(c => char.IsLetterOrDigit(c) && c < 128 ? c.ToString() : "#" + ((int)c & 0xFF).ToString("X2"))) + " " + PdfString(kv.Value))));
             List<string> kids = new List<string>();
             double leading = size * 1.4;
+            int n = 5;
             foreach (List<string> page in exp.Pages)
             {
                 StringBuilder content = new StringBuilder();
@@ -321,27 +321,13 @@ namespace ExportEngine
                     content.Append(PdfString(line)).Append(" Tj T*\n");
                 }
                 content.Append("ET");
-                objs.Add("<< /Length " + content.Length + " >>\nstream\n" + content + "\nendstream");
-                objs.Add("<< /Type /Page /Parent 2 0 R /MediaBox [0 0 612 792] /Resources << /Font << /F1 3 0 R >> >> /Contents " + objs.Count + " 0 R >>");
-                kids.Add(objs.Count + " 0 R");
+                pdf.Put(n, "", PdfFile.Bytes(content.ToString()));
+                pdf.Put(n + 1, "/Type /Page /Parent 2 0 R /MediaBox [0 0 612 792] /Resources << /Font << /F1 3 0 R >> >> /Contents " + n + " 0 R");
+                kids.Add((n + 1) + " 0 R");
+                n += 2;
             }
-            objs[1] = "<< /Type /Pages /Kids [" + string.Join(" ", kids) + "] /Count " + kids.Count + " >>";
-
-            StringBuilder pdf = new StringBuilder("%PDF-1.4\n");
-            List<int> offsets = new List<int>();
-            for (int i = 0; i < objs.Count; i++)
-            {
-                offsets.Add(pdf.Length);
-                pdf.Append(i + 1).Append(" 0 obj\n").Append(objs[i]).Append("\nendobj\n");
-            }
-            int xref = pdf.Length;
-            pdf.Append("xref\n0 ").Append(objs.Count + 1).Append("\n0000000000 65535 f \n");
-            foreach (int offset in offsets)
-            {
-                pdf.Append(offset.ToString("D10")).Append(" 00000 n \n");
-            }
-            pdf.Append("trailer\n<< /Size ").Append(objs.Count + 1).Append(" /Root 1 0 R /Info 4 0 R >>\nstartxref\n").Append(xref).Append("\n%%EOF\n");
-            return pdf.ToString();
+            pdf.Put(2, "/Type /Pages /Kids [" + string.Join(" ", kids) + "] /Count " + kids.Count);
+            pdf.Write(exp.Path, "1.4", 4);
         }
 
         /// <summary>

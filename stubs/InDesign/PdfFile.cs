@@ -1,6 +1,7 @@
-// Part of the InDesign and Photoshop stand-ins (stubs/Photoshop links this file): writes the PDF
-// file they export, from numbered objects (dictionaries, with stream data where given), with its
-// cross-reference table and trailer. Object 1 is the catalog.
+// Part of the InDesign, Photoshop and ExportEngine stand-ins (the other two link this file): writes
+// the PDF file they export, from numbered objects (dictionaries, with stream data where given), with
+// its cross-reference table and trailer (naming the Info dictionary's object, if given). Object 1 is
+// the catalog.
 using System.Collections.Generic;
 using System.IO;
 using System.Text;
@@ -32,7 +33,7 @@ namespace StandIn
             return Latin1.GetBytes(text);
         }
 
-        public void Write(string path, string version)
+        public void Write(string path, string version, int info = 0)
         {
             using (var file = new FileStream(path, FileMode.Create, FileAccess.Write))
             {
@@ -48,7 +49,7 @@ namespace StandIn
                 tail.Append("xref\n0 " + (offsets.Count + 1) + "\n0000000000 65535 f \n");
                 foreach (long offset in offsets)
                     tail.Append(offset.ToString("D10") + " 00000 n \n");
-                tail.Append("trailer\n<< /Size " + (offsets.Count + 1) + " /Root 1 0 R >>\nstartxref\n" + file.Position + "\n%%EOF\n");
+                tail.Append("trailer\n<< /Size " + (offsets.Count + 1) + " /Root 1 0 R" + (info > 0 ? " /Info " + info + " 0 R" : "") + " >>\nstartxref\n" + file.Position + "\n%%EOF\n");
                 byte[] end = Latin1.GetBytes(tail.ToString());
                 file.Write(end, 0, end.Length);
             }
