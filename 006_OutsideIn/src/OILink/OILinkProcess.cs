@@ -187,7 +187,9 @@ namespace OILink
 
         public OIHandle EXOpenExport(OIHandle hDoc, int nFileId, string file, OILinkCallback callback)
         {
-            return OpenHandle("EXOpenExport", Id(hDoc), nFileId, file);
+            OIHandle h = OpenHandle("EXOpenExport", Id(hDoc), nFileId, file);
+            h.m_callback = callback;
+            return h;
         }
 
         /// <summary>
@@ -219,6 +221,10 @@ namespace OILink
                 string[] nv = field.Split('=');
                 var p = typeof(Oilinkmessages.EXRunExportResponse).GetProperty(nv[0]);
                 p.SetValue(response, Convert.ChangeType(nv[1], p.PropertyType));
+            }
+            if (hExport.m_callback != null)
+            {
+                hExport.m_callback((int)response.DwPageCount);
             }
             return response;
         }

@@ -7,13 +7,14 @@ namespace OILink
 {
     /// <summary>
     /// A document or export handle in the conversion process. A stream given to the link is
-    /// passed through a temporary file, kept with its handle.
+    /// passed through a temporary file, kept with its handle, as is an export's callback.
     /// </summary>
     public class OIHandle
     {
         internal readonly int m_id;
         internal string m_tempFile;
         internal Stream m_stream;
+        internal OILinkCallback m_callback;
 
         internal OIHandle(int id)
         {
@@ -22,7 +23,7 @@ namespace OILink
     }
 
     /// <summary>
-    /// Called by the process while it exports.
+    /// Told the number of pages each run of an export has written.
     /// </summary>
     public delegate void OILinkCallback(int nPage);
 
