@@ -202,7 +202,7 @@ Public Class ExcelConverterCls
                 End If
 
                 'verify version numbers are OK
-                If (versionOk AndAlso (Convert.ToDouble(versionNumber) >= 12)) Then
+                If (versionOk AndAlso (System.Convert.ToDouble(versionNumber) >= 12)) Then
                     ' PDF export is supported
                     outputMimeType = "application/pdf"
                     outputFile = convertExcelToPdf(steleDocObj)
@@ -283,7 +283,7 @@ Public Class ExcelConverterCls
     Private Sub printExcelWorkbook(ByRef workbook As Excel.Workbook)
         'Print the workbook, then go through worksheets and charts to list hyperlinks
 
-        Dim worksheet As Excel.Worksheet = workbook.ActiveSheet
+        Dim worksheet As Object = workbook.ActiveSheet
         Dim sheetObj2 As Object
 
         ' Print out Active sheet or chart
@@ -322,7 +322,7 @@ Public Class ExcelConverterCls
 
     End Sub
 
-    Private Sub adjustPrinterMargins(ByRef sheet As Excel.Worksheet)
+    Private Sub adjustPrinterMargins(ByRef sheet As Object)
         If sheet Is Nothing Then
             'Probably charts only in workbook
             Console.WriteLine("Cannot set printer margins")
@@ -336,7 +336,7 @@ Public Class ExcelConverterCls
         End If
     End Sub
 
-    Private Sub locateLinks(ByRef workSheet As Excel.Worksheet)
+    Private Sub locateLinks(ByRef workSheet As Object)
 
         Dim pgwd As Object = -99
         Dim pght As Object = -99
@@ -363,10 +363,11 @@ Public Class ExcelConverterCls
 
         Try
 
-            ' The page table and the link list are rebuilt for every sheet. The table holds
+            ' The page table, its page count and the link list are rebuilt for every sheet. The table holds
             ' indices 0 to 1000 and the builders write one entry past the current page, so it fits
             ' up to 999 pages. Entry 0 stays zero and serves as the page before the first.
             ReDim m_rowColLinks(1000)
+            m_pageCount = 0
 
             ReDim m_excelLinks(1000)
 
@@ -534,6 +535,10 @@ Public Class ExcelConverterCls
                                 End If
 
 
+                                ' The workbook is printed as one job, so this sheet's pages follow
+                                ' those of the sheets located before it.
+                                m_excelLinks(m_excelLinkCount).linkpg = m_excelLinks(m_excelLinkCount).linkpg + m_pagesInWorkbook
+
                                 m_excelLinkCount = m_excelLinkCount + 1
                                 ' The first ReDim holds indices 0 to 1000. When the count reaches
                                 ' 1000 the array grows to 2000, so slot m_excelLinkCount always
@@ -603,10 +608,13 @@ Public Class ExcelConverterCls
     End Sub
 
 
-    Private Sub findRepeatRowsColumns(ByRef workSheet As Excel.Worksheet)
+    Private Sub findRepeatRowsColumns(ByRef workSheet As Object)
         ' Errors from reading the title settings are checked through Err.Number. Err.Clear on the
         ' else path keeps a failure on rows from blocking the columns check.
         On Error Resume Next
+        ' A sheet without print titles repeats nothing, whatever the sheet before it had.
+        m_repeatRowOffset = 0
+        m_repeatColumnOffset = 0
         ' show page setup print titles rows
 
         ' Rows implementaiton

@@ -25,8 +25,8 @@ namespace Microsoft.Office.Interop.Excel
             var pages = new List<Page>();
             foreach (var s in wb.sheets.Where(s => s.Visible == XlSheetVisibility.xlSheetVisible))
             {
-                if (s is Worksheet) pages.AddRange(SheetPages((Worksheet)s));
-                else pages.Add(ChartPage((Chart)s));
+                if (s is WorksheetClass) pages.AddRange(SheetPages((WorksheetClass)s));
+                else pages.Add(ChartPage((ChartClass)s));
             }
             return pages;
         }
@@ -54,7 +54,7 @@ namespace Microsoft.Office.Interop.Excel
             return bands;
         }
 
-        static IEnumerable<Page> SheetPages(Worksheet ws)
+        static IEnumerable<Page> SheetPages(WorksheetClass ws)
         {
             var rowBands = Bands(ws.Breaks(true), ws.lastRow);
             var colBands = Bands(ws.Breaks(false), ws.lastCol);
@@ -76,7 +76,7 @@ namespace Microsoft.Office.Interop.Excel
             return lines;
         }
 
-        static Page SheetPage(Worksheet ws, int[] rows, int[] cols)
+        static Page SheetPage(WorksheetClass ws, int[] rows, int[] cols)
         {
             var page = NewPage(ws);
             var ps = ws.PageSetup;
@@ -97,7 +97,7 @@ namespace Microsoft.Office.Interop.Excel
             return page;
         }
 
-        static Page ChartPage(Chart chart)
+        static Page ChartPage(ChartClass chart)
         {
             var page = NewPage(chart);
             var ps = chart.PageSetup;
@@ -200,9 +200,9 @@ namespace Microsoft.Office.Interop.Excel
             foreach (var s in wb.sheets.Where(s => s.Visible == XlSheetVisibility.xlSheetVisible))
             {
                 sb.Append("<h2>").Append(WebUtility.HtmlEncode(s.Name)).Append("</h2>\n<table border=\"1\">\n");
-                var ws = s as Worksheet;
+                var ws = s as WorksheetClass;
                 if (ws == null)
-                    sb.Append("<tr><td>").Append(string.Join("</td><td>", ((Chart)s).Values())).Append("</td></tr>\n");
+                    sb.Append("<tr><td>").Append(string.Join("</td><td>", ((ChartClass)s).Values())).Append("</td></tr>\n");
                 else
                     for (int r = 1; r <= ws.lastRow; r++)
                     {

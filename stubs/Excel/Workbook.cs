@@ -32,8 +32,8 @@ namespace Microsoft.Office.Interop.Excel
                 throw new IOException("Excel cannot open the file '" + file + "': not a workbook");
             foreach (var e in root.Elements())
             {
-                if (e.Name.LocalName == "worksheet") wb.sheets.Add(new Worksheet(wb, e));
-                else if (e.Name.LocalName == "chart") wb.sheets.Add(new Chart(wb, e));
+                if (e.Name.LocalName == "worksheet") wb.sheets.Add(new WorksheetClass(wb, e));
+                else if (e.Name.LocalName == "chart") wb.sheets.Add(new ChartClass(wb, e));
             }
             if (wb.sheets.Count == 0)
                 throw new IOException("Excel cannot open the file '" + file + "': no sheets");
@@ -50,8 +50,8 @@ namespace Microsoft.Office.Interop.Excel
         public string FullName { get { return path; } }
         public bool HasVBProject { get { return Attr("vbProject") == "true"; } }
         public object BuiltinDocumentProperties { get { return new DocumentProperties(this); } }
-        public Sheets Worksheets { get { return new Sheets(sheets.OfType<Worksheet>()); } }
-        public Sheets Charts { get { return new Sheets(sheets.OfType<Chart>()); } }
+        public Sheets Worksheets { get { return new Sheets(sheets.OfType<WorksheetClass>()); } }
+        public Sheets Charts { get { return new Sheets(sheets.OfType<ChartClass>()); } }
         public object ActiveSheet { get { return active; } }
         public Chart ActiveChart { get { return active as Chart; } }
 

@@ -18,7 +18,30 @@ using System.Xml.Linq;
 
 namespace Microsoft.Office.Interop.Excel
 {
-    public class Worksheet : SheetBase
+    public interface Worksheet
+    {
+        string Name { get; }
+        XlSheetVisibility Visible { get; }
+        PageSetup PageSetup { get; }
+        void Select(object Replace = null);
+        Shapes Shapes { get; }
+        Hyperlinks Hyperlinks { get; }
+        Range Rows { get; }
+        Range Columns { get; }
+        HPageBreaks HPageBreaks { get; }
+        VPageBreaks VPageBreaks { get; }
+        Range Range(object Cell1, object Cell2 = null);
+    }
+
+    public interface Chart
+    {
+        string Name { get; }
+        XlSheetVisibility Visible { get; }
+        PageSetup PageSetup { get; }
+        void Select(object Replace = null);
+    }
+
+    public class WorksheetClass : SheetBase, Worksheet
     {
         const double DefaultWidth = 48, DefaultHeight = 15;
         internal readonly Dictionary<long, string> cells = new Dictionary<long, string>();
@@ -28,7 +51,7 @@ namespace Microsoft.Office.Interop.Excel
         readonly List<Shape> shapes = new List<Shape>();
         internal int lastRow, lastCol;
 
-        internal Worksheet(Workbook wb, XElement e) : base(wb, e)
+        internal WorksheetClass(Workbook wb, XElement e) : base(wb, e)
         {
             foreach (var x in e.Elements())
             {
@@ -146,16 +169,16 @@ namespace Microsoft.Office.Interop.Excel
         }
     }
 
-    public class Chart : SheetBase
+    public class ChartClass : SheetBase, Chart
     {
-        internal Chart(Workbook wb, XElement e) : base(wb, e) { }
+        internal ChartClass(Workbook wb, XElement e) : base(wb, e) { }
 
         // The numbers of the source range "Sheet!B2:B5" the chart plots.
         internal List<double> Values()
         {
             var src = Attr("values").Split('!');
             var values = new List<double>();
-            var sheet = wb.sheets.OfType<Worksheet>().FirstOrDefault(s => s.Name == src[0]);
+            var sheet = wb.sheets.OfType<WorksheetClass>().FirstOrDefault(s => s.Name == src[0]);
             if (sheet == null || src.Length < 2) return values;
             var r = sheet.Range(src[1]);
             for (int row = r.r1; row <= r.r2; row++)
@@ -216,11 +239,11 @@ namespace Microsoft.Office.Interop.Excel
     {
         internal const int MaxRow = 1048576, MaxCol = 16384;
         internal enum Kind { Cells, Rows, Columns }
-        internal readonly Worksheet sheet;
+        internal readonly WorksheetClass sheet;
         internal readonly int r1, c1, r2, c2;
         readonly Kind kind;
 
-        internal Range(Worksheet sheet, int r1, int c1, int r2, int c2, Kind kind = Kind.Cells)
+        internal Range(WorksheetClass sheet, int r1, int c1, int r2, int c2, Kind kind = Kind.Cells)
         {
             this.sheet = sheet; this.r1 = r1; this.c1 = c1; this.r2 = r2; this.c2 = c2; this.kind = kind;
         }
@@ -297,9 +320,9 @@ namespace Microsoft.Office.Interop.Excel
 
     public class Shape
     {
-        readonly Worksheet sheet;
+        readonly WorksheetClass sheet;
         readonly string link;
-        internal Shape(Worksheet sheet, string name, string link) { this.sheet = sheet; Name = name; this.link = link; }
+        internal Shape(WorksheetClass sheet, string name, string link) { this.sheet = sheet; Name = name; this.link = link; }
         public string Name { get; private set; }
 
         // Only a linked picture or object has a LinkFormat, as in Excel.
