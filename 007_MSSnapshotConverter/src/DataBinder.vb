@@ -38,9 +38,9 @@ Imports System.Runtime.InteropServices
     End Function
     ''' <summary>
     ''' get the value of the key as a bool; 
-    ''' if does not exist, return def
+    ''' if does not exist, return def (False when not given)
     ''' </summary>
-    Public Function getBoolSetting(ByVal key As String, ByVal def As Boolean) As Boolean
+    Public Function getBoolSetting(ByVal key As String, Optional ByVal def As Boolean = False) As Boolean
         Dim ret As String = getLocal(key)
         Return StringUtils.convertToBool(ret, def)
     End Function

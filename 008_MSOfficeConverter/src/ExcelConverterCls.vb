@@ -202,7 +202,7 @@ Public Class ExcelConverterCls
                 End If
 
                 'verify version numbers are OK
-                If (versionOk AndAlso (Convert.ToDouble(versionNumber) >= 12)) Then
+                If (versionOk AndAlso (System.Convert.ToDouble(versionNumber) >= 12)) Then
                     ' PDF export is supported
                     outputMimeType = "application/pdf"
                     outputFile = convertExcelToPdf(steleDocObj)
