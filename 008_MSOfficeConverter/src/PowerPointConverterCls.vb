@@ -253,3 +253,86 @@ Public Class PowerPointConverterCls
         Return staged_file_path
     End Function
 End Class
+
+''' <summary>
+''' The PowerPoint counterpart of VisioLinks: it collects the rectangles of the active
+''' presentation's hyperlinks, on shapes and on text, and writes them as link marks into the
+''' PostScript file. Slides print one a page at the slide's proportions, so slide points are page
+''' points.
+''' </summary>
+Public Class PowerPointLinks
+    Private m_pptApp As PowerPoint.Application
+    Private m_links() As OfficeHyperlinkUtils.CoordinatesType
+    Private m_linkCount As Integer
+
+    Public Sub New(ByRef app As PowerPoint.Application)
+        m_pptApp = app
+    End Sub
+
+    ''' <summary>
+    ''' slidesPrinted says the pages are the slides; notes pages, outlines and handouts place the
+    ''' slides elsewhere, so no marks are written for them. A jump to a slide has the SubAddress
+    ''' "id,index,title" and opens that slide's page at its top.
+    ''' </summary>
+    Public Sub powerPointLinksToPDF(ByVal psFile As String, ByVal slidesPrinted As Boolean)
+        If Not slidesPrinted Then Return
+        Try
+            Dim target As String = ""
+            Dim linkType As Integer
+            Dim pres As Object = m_pptApp.ActivePresentation
+            Dim slideHeight As Single = pres.PageSetup.SlideHeight
+
+            ReDim m_links(1000)
+            m_linkCount = 0
+            For Each slide As Object In pres.Slides
+                For Each link As Object In slide.Hyperlinks
+                    If OfficeHyperlinkUtils.shouldProcessLink(link, target, linkType) Then
+                        ' the link's action belongs to the shape or the text that is clicked
+                        Dim clicked As Object = link.Parent.Parent
+                        Dim left, top, width, height As Single
+                        Dim text As String
+                        If TypeName(clicked) = "TextRange" Then
+                            left = clicked.BoundLeft
+                            top = clicked.BoundTop
+                            width = clicked.BoundWidth
+                            height = clicked.BoundHeight
+                            text = clicked.Text
+                        Else
+                            left = clicked.Left
+                            top = clicked.Top
+                            width = clicked.Width
+                            height = clicked.Height
+                            text = clicked.Name
+                        End If
+                        If OfficeHyperlinkUtils.validateURL(target, text, linkType) Then
+                            If linkType = OfficeHyperlinkUtils.INTERNAL_LINK Then
+                                m_links(m_linkCount).DocTargetPg = CInt(Split(target, ",")(1))
+                                m_links(m_linkCount).DocTargetPos = slideHeight
+                            End If
+                            m_links(m_linkCount).Valid = True
+                            m_links(m_linkCount).linkType = linkType
+                            m_links(m_linkCount).target = target
+                            m_links(m_linkCount).linkpg = slide.SlideIndex
+                            m_links(m_linkCount).x1 = left
+                            m_links(m_linkCount).y1 = slideHeight - top - height
+                            m_links(m_linkCount).x2 = left + width
+                            m_links(m_linkCount).y2 = slideHeight - top
+                            m_linkCount = m_linkCount + 1
+                            If m_linkCount > UBound(m_links) Then
+                                ReDim Preserve m_links(m_linkCount + 1000)
+                            End If
+                        End If
+                    End If
+                Next
+            Next
+
+            If m_linkCount > 0 Then
+                OfficeHyperlinkUtils.createHyperlinkPDFMarks(m_links, m_linkCount, psFile)
+            End If
+        Catch ex As Exception
+            CommunicationUtils.writeLogEntry("!csHyperlinksError" + ex.Message)
+            Console.WriteLine(ex.StackTrace)
+            m_linkCount = 0
+        End Try
+    End Sub
+End Class

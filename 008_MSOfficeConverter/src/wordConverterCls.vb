@@ -558,3 +558,185 @@ Public Class WordConverterCls
 
 
 End Class
+
+
+''' <summary>
+''' This collects the link rectangles of the active Word document and writes them as link marks into
+''' the PostScript file: its hyperlinks (those the g_do*Links settings and m_doTOCLinks allow), and
+''' as the flags ask the foot/endnote references, which jump to their notes, and the comments, which
+''' become notes. Headings become bookmarks (outline entries) after them.
+''' </summary>
+Public Class WordLinks
+    Public m_wrdobj As Object
+    Public m_wrdVisible As Boolean
+    Public m_doHeadingLinks As Boolean
+    Public m_doTOCLinks As Boolean
+    Public m_doFootEndNoteLinks As Boolean
+    Public m_doPDFnotes As Boolean
+    Public m_useUnicodePDFBookmarks As Boolean
+
+    ' Word's Information types: page of the range's end, and the start's position on its page
+    Private Const wdActiveEndPageNumber As Integer = 3
+    Private Const wdHorizontalPositionRelativeToPage As Integer = 5
+    Private Const wdVerticalPositionRelativeToPage As Integer = 6
+    Private Const wdPrintView As Integer = 3
+    Private Const wdOutlineLevelBodyText As Integer = 10
+
+    Protected m_helper As ConversionHelper
+    Private m_links() As OfficeHyperlinkUtils.CoordinatesType
+    Private m_linkCount As Integer
+    Private m_doc As Object
+
+    Public Sub New(ByRef helper As ConversionHelper)
+        m_helper = helper
+    End Sub
+
+    Public Sub wordLinksToPDF(ByVal psFile As String)
+        Dim target As String = ""
+        Dim linkType As Integer
+
+        m_doc = m_wrdobj.ActiveDocument
+        ' Word reports page positions only in the print layout
+        m_doc.ActiveWindow.View.Type = wdPrintView
+        If Not m_wrdVisible Then
+            m_wrdobj.ScreenUpdating = False
+        End If
+        ReDim m_links(1000)
+        m_linkCount = 0
+
+        For Each link As Object In m_doc.Hyperlinks
+            If OfficeHyperlinkUtils.shouldProcessLink(link, target, linkType) Then
+                ' shouldProcessLink keeps every TOC link; here they follow ProcessWordToc
+                If linkType = OfficeHyperlinkUtils.TOC_LINK And Not m_doTOCLinks Then
+                    Console.WriteLine("skipping TOC Link")
+                ElseIf OfficeHyperlinkUtils.validateURL(target, link.Range.Text, linkType) Then
+                    If linkType = OfficeHyperlinkUtils.INTERNAL_LINK Or linkType = OfficeHyperlinkUtils.TOC_LINK Then
+                        ' internal and TOC links jump to a bookmark of the document
+                        If m_doc.Bookmarks.Exists(target) Then
+                            addLink(link.Range, target, linkType, m_doc.Bookmarks.Item(target).Range, "")
+                        Else
+                            Console.WriteLine("skipping link to missing bookmark " & target)
+                        End If
+                    Else
+                        addLink(link.Range, target, linkType, Nothing, "")
+                    End If
+                End If
+            End If
+        Next
+
+        If m_doFootEndNoteLinks Then
+            For Each note As Object In m_doc.Footnotes
+                addLink(note.Reference, "", OfficeHyperlinkUtils.INTERNAL_LINK, note.Range, "")
+            Next
+            For Each note As Object In m_doc.Endnotes
+                addLink(note.Reference, "", OfficeHyperlinkUtils.INTERNAL_LINK, note.Range, "")
+            Next
+        End If
+
+        If m_linkCount > 0 Then
+            OfficeHyperlinkUtils.createHyperlinkPDFMarks(m_links, m_linkCount, psFile)
+        End If
+
+        ' A note's title is the shared m_pdfauthor, so each comment is written with its own author.
+        If m_doPDFnotes Then
+            For Each cmt As Object In m_doc.Comments
+                Dim contents As String = cmt.Range.Text
+                Dim author As String = cmt.Author
+                OfficeHyperlinkUtils.removeCharacters(contents, True)
+                OfficeHyperlinkUtils.removeCharacters(author, False)
+                OfficeHyperlinkUtils.m_pdfauthor = author
+                m_linkCount = 0
+                addLink(cmt.Scope, "comment", OfficeHyperlinkUtils.NOTSET_LINK, Nothing, contents)
+                OfficeHyperlinkUtils.createHyperlinkPDFMarks(m_links, m_linkCount, psFile)
+            Next
+        End If
+
+        If m_doHeadingLinks Then
+            writeHeadingBookmarks(psFile)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Positions come in points from the page's top left corner; PostScript counts from the bottom,
+    ''' so y is the page height less the position. A range that runs over more than one line covers
+    ''' the text width of those lines.
+    ''' </summary>
+    Private Sub addLink(ByVal rng As Object, ByVal target As String, ByVal linkType As Integer, ByVal targetRng As Object, ByVal contents As String)
+        Dim pageHeight As Single = m_doc.PageSetup.PageHeight
+        Dim lineHeight As Single = rng.ParagraphFormat.LineSpacing
+        Dim endRng As Object = m_doc.Range(rng.End, rng.End)
+        Dim x1 As Single = rng.Information(wdHorizontalPositionRelativeToPage)
+        Dim top As Single = rng.Information(wdVerticalPositionRelativeToPage)
+        Dim x2 As Single = endRng.Information(wdHorizontalPositionRelativeToPage)
+        Dim bottom As Single = endRng.Information(wdVerticalPositionRelativeToPage) + lineHeight
+        If bottom - top > lineHeight Then
+            x1 = m_doc.PageSetup.LeftMargin
+            x2 = m_doc.PageSetup.PageWidth - m_doc.PageSetup.RightMargin
+        End If
+
+        m_links(m_linkCount).Valid = True
+        m_links(m_linkCount).x1 = x1
+        m_links(m_linkCount).y1 = pageHeight - bottom
+        m_links(m_linkCount).x2 = x2
+        m_links(m_linkCount).y2 = pageHeight - top
+        m_links(m_linkCount).linkpg = rng.Information(wdActiveEndPageNumber)
+        m_links(m_linkCount).target = target
+        m_links(m_linkCount).linkType = linkType
+        m_links(m_linkCount).contents = contents
+        If targetRng IsNot Nothing Then
+            m_links(m_linkCount).DocTargetPg = targetRng.Information(wdActiveEndPageNumber)
+            m_links(m_linkCount).DocTargetPos = pageHeight - targetRng.Information(wdVerticalPositionRelativeToPage)
+        End If
+        m_linkCount = m_linkCount + 1
+        If m_linkCount > UBound(m_links) Then
+            ReDim Preserve m_links(m_linkCount + 1000)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Each heading paragraph becomes an outline entry that opens its page at the heading. An entry's
+    ''' /Count is the number of headings directly under it, found with a stack of the open levels.
+    ''' </summary>
+    Private Sub writeHeadingBookmarks(ByVal psFile As String)
+        Dim titles As New List(Of String)
+        Dim pages As New List(Of Integer)
+        Dim positions As New List(Of Integer)
+        Dim counts As New List(Of Integer)
+        Dim openLevels As New Stack(Of Integer())
+        Dim pageHeight As Single = m_doc.PageSetup.PageHeight
+
+        For Each para As Object In m_doc.Paragraphs
+            Dim level As Integer = para.OutlineLevel
+            If level < wdOutlineLevelBodyText Then
+                Dim title As String = Replace(para.Range.Text, vbCr, "").Trim()
+                If m_useUnicodePDFBookmarks Then
+                    title = OfficeHyperlinkUtils.convertTitleToUnicode(title)
+                Else
+                    OfficeHyperlinkUtils.removeCharacters(title, False)
+                    title = "(" & title & ")"
+                End If
+                While openLevels.Count > 0 AndAlso openLevels.Peek()(1) >= level
+                    openLevels.Pop()
+                End While
+                If openLevels.Count > 0 Then
+                    counts(openLevels.Peek()(0)) += 1
+                End If
+                openLevels.Push(New Integer() {titles.Count, level})
+                titles.Add(title)
+                pages.Add(para.Range.Information(wdActiveEndPageNumber))
+                positions.Add(pageHeight - para.Range.Information(wdVerticalPositionRelativeToPage))
+                counts.Add(0)
+            End If
+        Next
+
+        If titles.Count = 0 Then Return
+        Using sw As New StreamWriter(New FileStream(psFile, FileMode.Append, FileAccess.Write, FileShare.None))
+            sw.WriteLine()
+            For i As Integer = 0 To titles.Count - 1
+                Dim count As String = ""
+                If counts(i) > 0 Then count = " /Count " & counts(i)
+                sw.WriteLine("[ /Title " & titles(i) & count & " /Page " & pages(i) & " /View [ /FitH " & positions(i) & " ] /OUT pdfmark")
+            Next
+        End Using
+    End Sub
+End Class
