@@ -314,7 +314,7 @@ namespace Microsoft.Office.Interop.Word
                     case "footnoteReference":
                     case "endnoteReference":
                         string mark = (notes.Count + 1).ToString();
-                        notes.Add(Tuple.Create(e.Name.LocalName.Substring(0, 7), (string)e.Attribute(w + "id"), sb.Length, mark));
+                        notes.Add(Tuple.Create(e.Name.LocalName.Replace("Reference", ""), (string)e.Attribute(w + "id"), sb.Length, mark));
                         sb.Append(mark);
                         return;
                     case "commentRangeStart": commentStart[(string)e.Attribute(w + "id")] = sb.Length; return;
