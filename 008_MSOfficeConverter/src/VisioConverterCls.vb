@@ -149,6 +149,7 @@ Public Class VisioConverterCls
                     Dim vsdLinks As New VisioLinks
                     vsdLinks.m_vsdObj = objApp
                     vsdLinks.m_adjustXValue = m_helper.m_binder.GetBoolSetting("AdjustVisioXAxisForPaperSize")
+                    vsdLinks.m_printOnOnePage = m_printOnOnePage
                     Dim paperWidth As Object = -99
                     Dim paperHeight As Object = -99
                     vsdLinks.visioLinksToPDF(m_printerPortPath, paperWidth, paperHeight)
@@ -246,6 +247,10 @@ Public Class VisioLinks
     ' sometimes in visio the offsets can be off by the reserved stuff in the paper handler
     '
     Public m_adjustXValue As Boolean
+    '
+    ' VisioPrintToOnePage as the converter loaded it: it sets where internal links open their page
+    '
+    Public m_printOnOnePage As Boolean
 
 
     Private m_links() As OfficeHyperlinkUtils.CoordinatesType
@@ -270,7 +275,7 @@ Public Class VisioLinks
         Try
             Dim target As String = ""
             Dim linkType As Integer
-            Dim printOnOnePage As Boolean
+            Dim printOnOnePage As Boolean = m_printOnOnePage
             Dim thisLink As Object
 
             ' This gives 1001 slots that never grow. A further link throws, the catch resets
