@@ -148,9 +148,8 @@ namespace System.Management
 
         internal static string DefaultName()
         {
-            RegistryKey key = Registry.CurrentUser.OpenSubKey(WINDOWS);
-            string device = key == null ? "" : (string)key.GetValue("Device", "");
-            return device.Split(',')[0];
+            using (RegistryKey key = Registry.CurrentUser.OpenSubKey(WINDOWS))
+                return key == null ? "" : ((string)key.GetValue("Device", "")).Split(',')[0];
         }
 
         internal static void SetDefault(string name, string port)
@@ -161,22 +160,24 @@ namespace System.Management
         internal static List<ManagementObject> All()
         {
             var list = new List<ManagementObject>();
-            RegistryKey printers = Registry.LocalMachine.OpenSubKey(PRINTERS);
-            if (printers == null)
-                return list;
-            string def = DefaultName();
-            foreach (string keyName in printers.GetSubKeyNames())
+            using (RegistryKey printers = Registry.LocalMachine.OpenSubKey(PRINTERS))
             {
-                RegistryKey key = printers.OpenSubKey(keyName);
-                var o = new ManagementObject { className = "Win32_Printer" };
-                string name = (string)key.GetValue("Name", keyName);
-                o.props["Name"] = name;
-                o.props["DeviceID"] = name;
-                o.props["PortName"] = (string)key.GetValue("Port", "");
-                o.props["Default"] = string.Equals(name, def, StringComparison.OrdinalIgnoreCase);
-                o.props["Direct"] = (Convert.ToInt32(key.GetValue("Attributes", 0)) & DIRECT) != 0;
-                o.props["DefaultPaperType"] = key.GetValue("PaperSize");
-                list.Add(o);
+                if (printers == null)
+                    return list;
+                string def = DefaultName();
+                foreach (string keyName in printers.GetSubKeyNames())
+                using (RegistryKey key = printers.OpenSubKey(keyName))
+                {
+                    var o = new ManagementObject { className = "Win32_Printer" };
+                    string name = (string)key.GetValue("Name", keyName);
+                    o.props["Name"] = name;
+                    o.props["DeviceID"] = name;
+                    o.props["PortName"] = (string)key.GetValue("Port", "");
+                    o.props["Default"] = string.Equals(name, def, StringComparison.OrdinalIgnoreCase);
+                    o.props["Direct"] = (Convert.ToInt32(key.GetValue("Attributes", 0)) & DIRECT) != 0;
+                    o.props["DefaultPaperType"] = key.GetValue("PaperSize");
+                    list.Add(o);
+                }
             }
             return list;
         }
