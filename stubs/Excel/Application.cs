@@ -46,7 +46,7 @@ namespace Microsoft.Office.Interop.Excel
             object Converter = null, object AddToMru = null, object Local = null,
             XlCorruptLoad CorruptLoad = XlCorruptLoad.xlNormalLoad)
         {
-            var wb = Workbook.Load(this, Filename, Given(ReadOnly) && Convert.ToBoolean(ReadOnly));
+            var wb = Workbook.Load(this, Filename);
             open.Add(wb);
             return wb;
         }

@@ -22,7 +22,7 @@ namespace Microsoft.Office.Interop.Excel
         internal readonly List<SheetBase> sheets = new List<SheetBase>();
         internal SheetBase active;
 
-        internal static Workbook Load(Workbooks owner, string file, bool readOnly)
+        internal static Workbook Load(Workbooks owner, string file)
         {
             var wb = new Workbook(owner);
             wb.path = file;
