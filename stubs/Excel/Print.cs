@@ -149,11 +149,11 @@ namespace Microsoft.Office.Interop.Excel
 
         internal static void WritePdf(Workbook wb, List<Page> pages, string file, bool withProperties)
         {
-            var objects = new List<string>();
-            objects.Add("<< /Type /Catalog /Pages 2 0 R >>");
-            objects.Add(null);   // the page tree, once the pages are numbered
-            objects.Add("<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica >>");
+            var pdf = new StandIn.PdfFile();
+            pdf.Put(1, "/Type /Catalog /Pages 2 0 R");
+            pdf.Put(3, "/Type /Font /Subtype /Type1 /BaseFont /Helvetica");
             var kids = new List<string>();
+            int n = 4;
             foreach (var p in pages)
             {
                 var content = new StringBuilder();
@@ -165,32 +165,18 @@ namespace Microsoft.Office.Interop.Excel
                     else
                         content.AppendFormat("{0} {1} {2} {3} re f\n", a[1], a[2], a[3], a[4]);
                 }
-                objects.Add("<< /Length " + content.Length + " >>\nstream\n" + content + "endstream");
-                objects.Add(string.Format(CultureInfo.InvariantCulture,
-                    "<< /Type /Page /Parent 2 0 R /MediaBox [0 0 {0} {1}] /Resources << /Font << /F1 3 0 R >> >> /Contents {2} 0 R >>",
-                    p.Width, p.Height, objects.Count));
-                kids.Add(objects.Count + " 0 R");
+                pdf.Put(n, "", StandIn.PdfFile.Bytes(content.ToString()));
+                pdf.Put(n + 1, string.Format(CultureInfo.InvariantCulture,
+                    "/Type /Page /Parent 2 0 R /MediaBox [0 0 {0} {1}] /Resources << /Font << /F1 3 0 R >> >> /Contents {2} 0 R",
+                    p.Width, p.Height, n));
+                kids.Add((n + 1) + " 0 R");
+                n += 2;
             }
-            objects[1] = "<< /Type /Pages /Kids [" + string.Join(" ", kids) + "] /Count " + kids.Count + " >>";
-            string info = "";
+            pdf.Put(2, "/Type /Pages /Kids [" + string.Join(" ", kids) + "] /Count " + kids.Count);
             if (withProperties)
-            {
-                objects.Add("<< /Title (" + Escape(wb.Attr("title")) + ") /Subject (" + Escape(wb.Attr("subject")) +
-                    ") /Author (" + Escape(wb.Attr("author")) + ") /Keywords (" + Escape(wb.Attr("keywords")) + ") /Creator (Excel) >>");
-                info = " /Info " + objects.Count + " 0 R";
-            }
-            var pdf = new StringBuilder("%PDF-1.4\n");
-            var offsets = new List<int>();
-            for (int i = 0; i < objects.Count; i++)
-            {
-                offsets.Add(pdf.Length);
-                pdf.Append(i + 1).Append(" 0 obj\n").Append(objects[i]).Append("\nendobj\n");
-            }
-            int xref = pdf.Length;
-            pdf.Append("xref\n0 ").Append(objects.Count + 1).Append("\n0000000000 65535 f \n");
-            foreach (int o in offsets) pdf.Append(o.ToString("D10")).Append(" 00000 n \n");
-            pdf.Append("trailer\n<< /Size ").Append(objects.Count + 1).Append(" /Root 1 0 R").Append(info).Append(" >>\nstartxref\n").Append(xref).Append("\n%%EOF\n");
-            File.WriteAllText(file, pdf.ToString(), Encoding.GetEncoding(28591));
+                pdf.Put(n, "/Title (" + Escape(wb.Attr("title")) + ") /Subject (" + Escape(wb.Attr("subject")) +
+                    ") /Author (" + Escape(wb.Attr("author")) + ") /Keywords (" + Escape(wb.Attr("keywords")) + ") /Creator (Excel)");
+            pdf.Write(file, "1.4", withProperties ? n : 0);
         }
 
         internal static void WriteHtml(Workbook wb, string file)

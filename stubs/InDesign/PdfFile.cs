@@ -1,4 +1,4 @@
-// Part of the InDesign, Photoshop and ExportEngine stand-ins (the other two link this file): writes
+// Part of the InDesign, Photoshop, ExportEngine, Office and Excel stand-ins (the others link this file): writes
 // the PDF file they export, from numbered objects (dictionaries, with stream data where given), with
 // its cross-reference table and trailer (naming the Info dictionary's object, if given). Object 1 is
 // the catalog.

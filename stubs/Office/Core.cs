@@ -165,41 +165,28 @@ namespace Microsoft.Office.Core
 
         internal static void WritePdf(string path, IList<PrintPage> pages, IDictionary<string, string> info)
         {
-            var objects = new List<string>();
+            var pdf = new StandIn.PdfFile();
             var kids = new StringBuilder();
-            objects.Add("<< /Type /Catalog /Pages 2 0 R >>");
-            objects.Add(null); // the page tree, once the pages are numbered
-            objects.Add("<< /Type /Font /Subtype /Type1 /BaseFont /Courier >>");
+            pdf.Put(1, "/Type /Catalog /Pages 2 0 R");
+            pdf.Put(3, "/Type /Font /Subtype /Type1 /BaseFont /Courier");
+            int n = 4;
             foreach (PrintPage p in pages)
             {
                 var content = new StringBuilder("BT /F1 " + Num(FontSize) + " Tf\n");
                 foreach (TextLine l in p.Lines)
                     content.AppendFormat("1 0 0 1 {0} {1} Tm ({2}) Tj\n", Num(l.X), Num(l.Y), Escape(l.Text));
                 content.Append("ET");
-                objects.Add("<< /Length " + content.Length + " >>\nstream\n" + content + "\nendstream");
-                objects.Add("<< /Type /Page /Parent 2 0 R /MediaBox [0 0 " + Num(p.Width) + " " + Num(p.Height) + "] /Resources << /Font << /F1 3 0 R >> >> /Contents " + objects.Count + " 0 R >>");
-                kids.Append(objects.Count).Append(" 0 R ");
+                pdf.Put(n, "", StandIn.PdfFile.Bytes(content.ToString()));
+                pdf.Put(n + 1, "/Type /Page /Parent 2 0 R /MediaBox [0 0 " + Num(p.Width) + " " + Num(p.Height) + "] /Resources << /Font << /F1 3 0 R >> >> /Contents " + n + " 0 R");
+                kids.Append(n + 1).Append(" 0 R ");
+                n += 2;
             }
-            objects[1] = "<< /Type /Pages /Kids [" + kids + "] /Count " + pages.Count + " >>";
-            var infoDict = new StringBuilder("<< /Producer (Office stand-in)");
+            pdf.Put(2, "/Type /Pages /Kids [" + kids + "] /Count " + pages.Count);
+            var infoDict = new StringBuilder("/Producer (Office stand-in)");
             foreach (var kv in info)
                 infoDict.Append(" /").Append(kv.Key).Append(" (").Append(Escape(kv.Value)).Append(")");
-            objects.Add(infoDict + " >>");
-
-            var pdf = new StringBuilder("%PDF-1.4\n");
-            var offsets = new List<int>();
-            for (int i = 0; i < objects.Count; i++)
-            {
-                offsets.Add(pdf.Length);
-                pdf.Append(i + 1).Append(" 0 obj\n").Append(objects[i]).Append("\nendobj\n");
-            }
-            int xref = pdf.Length;
-            pdf.Append("xref\n0 ").Append(objects.Count + 1).Append("\n0000000000 65535 f \n");
-            foreach (int o in offsets)
-                pdf.Append(o.ToString("D10")).Append(" 00000 n \n");
-            pdf.Append("trailer\n<< /Size ").Append(objects.Count + 1).Append(" /Root 1 0 R /Info ").Append(objects.Count)
-               .Append(" 0 R >>\nstartxref\n").Append(xref).Append("\n%%EOF\n");
-            File.WriteAllText(LocalPath(path), pdf.ToString(), Encoding.ASCII);
+            pdf.Put(n, infoDict.ToString());
+            pdf.Write(LocalPath(path), "1.4", n);
         }
 
         internal static string Html(string title, string body)
