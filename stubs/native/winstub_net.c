@@ -92,11 +92,6 @@ int InternetSetCookie(const char *url, const char *name, const char *data)
     return 1;
 }
 
-int InternetSetCookieA(const char *url, const char *name, const char *data)
-{
-    return InternetSetCookie(url, name, data);
-}
-
 /* "n1=v1; n2=v2" of the cookies for url (only name's, if given). With data NULL, or size too
  * small, *size gets the size needed; no cookie gives FALSE. */
 int InternetGetCookie(const char *url, const char *name, char *data, unsigned int *size)
@@ -129,9 +124,4 @@ int InternetGetCookie(const char *url, const char *name, char *data, unsigned in
     *size = (unsigned int)len;
     free(out);
     return 1;
-}
-
-int InternetGetCookieA(const char *url, const char *name, char *data, unsigned int *size)
-{
-    return InternetGetCookie(url, name, data, size);
 }
