@@ -67,7 +67,7 @@ Module PrinterUtils
         End If
         printer("PortName") = helper.m_printerPortPath
         printer.Put()
-        If Not setDefaultPrinter(helper.m_printerName) Then
+        If CInt(printer.InvokeMethod("SetDefaultPrinter", Nothing)) <> 0 Then
             helper.m_results.setFailure("!csNativePrinterNotConfigured," & helper.m_printerName)
             Return False
         End If
