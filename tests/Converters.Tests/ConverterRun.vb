@@ -36,9 +36,9 @@ Public Module ConverterRun
         info.RedirectStandardOutput = True
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         Dim proc As Process = Process.Start(info)
-        Dim output As String = proc.StandardOutput.ReadToEnd()
+        Dim output As Threading.Tasks.Task(Of String) = proc.StandardOutput.ReadToEndAsync()
         Assert.True(proc.WaitForExit(timeoutMs), exe & " did not end")
-        Console.WriteLine(output)
+        Console.WriteLine(output.Result)
         Dim params As Dictionary(Of String, String) = ReadHda(paramFile)
         Return ReadHda(params("outputhdaFile"))
     End Function

@@ -19,14 +19,13 @@ Public Class MSProjectTests
         Assert.Equal("1", result("ErrorStatusCode"))
         Assert.Equal(dir & "out.ps", result("ResultFilePath"))
         Assert.Contains("Pack the archive boxes", File.ReadAllText(dir & "out.ps"))
+        Assert.Contains("%%Pages: 1", File.ReadAllText(dir & "out.ps"))
         Assert.Equal("@Properties LocalData\r\npdfTitle=Move \(phase 1\)\r\npdfSubject=Relocation\r\npdfAuthor=J. Smith\r\npdfKeywords=move\r\n@end", result("AdditionalData"))
     End Sub
 
     <Fact>
     Public Sub OnePageWideSettingReachesFilePrint()
         Dim dir As String = ConverterRun.NewWorkDir()
-        Assert.Equal("1", runProject(dir, "MSProject")("ErrorStatusCode"))
-        Assert.Contains("%%Pages: 1", File.ReadAllText(dir & "out.ps"))
         Assert.Equal("1", runProject(dir, "MSProject", "false")("ErrorStatusCode"))
         Assert.Contains("%%Pages: 2", File.ReadAllText(dir & "out.ps"))
     End Sub

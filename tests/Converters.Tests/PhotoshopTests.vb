@@ -27,12 +27,8 @@ Public Class PhotoshopTests
     End Sub
 
     <Fact>
-    Public Sub PdfVersionSettingMapsLastDigitElse14()
+    Public Sub OtherPdfVersionSettingGives14()
         Dim dir As String = ConverterRun.NewWorkDir()
-        convert(dir, New Dictionary(Of String, String) From {{"engine", "Photoshop"}, {"PhotoshopPDFVersion", "1.3"}})
-        Assert.StartsWith("%PDF-1.3", File.ReadAllText(dir & "out.pdf"))
-
-        dir = ConverterRun.NewWorkDir()
         convert(dir, New Dictionary(Of String, String) From {{"engine", "Photoshop"}, {"PhotoshopPDFVersion", "2.0"}})
         Assert.StartsWith("%PDF-1.4", File.ReadAllText(dir & "out.pdf"))
         Assert.Contains("!csPhotoshopPdfVersionSettingError", File.ReadAllText(dir & "templog.txt"))

@@ -9,11 +9,17 @@ Public Class ProcessManagerTests
         End Sub
     End Class
 
+    ' Mono's Process.Start returns right after the fork: until the child has exec'd, its name is mono.
+    Private Shared Function started(ByVal proc As Process) As Process
+        Assert.True(Threading.SpinWait.SpinUntil(Function() File.ReadAllText("/proc/" & proc.Id & "/comm").Trim() = "sleep", 10000))
+        Return proc
+    End Function
+
     <Fact>
     Public Sub FindsTheNewProcessByNameAndEndsIt()
         Dim finder As New Finder("sleep")
         finder.loadPrePidList()
-        Dim proc As Process = Process.Start("sleep", "60")
+        Dim proc As Process = started(Process.Start("sleep", "60"))
         Try
             finder.loadPostPidList()
             Assert.Equal(proc.Id, finder.getRunningPID())
@@ -26,7 +32,7 @@ Public Class ProcessManagerTests
 
     <Fact>
     Public Sub NoNewProcessGivesMinusOneAndNothingIsEnded()
-        Dim proc As Process = Process.Start("sleep", "60")
+        Dim proc As Process = started(Process.Start("sleep", "60"))
         Try
             Dim finder As New Finder("sleep")
             finder.loadPrePidList()

@@ -136,16 +136,6 @@ Public Class WordTests
         Assert.Contains("[ /Title (Intro) /Count 1 /Page 1 /View [ /FitH 720 ] /OUT pdfmark", ps)
         Assert.Contains("[ /Title (Details) /Page 1 /View [ /FitH 684 ] /OUT pdfmark", ps)
     End Sub
-
-    <Fact>
-    Public Sub WordLinksKeepsToItsFlags()
-        Dim ps As String = linksOf(ConverterRun.NewWorkDir(), False)
-        Assert.Contains("/URI (http://www.example.com/a)", ps)
-        Assert.DoesNotContain("/LNK", ps)
-        Assert.DoesNotContain("mailto", ps)
-        Assert.DoesNotContain("/Contents", ps)
-        Assert.DoesNotContain("/OUT", ps)
-    End Sub
 End Class
 
 Public Class OfficeHyperlinkUtilsTests

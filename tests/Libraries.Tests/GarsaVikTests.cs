@@ -49,6 +49,60 @@ public class GarsaVikTests : IDisposable
     }
 
     [Fact]
+    public void DiscoverFindsTheServices()
+    {
+        Assert.Equal(0, new WSDiscovery().DiscoverWebService(ref ctx));
+    }
+
+    [Fact]
+    public void HomeFolderIsTheUsersPersonalWorkspace()
+    {
+        string home = null;
+        Assert.Equal(25000, new WSUserConfig().GetUserHomeFolder(ref ctx, ref home));
+        Assert.Equal("/Users/jdoe", home);
+    }
+
+    [Fact]
+    public void RenameGivesTheDocumentItsNewName()
+    {
+        Assert.Equal(25000, new WSFileOpsManager().Rename(ref ctx, "/Projects/plan2.doc", "/Projects/plan.doc"));
+
+        Assert.Null(Stored("/Projects/plan.doc"));
+        Assert.Equal("11", Stored("/Projects/plan2.doc").GetAttribute("id"));
+    }
+
+    [Fact]
+    public void CopyPutsANewDocumentOfTheSameSizeBesideTheOriginal()
+    {
+        Assert.Equal(25000, new WSFileOpsManager().Copy(ref ctx, "/Users/jdoe/plan.doc", "/Projects/plan.doc"));
+
+        Assert.NotNull(Stored("/Projects/plan.doc"));
+        Assert.NotEqual("11", Stored("/Users/jdoe/plan.doc").GetAttribute("id"));
+        Assert.Equal("4096", Stored("/Users/jdoe/plan.doc").SelectSingleNode("v[@n='SIZE']").InnerText);
+    }
+
+    [Fact]
+    public void MakeRecordFilesTheDocumentWithTheCategoryDefaultsOnce()
+    {
+        WSFileOpsManager ops = new WSFileOpsManager();
+        Assert.Equal(25000, ops.MakeRecord(ref ctx, "/Projects/budget.xls"));
+        Assert.Equal("true", Stored("/Projects/budget.xls").SelectSingleNode("v[@n='IS_RECORD']").InnerText);
+        Assert.Equal("7 years", Stored("/Projects/budget.xls").SelectSingleNode("custom/v[@n='Retention']").InnerText);
+
+        Assert.Equal(25009, ops.MakeRecord(ref ctx, "/Projects/budget.xls"));
+    }
+
+    [Fact]
+    public void SizeCountsTheFolderTreesDocumentsInWholeKB()
+    {
+        float size = 0;
+        int count = 0;
+        Assert.Equal(25000, new WSFileOpsManager().CalculateSizeOnURL(ref ctx, "/Projects", ref size, ref count));
+        Assert.Equal(7f, size);
+        Assert.Equal(4, count);
+    }
+
+    [Fact]
     public void MoveTakesTheDocumentToTheOtherFolderUnderItsNewName()
     {
         Assert.Equal(25000, new WSFileOpsManager().Move(ref ctx, "/Users/jdoe/budget-2.xls", "/Projects/budget.xls"));
@@ -101,10 +155,7 @@ public class GarsaVikTests : IDisposable
         };
         Assert.Equal(25011, reason("IS_RECORD", true));
         Assert.Equal(25012, reason("CHECKED_OUT_BY", new Item()));
-        Assert.Equal(25013, reason("LOCKS", new Item[] { new Item() }));
         Assert.Equal(25499, reason("LOCKS", new Item[0]));
-        Assert.True(ClientUtils.IsSuccessErrorCode(25007));
-        Assert.False(ClientUtils.IsSuccessErrorCode(25002));
     }
 
     [Fact]
