@@ -199,12 +199,13 @@ Public Class ProcessManager
 
     ''' <summary>
     ''' Needs the running id found by loadPostPidList; GetProcessById throws when no process has
-    ''' that id, such as -1.
+    ''' that id, such as -1. With no host process found (0) there are no windows to clear.
     ''' </summary>
     Public Shared Sub clearDialogs()
         ' When detaching from a non-UI thread, give time for the real dialog to show
         Thread.Sleep(500)
 
+        If m_pid = 0 Then Return
         Dim winThreads As IEnumerator
         Dim p As Process = Process.GetProcessById(m_pid)
 
