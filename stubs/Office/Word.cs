@@ -165,7 +165,7 @@ namespace Microsoft.Office.Interop.Word
             switch (Type)
             {
                 case WdInformation.wdActiveEndPageNumber:
-                case WdInformation.wdActiveEndAdjustedPageNumber: return doc.Locate(End).Page;
+                case WdInformation.wdActiveEndAdjustedPageNumber: return doc.Locate(Math.Max(Start, End - 1)).Page;
                 case WdInformation.wdNumberOfPagesInDocument: return doc.Layout().Count;
                 case WdInformation.wdHorizontalPositionRelativeToPage: return (float)doc.Locate(Start).X;
                 case WdInformation.wdVerticalPositionRelativeToPage: return (float)doc.Locate(Start).Top;
