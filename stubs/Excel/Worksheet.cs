@@ -145,6 +145,7 @@ namespace Microsoft.Office.Interop.Excel
 
         // Rows (or columns) that start a new page: the manual breaks, and where the used range no
         // longer fits the printable area (less the repeated titles on the pages after the first).
+        // None on a sheet fitted to a page: Excel ignores its manual breaks.
         internal List<int> Breaks(bool rows)
         {
             var manual = e.Elements(rows ? "rowBreak" : "columnBreak").Select(x => (int)x.Attribute("before")).ToList();
@@ -158,7 +159,7 @@ namespace Microsoft.Office.Interop.Excel
             {
                 double size = rows ? RowHeight(i) : ColWidth(i);
                 bool full = PageSetup.Zoom is bool ? false : used > 0 && used + size > avail;
-                if (i > 1 && (manual.Contains(i) || full))
+                if (i > 1 && !(PageSetup.Zoom is bool) && (manual.Contains(i) || full))
                 {
                     result.Add(i);
                     used = i > titles[1] ? titleSize : 0;
