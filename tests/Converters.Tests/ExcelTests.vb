@@ -9,7 +9,7 @@ Public Class ExcelTests
         "<worksheet name=""Data"" printTitleRows=""$1:$1""><rowBreak before=""30""/>" &
         "<cell ref=""A1"">Region</cell><cell ref=""A2"">North</cell><cell ref=""A4"">home</cell><cell ref=""A40"">mail</cell>" &
         "<hyperlink ref=""A4"" address=""http://www.example.com/home""/><hyperlink ref=""A40"" address=""mailto:sales@example.com""/></worksheet>" &
-        "<worksheet name=""Plain""><cell ref=""B2"">7</cell></worksheet>" &
+        "<worksheet name=""Plain"" zoom=""false""><rowBreak before=""2""/><cell ref=""B2"">7</cell></worksheet>" &
         "<worksheet name=""Notes""><rowBreak before=""10""/><cell ref=""A12"">docs</cell>" &
         "<hyperlink ref=""A12"" address=""http://docs.example.org/x""/></worksheet>" &
         "<chart name=""Chart1"" title=""Totals"" values=""Plain!B2:B2""/></workbook>"
@@ -49,7 +49,8 @@ Public Class ExcelTests
 
     <Fact>
     Public Sub PdfJobStagesLegacyWorkbookAndExports()
-        Dim result = runExcel(BOOK, "book.xls", New Dictionary(Of String, String) From {{"engine", "EXCEL"}, {"UseMsExcelDirectPDFOutput", "true"}})
+        Dim result = runExcel(BOOK, "book.xls", New Dictionary(Of String, String) From {{"engine", "EXCEL"}, {"UseMsExcelDirectPDFOutput", "true"},
+            {"ExcelAttemptClearDialog", "true"}, {"ExcelExportPDFWaitForRenderInMS", "1000"}})
         Assert.Equal("!csStepSuccess", result("LastErrorDescription"))
         Assert.Equal("application/pdf", result("OutFormat"))
         Assert.True(File.Exists(m_dir & "MSOfficeConverter.xlsx"))
@@ -69,7 +70,8 @@ Public Class ExcelTests
         Dim ps As String = File.ReadAllText(m_dir & "out.ps")
         assertLink(ps, "http://www.example.com/home", 1, "home")
         assertLink(ps, "mailto:sales@example.com", 2, "mail")
-        ' Plain is page 3; Notes prints on pages 4 and 5, with no title rows of its own.
+        ' Plain, fitted to a page, is page 3 despite its break; Notes prints on pages 4 and 5, with no
+        ' title rows of its own.
         assertLink(ps, "http://docs.example.org/x", 5, "docs")
     End Sub
 

@@ -36,7 +36,8 @@ Public Module OfficeFiles
 End Module
 
 Public Class WordTests
-    ''' <summary>A heading, a TOC entry, a web and a mail link, a footnote, the heading's bookmark and a comment.</summary>
+    ''' <summary>A heading, a TOC entry, a web and a mail link, a footnote, the heading's bookmark on the last
+    ''' line of page 1 (a page of 4 lines) and a comment.</summary>
     Private Function writeDocx(ByVal dir As String) As String
         Dim body = <w:document><w:body>
                        <w:p><w:pPr><w:pStyle w:val="Heading1"/></w:pPr><w:r><w:t>Intro</w:t></w:r></w:p>
@@ -46,6 +47,7 @@ Public Class WordTests
                            <w:r><w:footnoteReference w:id="2"/></w:r></w:p>
                        <w:p><w:pPr><w:pStyle w:val="Heading2"/></w:pPr><w:bookmarkStart w:id="1" w:name="_Toc1"/><w:r><w:t>Details</w:t></w:r></w:p>
                        <w:p><w:commentRangeStart w:id="0"/><w:r><w:t>Commented</w:t></w:r><w:commentRangeEnd w:id="0"/></w:p>
+                       <w:sectPr><w:pgMar w:bottom="13320"/></w:sectPr>
                    </w:body></w:document>
         WritePackage(dir & "in.docx", "word/document.xml", body,
                      "word/_rels/document.xml.rels", Relationships("rId1", "http://www.example.com/a", "rId2", "mailto:a@example.com"),
@@ -70,7 +72,8 @@ Public Class WordTests
     Public Sub WordPostScriptGetsLinkMarksAndDocInfo()
         ConverterRun.AddPrinter("Refine PS")
         Dim dir As String = ConverterRun.NewWorkDir()
-        Dim result = Mso(dir, New Dictionary(Of String, String) From {{"engine", "WORD"}, {"InPath", writeDocx(dir)}, {"ProcessWordUrlHyperlinks", "true"}})
+        Dim result = Mso(dir, New Dictionary(Of String, String) From {{"engine", "WORD"}, {"InPath", writeDocx(dir)}, {"ProcessWordUrlHyperlinks", "true"},
+                                                                   {"WordAttemptClearDialog", "true"}, {"WaitTimeBeforeWordPrint", "1"}})
         Assert.Equal("1", result("ErrorStatusCode"))
         Assert.Equal("application/postscript", result("OutFormat"))
         Dim ps As String = File.ReadAllText(dir & "out.ps")
@@ -129,8 +132,8 @@ Public Class WordTests
         Assert.Contains("[ /Rect [ 72 696 150 708 ]", ps)
         Assert.Contains("/View [ /FitH 684 ]", ps)
         Assert.Contains("/URI (mailto:a@example.com)", ps)
-        ' the footnote mark after "mail" jumps to the note after the body, line 6
-        Assert.Contains("/View [ /FitH 660 ]", ps)
+        ' the footnote mark after "mail" jumps to the note after the body, line 6: page 2's second line
+        Assert.Contains("/View [ /FitH 708 ]", ps)
         Assert.Contains("/Contents (Check)", ps)
         Assert.Contains("/Title (Ann)", ps)
         Assert.Contains("[ /Title (Intro) /Count 1 /Page 1 /View [ /FitH 720 ] /OUT pdfmark", ps)
