@@ -246,7 +246,7 @@ namespace ContentServer
                     "ECM.EXCEPTIONINFO.MissingMetaData", new SoapArray("xsd:long", missingClasses));
             if (missingAttrs.Count > 0)
                 throw new FdkFault("AggregateError", "Required metadata attributes are missing").Entry("MetadataAttributeRequired", id,
-                    "ECM.EXCEPTIONINFO.MissingMetaDataAttributes", new SoapArray("xsd:long[]", missingAttrs.ConvertAll(m => new SoapArray("xsd:long", m))));
+                    "ECM.EXCEPTIONINFO.MissingMetaDataAttributes", new SoapArray("sys:Int64[]", missingAttrs.ConvertAll(m => new SoapArray("xsd:long", m))));
             return defs;
         }
 

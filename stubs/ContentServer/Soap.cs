@@ -56,6 +56,8 @@ namespace ContentServer
         // The client reads fault details with a SoapFormatter whose binder expects the service
         // namespace as the assembly name of a CLR type namespace.
         const string FAULT_NS = "http://schemas.microsoft.com/clr/assem/" + TNS;
+        // It reads an array of arrays by its CLR type in the System namespace (sys:Int64[]).
+        const string SYS = "http://schemas.microsoft.com/clr/ns/System";
 
         /// <summary>Method name and its parameters, hrefs resolved: structs become dictionaries,
         /// arrays lists, xsd values their .NET values.</summary>
@@ -176,7 +178,7 @@ namespace ContentServer
             string Array(SoapArray a, string id)
             {
                 string et = a.ElementType.Replace("tns:", prefix + ":");
-                StringBuilder b = new StringBuilder("<soapenc:Array id=\"" + id + "\" soapenc:arrayType=\"" + et + "[" + a.Values.Count + "]\"" + Decl + ">");
+                StringBuilder b = new StringBuilder("<soapenc:Array id=\"" + id + "\" soapenc:arrayType=\"" + et + "[" + a.Values.Count + "]\"" + Decl + " xmlns:sys=\"" + SYS + "\">");
                 foreach (object v in a.Values) b.Append(Value("Item", v));
                 return b.Append("</soapenc:Array>").ToString();
             }

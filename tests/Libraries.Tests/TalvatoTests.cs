@@ -7,7 +7,9 @@ using System.Net.Sockets;
 using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
+using System.Xml;
 using GarsaVik.DataProvider.Data;
+using GarsaVik.WSOperationMgr;
 using Talvato;
 using Talvato.GridCtrl;
 using Talvato.SourceFiles;
@@ -119,6 +121,53 @@ public class TalvatoTests
         Assert.Equal(12, number.getAttributeValue());
         Assert.Equal(true, flag.getAttributeValue());
         Assert.Equal("green", colour.getAttributeValue());
+    }
+
+    [Fact]
+    public void CopyLackingARequiredValueAsksForItsCategoryAndCopiesWithTheValue()
+    {
+        string content = Path.Combine(Path.GetTempPath(), "content-" + Guid.NewGuid().ToString("N") + ".xml");
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "content.xml"), content);
+        TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+        probe.Start();
+        int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+        probe.Stop();
+        HttpListener server = ContentServer.Program.Start(content, port);
+        try
+        {
+            CContext cContext = new CContext();
+            cContext.SRVURL = "http://127.0.0.1";
+            cContext.PORT = port.ToString();
+            cContext.SRVDIR = cContext.REMOVEWSPATH;
+            int ret = 0;
+            // invoice.doc's Invoice category has no Amount, which /Invoices requires.
+            Thread host = new Thread(() => ret = new WSFileOpsManager().Copy(ref cContext, "/Invoices/invoice.doc", "/Users/jdoe/invoice.doc"));
+            host.Start();
+
+            Form form = OpenForm("MetadataConflictForm");
+            TextBox customer = (TextBox)CellControl(form, 1, c => c.TextCtrl);
+            CustomTextBox amount = (CustomTextBox)CellControl(form, 2, c => c.CustTextCtrl);
+            form.Invoke((MethodInvoker)(() =>
+            {
+                Assert.Equal("Invoice", form.Controls.Find("m_lblCatName", true)[0].Text);
+                Assert.Equal("&Finish", form.Controls["m_btnNext"].Text);
+                customer.Text = "Fabrikam";
+                amount.Text = "1250";
+            }));
+            Click(form, "m_btnNext");
+            Assert.True(host.Join(30000));
+            Assert.Equal(25000, ret);
+
+            XmlDocument data = new XmlDocument();
+            data.Load(content);
+            string invoice = data.SelectSingleNode("//item[@name='Invoices']/item[@name='invoice.doc']/refs[@n='CATEGORIES']/@ids").Value.Split(' ')[0];
+            Assert.Equal("1250", data.SelectSingleNode("//item[@id='" + invoice + "']/custom/v[@n='Amount']").InnerText);
+        }
+        finally
+        {
+            server.Stop();
+            File.Delete(content);
+        }
     }
 
     static WorkflowAtrributeDataObject UserParameter(string name)
