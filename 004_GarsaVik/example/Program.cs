@@ -20,7 +20,15 @@ namespace GarsaVikHost
             + "      record <path> | size <path> | sso [sign-in url] [hidden]";
 
         [STAThread]
-        public static int Main(string[] args)
+        public static void Main(string[] args)
+        {
+            // The library's wait bar runs on a foreground thread, made for a host that keeps
+            // running; a dialog closed before its data came leaves it running. This program hosts
+            // the library for one job: it ends its process once the job has returned.
+            Environment.Exit(Run(args));
+        }
+
+        static int Run(string[] args)
         {
             if (args.Length < 2)
             {
@@ -36,6 +44,8 @@ namespace GarsaVikHost
             ctx.SRVDIR = ctx.REMOVEWSPATH;
             ctx.COOKIECNT = new System.Net.CookieContainer();
             ctx.LOGFILE = Environment.GetEnvironmentVariable("GARSAVIK_LOG");
+            // The host names the server it is connected to; the dialogs show the path only then.
+            ctx.SERVICENAME = server.Host;
 
             IWSFileOpsManager ops = new WSFileOpsManager();
             string arg2 = args.Length > 2 ? args[2] : null, arg3 = args.Length > 3 ? args[3] : null;
