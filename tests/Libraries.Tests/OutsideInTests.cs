@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using OILink;
 using OutsideIn;
 using Xunit;
@@ -95,6 +96,26 @@ public class OutsideInTests
         {
             Assert.Equal(3, exporter.GetPageCount(FileFormat.FI_PDF));
         }
+    }
+
+    [Fact]
+    public void ExportAfterATimeoutWritesTheWholePdf()
+    {
+        string dir = NewWorkDir();
+        string dst = Path.Combine(dir, "out.pdf");
+        string text = string.Join("\n", Enumerable.Range(1, 20000).Select(i => "Line " + i));
+        using (Exporter exporter = NewExporter(dst, FileFormat.FI_PDF, WriteSource(dir, "a.txt", text)))
+        {
+            exporter.SetExportTimeout(1);
+            Assert.Throws<OutsideInException>(() => exporter.Export());
+
+            exporter.SetExportTimeout(40000);
+            exporter.Export();
+            Assert.Equal(400, exporter.GetExportStatus().PageCount);
+        }
+        string pdf = File.ReadAllText(dst);
+        Assert.Contains("/Count 400", pdf);
+        Assert.Contains("(Line 20000) Tj", pdf);
     }
 
     [Fact]

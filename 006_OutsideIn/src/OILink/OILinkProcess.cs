@@ -74,6 +74,8 @@ namespace OILink
             }
             if (!answer.Wait(OILinkMonitor.TimeLeft(this)))
             {
+                // Its read stays pending: the process is ended, so the next call starts a new one.
+                Close();
                 throw new OILinkTimeOutException("OILink call " + args[0] + " timed out.");
             }
             if (answer.Result == null)
