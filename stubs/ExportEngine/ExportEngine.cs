@@ -312,10 +312,10 @@ namespace ExportEngine
                 {
                     if (exp.Hilites.Any(t => t.Length > 0 && page[i].Contains(t)))
                     {
-                        content.AppendFormat("1 1 0 rg 36 {0:0.##} 540 {1:0.##} re f\n", 780 - (i + 1) * leading - size * 0.3, leading);
+                        content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 1 0 rg 36 {0:0.##} 540 {1:0.##} re f\n", 780 - (i + 1) * leading - size * 0.3, leading);
                     }
                 }
-                content.AppendFormat("0 g BT /F1 {0:0.##} Tf {1:0.##} TL 36 {2:0.##} Td\n", size, leading, 780 - leading);
+                content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "0 g BT /F1 {0:0.##} Tf {1:0.##} TL 36 {2:0.##} Td\n", size, leading, 780 - leading);
                 foreach (string line in page)
                 {
                     content.Append(PdfString(line)).Append(" Tj T*\n");
