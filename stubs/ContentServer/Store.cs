@@ -206,7 +206,12 @@ namespace ContentServer
             XmlElement copy = (XmlElement)e.CloneNode(true);
             folder.AppendChild(copy);
             foreach (XmlElement i in copy.SelectNodes("descendant-or-self::item"))
+            {
                 i.SetAttribute("id", (++nextId).ToString(CultureInfo.InvariantCulture));
+                // A copy gets categories of its own, so values set on it leave the original's alone.
+                List<XmlElement> cats = Raw(i, "CATEGORIES") as List<XmlElement>;
+                if (cats != null) Set(i, "CATEGORIES", cats.ConvertAll(c => CopyTo(c, (XmlElement)c.ParentNode)));
+            }
             return copy;
         }
 
