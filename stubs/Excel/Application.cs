@@ -3,20 +3,18 @@
 // Workbooks are read from the stand-in's own XML form (see Workbook.cs and the README); printing,
 // PDF export and HTML/workbook saving write real output derived from the opened workbook.
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
 
 namespace Microsoft.Office.Interop.Excel
 {
-    public enum XlCorruptLoad { xlNormalLoad = 0, xlRepairFile = 1, xlExtractData = 2 }
-    public enum XlSheetVisibility { xlSheetVisible = -1, xlSheetHidden = 0, xlSheetVeryHidden = 2 }
+    public enum XlCorruptLoad { xlNormalLoad = 0 }
+    public enum XlSheetVisibility { xlSheetVisible = -1, xlSheetHidden = 0 }
     public enum XlFileFormat { xlHtml = 44, xlOpenXMLWorkbook = 51, xlOpenXMLWorkbookMacroEnabled = 52 }
-    public enum XlSaveAsAccessMode { xlNoChange = 1, xlShared = 2, xlExclusive = 3 }
+    public enum XlSaveAsAccessMode { xlNoChange = 1 }
     public enum XlPageOrientation { xlPortrait = 1, xlLandscape = 2 }
     public enum XlOrder { xlDownThenOver = 1, xlOverThenDown = 2 }
-    public enum XlFixedFormatType { xlTypePDF = 0, xlTypeXPS = 1 }
-    public enum XlFixedFormatQuality { xlQualityStandard = 0, xlQualityMinimum = 1 }
+    public enum XlFixedFormatType { xlTypePDF = 0 }
 
     [ProgId("Excel.Application")]
     public class Application
@@ -30,14 +28,12 @@ namespace Microsoft.Office.Interop.Excel
         public Application() { Workbooks = new Workbooks(this); }
     }
 
-    public class Workbooks : IEnumerable
+    public class Workbooks
     {
         readonly Application app;
         readonly List<Workbook> open = new List<Workbook>();
         internal Workbooks(Application app) { this.app = app; }
 
-        public int Count { get { return open.Count; } }
-        public IEnumerator GetEnumerator() { return open.GetEnumerator(); }
         internal void Closed(Workbook wb) { open.Remove(wb); }
 
         public Workbook Open(string Filename, object UpdateLinks = null, object ReadOnly = null, object Format = null,

@@ -47,7 +47,6 @@ namespace Microsoft.Office.Interop.Excel
         internal string Attr(string name) { return (string)doc.Root.Attribute(name) ?? ""; }
 
         public string Name { get { return Path.GetFileName(path); } }
-        public string FullName { get { return path; } }
         public bool HasVBProject { get { return Attr("vbProject") == "true"; } }
         public object BuiltinDocumentProperties { get { return new DocumentProperties(this); } }
         public Sheets Worksheets { get { return new Sheets(sheets.OfType<WorksheetClass>()); } }
@@ -57,8 +56,6 @@ namespace Microsoft.Office.Interop.Excel
 
         public void Close(object SaveChanges = null, object Filename = null, object RouteWorkbook = null)
         {
-            if (Workbooks.Given(SaveChanges) && Convert.ToBoolean(SaveChanges))
-                doc.Save(Workbooks.Given(Filename) ? (string)Filename : path);
             owner.Closed(this);
         }
 
@@ -141,11 +138,6 @@ namespace Microsoft.Office.Interop.Excel
     {
         readonly List<SheetBase> list;
         internal Sheets(IEnumerable<SheetBase> items) { list = items.ToList(); }
-        public int Count { get { return list.Count; } }
-        public object this[object Index]
-        {
-            get { return Index is string ? list.First(s => s.Name == (string)Index) : list[Convert.ToInt32(Index) - 1]; }
-        }
         public IEnumerator GetEnumerator() { return list.GetEnumerator(); }
     }
 

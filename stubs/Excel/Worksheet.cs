@@ -235,7 +235,7 @@ namespace Microsoft.Office.Interop.Excel
         internal double ContentHeight { get { return Paper[1] - TopMargin - BottomMargin; } }
     }
 
-    public class Range : IEnumerable
+    public class Range
     {
         internal const int MaxRow = 1048576, MaxCol = 16384;
         internal enum Kind { Cells, Rows, Columns }
@@ -283,13 +283,6 @@ namespace Microsoft.Office.Interop.Excel
         }
 
         public object Select() { sheet.Select(); return true; }
-
-        public IEnumerator GetEnumerator()
-        {
-            for (int r = r1; r <= r2; r++)
-                for (int c = c1; c <= c2; c++)
-                    yield return new Range(sheet, r, c, r, c);
-        }
     }
 
     public class Hyperlink

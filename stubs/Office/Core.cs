@@ -14,7 +14,7 @@ using System.Xml.Linq;
 
 namespace Microsoft.Office.Core
 {
-    public enum MsoTriState { msoTrue = -1, msoFalse = 0, msoCTrue = 1, msoTriStateToggle = -3, msoTriStateMixed = -2 }
+    public enum MsoTriState { msoTrue = -1, msoFalse = 0, msoTriStateMixed = -2 }
 
     /// <summary>Office's collections: Count, Item counting from 1, For Each.</summary>
     public class Items<T> : IEnumerable

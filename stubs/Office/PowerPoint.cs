@@ -24,8 +24,8 @@ namespace Microsoft.Office.Interop.PowerPoint
         ppPrintOutputBuildSlides = 7, ppPrintOutputFourSlideHandouts = 8, ppPrintOutputNineSlideHandouts = 9,
         ppPrintOutputOneSlideHandouts = 10
     }
-    public enum PpPrintRangeType { ppPrintAll = 1, ppPrintSelection = 2, ppPrintCurrent = 3, ppPrintSlideRange = 4, ppPrintNamedSlideShow = 5 }
-    public enum PpPrintColorType { ppPrintColor = 1, ppPrintBlackAndWhite = 2, ppPrintPureBlackAndWhite = 3 }
+    public enum PpPrintRangeType { ppPrintAll = 1 }
+    public enum PpPrintColorType { ppPrintColor = 1 }
     public enum PpSaveAsFileType
     {
         ppSaveAsPresentation = 1, ppSaveAsHTML = 12, ppSaveAsHTMLv3 = 13, ppSaveAsHTMLDual = 14,
@@ -94,7 +94,6 @@ namespace Microsoft.Office.Interop.PowerPoint
     public class ActionSetting
     {
         public object Parent { get; internal set; }
-        public Hyperlink Hyperlink { get; internal set; }
     }
 
     public class TextRange
@@ -106,8 +105,6 @@ namespace Microsoft.Office.Interop.PowerPoint
         public float BoundHeight { get; internal set; }
     }
 
-    public class TextFrame { public TextRange TextRange { get; internal set; } }
-
     public class Shape
     {
         internal List<string> lines = new List<string>();
@@ -116,8 +113,6 @@ namespace Microsoft.Office.Interop.PowerPoint
         public float Top { get; internal set; }
         public float Width { get; internal set; }
         public float Height { get; internal set; }
-        public MsoTriState HasTextFrame { get { return lines.Count > 0 ? MsoTriState.msoTrue : MsoTriState.msoFalse; } }
-        public TextFrame TextFrame { get { return new TextFrame { TextRange = new TextRange { Text = string.Join("\r", lines), BoundLeft = Left, BoundTop = Top, BoundWidth = Width, BoundHeight = Height } }; } }
     }
 
     public class Slide
@@ -141,7 +136,6 @@ namespace Microsoft.Office.Interop.PowerPoint
         readonly Application app;
 
         public string FullName { get; private set; }
-        public Application Application { get { return app; } }
         public Slides Slides { get; } = new Slides();
         public PrintOptions PrintOptions { get; } = new PrintOptions();
         public PageSetup PageSetup { get; } = new PageSetup { SlideWidth = 720, SlideHeight = 540 };
@@ -231,7 +225,7 @@ namespace Microsoft.Office.Interop.PowerPoint
                 link.Address = "";
                 link.SubAddress = index < 0 ? "" : Slides.items[index].SlideID + "," + (index + 1) + "," + Slides.items[index].Title;
             }
-            link.Parent = new ActionSetting { Parent = holder, Hyperlink = link };
+            link.Parent = new ActionSetting { Parent = holder };
             slide.Hyperlinks.items.Add(link);
         }
 

@@ -16,9 +16,9 @@ using Microsoft.Office.Core;
 
 namespace Microsoft.Office.Interop.Visio
 {
-    public enum VisFixedFormatTypes { visFixedFormatPDF = 1, visFixedFormatXPS = 2 }
+    public enum VisFixedFormatTypes { visFixedFormatPDF = 1 }
     public enum VisDocExIntent { visDocExIntentScreen = 0, visDocExIntentPrint = 1 }
-    public enum VisPrintOutRange { visPrintAll = 0, visPrintFromTo = 1, visPrintCurrentPage = 2, visPrintSelection = 3, visPrintCurrentView = 4 }
+    public enum VisPrintOutRange { visPrintAll = 0 }
 
     [ComVisible(true), ProgId("Visio.Application")]
     public class Application
@@ -55,7 +55,6 @@ namespace Microsoft.Office.Interop.Visio
     {
         internal double width, height;
         public string Name { get; internal set; }
-        public short Index { get; internal set; }
         public Shapes Shapes { get; } = new Shapes();
     }
 
@@ -125,7 +124,7 @@ namespace Microsoft.Office.Interop.Visio
             Dictionary<string, string> rels = package.Relationships("visio/pages/pages.xml");
             foreach (XElement pe in package.Part("visio/pages/pages.xml").Root.Elements().Where(e => e.Name.LocalName == "Page"))
             {
-                var page = new Page { Name = (string)pe.Attribute("Name"), Index = (short)(Pages.Count + 1), width = Cell(pe, "PageWidth", 8.5), height = Cell(pe, "PageHeight", 11) };
+                var page = new Page { Name = (string)pe.Attribute("Name"), width = Cell(pe, "PageWidth", 8.5), height = Cell(pe, "PageHeight", 11) };
                 string rel = (string)pe.Elements().First(e => e.Name.LocalName == "Rel").Attributes().First(a => a.Name.LocalName == "id");
                 foreach (XElement se in package.Part("visio/pages/" + rels[rel]).Descendants().Where(e => e.Name.LocalName == "Shape"))
                 {
@@ -178,7 +177,6 @@ namespace Microsoft.Office.Interop.Visio
         }
 
         public double PaperHeight(object UnitsNameOrCode) { return First.height; }
-        public double PaperWidth(object UnitsNameOrCode) { return First.width; }
 
         /// <summary>The pages in points; turned onto portrait paper when printing a landscape drawing.</summary>
         List<PrintPage> PrintedPages(bool turnLandscape)

@@ -19,25 +19,25 @@ using Microsoft.Office.Core;
 
 namespace Microsoft.Office.Interop.Word
 {
-    public enum WdExportFormat { wdExportFormatPDF = 17, wdExportFormatXPS = 18 }
+    public enum WdExportFormat { wdExportFormatPDF = 17 }
     public enum WdExportOptimizeFor { wdExportOptimizeForPrint = 0, wdExportOptimizeForOnScreen = 1 }
-    public enum WdExportRange { wdExportAllDocument = 0, wdExportSelection = 1, wdExportCurrentPage = 2, wdExportFromTo = 3 }
+    public enum WdExportRange { wdExportAllDocument = 0 }
     public enum WdExportItem { wdExportDocumentContent = 0, wdExportDocumentWithMarkup = 7 }
     public enum WdExportCreateBookmarks { wdExportCreateNoBookmarks = 0, wdExportCreateHeadingBookmarks = 1, wdExportCreateWordBookmarks = 2 }
     public enum WdSaveFormat
     {
-        wdFormatDocument = 0, wdFormatText = 2, wdFormatHTML = 8, wdFormatWebArchive = 9, wdFormatFilteredHTML = 10,
+        wdFormatDocument = 0, wdFormatWebArchive = 9, wdFormatFilteredHTML = 10,
         wdFormatXMLDocument = 12, wdFormatXMLDocumentMacroEnabled = 13, wdFormatXMLTemplate = 14,
         wdFormatXMLTemplateMacroEnabled = 15, wdFormatDocumentDefault = 16, wdFormatPDF = 17
     }
-    public enum WdLinkType { wdLinkTypeOLE = 0, wdLinkTypePicture = 1, wdLinkTypeText = 2 }
-    public enum WdViewType { wdNormalView = 1, wdOutlineView = 2, wdPrintView = 3, wdPrintPreview = 4 }
+    public enum WdLinkType { wdLinkTypePicture = 1 }
+    public enum WdViewType { wdNormalView = 1, wdPrintView = 3, wdPrintPreview = 4 }
     public enum WdInformation
     {
         wdActiveEndAdjustedPageNumber = 1, wdActiveEndPageNumber = 3, wdNumberOfPagesInDocument = 4,
         wdHorizontalPositionRelativeToPage = 5, wdVerticalPositionRelativeToPage = 6
     }
-    public enum WdOutlineLevel { wdOutlineLevel1 = 1, wdOutlineLevel9 = 9, wdOutlineLevelBodyText = 10 }
+    public enum WdOutlineLevel { wdOutlineLevelBodyText = 10 }
 
     [ComVisible(true), ProgId("Word.Application")]
     public class Application
@@ -100,7 +100,6 @@ namespace Microsoft.Office.Interop.Word
         public string Address { get; internal set; }
         public string SubAddress { get; internal set; }
         public Range Range { get; internal set; }
-        public string TextToDisplay { get { return Range.Text; } }
     }
 
     public class Bookmark
@@ -117,7 +116,6 @@ namespace Microsoft.Office.Interop.Word
 
     public class Footnote
     {
-        public int Index { get; internal set; }
         public Range Reference { get; internal set; }
         public Range Range { get; internal set; }
     }
@@ -142,7 +140,6 @@ namespace Microsoft.Office.Interop.Word
         public void Update() { }
     }
 
-    public class Font { public float Size { get { return (float)Output.FontSize; } } }
     public class ParagraphFormat { public float LineSpacing { get { return (float)Output.LineHeight; } } }
 
     public class Range
@@ -156,7 +153,6 @@ namespace Microsoft.Office.Interop.Word
         public int Start { get; private set; }
         public int End { get; private set; }
         public string Text { get { return text ?? doc.text.Substring(Start, End - Start); } }
-        public Font Font { get { return new Font(); } }
         public ParagraphFormat ParagraphFormat { get { return new ParagraphFormat(); } }
 
         /// <summary>Page numbers count from 1; positions are points from the page's top left corner.</summary>
@@ -224,7 +220,6 @@ namespace Microsoft.Office.Interop.Word
         int bodyEnd;
 
         public string FullName { get; private set; }
-        public string Name { get { return System.IO.Path.GetFileName(FullName); } }
         public string Path { get { return System.IO.Path.GetDirectoryName(FullName); } }
         public bool Saved { get; set; }
         public bool HasVBProject { get { return package != null && package.HasPart("word/vbaProject.bin"); } }
@@ -238,7 +233,6 @@ namespace Microsoft.Office.Interop.Word
         public Comments Comments { get; } = new Comments();
         public InlineShapes InlineShapes { get; } = new InlineShapes();
         public Window ActiveWindow { get; } = new Window();
-        public Range Content { get { return new Range(this, 0, text.Length); } }
 
         internal Document(string fileName)
         {
@@ -334,8 +328,8 @@ namespace Microsoft.Office.Interop.Word
                 int start = text.Length + n.Item4.Length + 1;
                 AddParagraph(n.Item4 + " " + TextOf(note), WdOutlineLevel.wdOutlineLevelBodyText);
                 var f = new Footnote { Reference = new Range(this, n.Item3, n.Item3 + n.Item4.Length), Range = new Range(this, start, text.Length - 1) };
-                if (n.Item1 == "footnote") { f.Index = Footnotes.Count + 1; Footnotes.items.Add(f); }
-                else { f.Index = Endnotes.Count + 1; Endnotes.items.Add(f); }
+                if (n.Item1 == "footnote") Footnotes.items.Add(f);
+                else Endnotes.items.Add(f);
             }
             XDocument comments = package.Part("word/comments.xml");
             if (comments != null)
@@ -490,7 +484,6 @@ namespace Microsoft.Office.Interop.Word
             var format = (WdSaveFormat)Convert.ToInt32(FileFormat ?? 16);
             switch (format)
             {
-                case WdSaveFormat.wdFormatHTML:
                 case WdSaveFormat.wdFormatFilteredHTML:
                     File.WriteAllText(target, Html());
                     break;
@@ -505,9 +498,6 @@ namespace Microsoft.Office.Interop.Word
                 case WdSaveFormat.wdFormatXMLTemplateMacroEnabled:
                 case WdSaveFormat.wdFormatDocumentDefault:
                     SaveDocx(target);
-                    break;
-                case WdSaveFormat.wdFormatText:
-                    File.WriteAllText(target, text.Replace("\r", Environment.NewLine));
                     break;
                 default:
                     throw new COMException("The stand-in cannot save in format " + format);

@@ -6,7 +6,7 @@
 //                  here): HKLM\SYSTEM\CurrentControlSet\Control\Print\Printers\<name> with Name, Port,
 //                  Attributes (0x2 = direct) and PaperSize, and the default printer in HKCU\
 //                  Software\Microsoft\Windows NT\CurrentVersion\Windows, value Device
-//                  ("name,winspool,port"). Properties: Name, DeviceID, PortName, Default, Direct,
+//                  ("name,winspool,port"). Properties: Name, PortName, Default, Direct,
 //                  DefaultPaperType; methods SetDefaultPrinter; Put() stores PortName, Direct and
 //                  DefaultPaperType.
 using System.Collections;
@@ -108,7 +108,6 @@ namespace System.Management
                 catch (UnauthorizedAccessException) { continue; }
                 var o = new ManagementObject { className = "Win32_Process" };
                 o.props["Caption"] = caption;
-                o.props["Name"] = caption;
                 o.props["ProcessId"] = (uint)pid;
                 list.Add(o);
             }
@@ -175,7 +174,6 @@ namespace System.Management
                 var o = new ManagementObject { className = "Win32_Printer" };
                 string name = (string)key.GetValue("Name", keyName);
                 o.props["Name"] = name;
-                o.props["DeviceID"] = name;
                 o.props["PortName"] = (string)key.GetValue("Port", "");
                 o.props["Default"] = string.Equals(name, def, StringComparison.OrdinalIgnoreCase);
                 o.props["Direct"] = (Convert.ToInt32(key.GetValue("Attributes", 0)) & DIRECT) != 0;
