@@ -130,7 +130,6 @@ using TalveRa.DataStructures;
       InitializeComponent();
       InitializeSSOFormComponents();
       m_oInitilized = oInitEvent;
-      m_oEvent = oInitEvent;
       m_objCtx = cContext;
       m_oSessionctx = ctx;
       sCookie = m_sCookie;
