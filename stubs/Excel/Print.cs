@@ -8,6 +8,7 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Text;
+using StandIn;
 
 namespace Microsoft.Office.Interop.Excel
 {
@@ -119,32 +120,27 @@ namespace Microsoft.Office.Interop.Excel
 
         static string[] Parts(string op) { return op.Split(new[] { ' ' }, 5); }
 
-        static string Escape(string s) { return s.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)"); }
-
         // Landscape pages go out on portrait paper turned a quarter turn, as a printer driver does.
         internal static void WritePostScript(Workbook wb, List<Page> pages, string file)
         {
-            var sb = new StringBuilder();
-            sb.Append("%!PS-Adobe-3.0\n%%Title: ").Append(wb.Name).Append("\n%%Creator: Excel\n%%Pages: ").Append(pages.Count).Append("\n%%EndComments\n");
-            sb.Append("/pdfmark where {pop} {userdict /pdfmark /cleartomark load put} ifelse\n");
-            for (int i = 0; i < pages.Count; i++)
+            var ps = new List<string>();
+            foreach (var p in pages)
             {
-                var p = pages[i];
+                var sb = new StringBuilder();
                 double w = p.Landscape ? p.Height : p.Width, h = p.Landscape ? p.Width : p.Height;
-                sb.AppendFormat(CultureInfo.InvariantCulture, "%%Page: {0} {0}\n<< /PageSize [{1} {2}] >> setpagedevice\n", i + 1, w, h);
+                sb.AppendFormat(CultureInfo.InvariantCulture, "<< /PageSize [{0} {1}] >> setpagedevice\n", w, h);
                 if (p.Landscape) sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 translate 90 rotate\n", w);
                 foreach (var op in p.Ops)
                 {
                     var a = Parts(op);
                     if (a[0] == "T")
-                        sb.AppendFormat("/Helvetica findfont {0} scalefont setfont {1} {2} moveto ({3}) show\n", a[3], a[1], a[2], Escape(a[4]));
+                        sb.AppendFormat("/Helvetica findfont {0} scalefont setfont {1} {2} moveto ({3}) show\n", a[3], a[1], a[2], PostScript.Escape(a[4]));
                     else
                         sb.AppendFormat("{0} {1} {2} {3} rectfill\n", a[1], a[2], a[3], a[4]);
                 }
-                sb.Append("showpage\n");
+                ps.Add(sb.ToString());
             }
-            sb.Append("%%EOF\n");
-            File.WriteAllText(file, sb.ToString(), Encoding.GetEncoding(28591));
+            PostScript.Write(file, wb.Name, ps, Encoding.GetEncoding(28591), "Excel", prolog: "/pdfmark where {pop} {userdict /pdfmark /cleartomark load put} ifelse\n");
         }
 
         internal static void WritePdf(Workbook wb, List<Page> pages, string file, bool withProperties)
@@ -161,7 +157,7 @@ namespace Microsoft.Office.Interop.Excel
                 {
                     var a = Parts(op);
                     if (a[0] == "T")
-                        content.AppendFormat("BT /F1 {0} Tf {1} {2} Td ({3}) Tj ET\n", a[3], a[1], a[2], Escape(a[4]));
+                        content.AppendFormat("BT /F1 {0} Tf {1} {2} Td ({3}) Tj ET\n", a[3], a[1], a[2], PostScript.Escape(a[4]));
                     else
                         content.AppendFormat("{0} {1} {2} {3} re f\n", a[1], a[2], a[3], a[4]);
                 }
@@ -174,8 +170,8 @@ namespace Microsoft.Office.Interop.Excel
             }
             pdf.Put(2, "/Type /Pages /Kids [" + string.Join(" ", kids) + "] /Count " + kids.Count);
             if (withProperties)
-                pdf.Put(n, "/Title (" + Escape(wb.Attr("title")) + ") /Subject (" + Escape(wb.Attr("subject")) +
-                    ") /Author (" + Escape(wb.Attr("author")) + ") /Keywords (" + Escape(wb.Attr("keywords")) + ") /Creator (Excel)");
+                pdf.Put(n, "/Title (" + PostScript.Escape(wb.Attr("title")) + ") /Subject (" + PostScript.Escape(wb.Attr("subject")) +
+                    ") /Author (" + PostScript.Escape(wb.Attr("author")) + ") /Keywords (" + PostScript.Escape(wb.Attr("keywords")) + ") /Creator (Excel)");
             pdf.Write(file, "1.4", withProperties ? n : 0);
         }
 

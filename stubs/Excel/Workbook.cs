@@ -9,7 +9,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Management;
 using System.Xml.Linq;
 
 namespace Microsoft.Office.Interop.Excel
@@ -96,20 +95,12 @@ namespace Microsoft.Office.Interop.Excel
             if (Workbooks.Given(PrintToFile) && Convert.ToBoolean(PrintToFile) && Workbooks.Given(PrToFileName))
                 file = (string)PrToFileName;
             else
-                file = DefaultPrinterPort();
+                file = StandIn.Printer.Port() ?? throw new InvalidOperationException("No default printer");
             var pages = Print.Range(Print.Pages(this), From, To);
             int copies = Workbooks.Given(Copies) ? Convert.ToInt32(Copies) : 1;
             var all = new List<Print.Page>();
             for (int i = 0; i < copies; i++) all.AddRange(pages);
             Print.WritePostScript(this, all, file);
-        }
-
-        static string DefaultPrinterPort()
-        {
-            foreach (ManagementObject printer in new ManagementClass("Win32_Printer").GetInstances())
-                if (Convert.ToBoolean(printer["Default"]))
-                    return Convert.ToString(printer["PortName"]).Replace('\\', '/');
-            throw new InvalidOperationException("No default printer");
         }
     }
 

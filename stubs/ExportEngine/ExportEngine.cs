@@ -292,7 +292,7 @@ namespace ExportEngine
 
         static string PdfString(string s)
         {
-            return "(" + new string(s.Select(c => c > 126 ? '?' : c).ToArray()).Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)") + ")";
+            return "(" + PostScript.Escape(new string(s.Select(c => c > 126 ? '?' : c).ToArray())) + ")";
         }
 
         static void WritePdf(Export exp, double size)

@@ -68,7 +68,7 @@ namespace InDesign
         {
             var text = new StringBuilder("BT /F1 12 Tf 14 TL 72 720 Td");
             foreach (string line in lines)
-                text.Append(" (" + line.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)") + ") Tj T*");
+                text.Append(" (" + PostScript.Escape(line) + ") Tj T*");
             text.Append(" ET");
             var pdf = new PdfFile();
             pdf.Put(1, "/Type /Catalog /Pages 2 0 R");

@@ -9,7 +9,6 @@ using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
 using System.Linq;
-using System.Management;
 using System.Runtime.InteropServices;
 using System.Text;
 using System.Xml.Linq;
@@ -53,7 +52,7 @@ namespace MSProject
         // Chooses the printer that FilePrint prints to; without it, FilePrint uses the default printer.
         public bool FilePrintSetup(string Printer)
         {
-            if (FindPrinter(Printer) == null)
+            if (StandIn.Printer.Port(Printer) == null)
                 throw new COMException("The printer " + Printer + " is not installed.");
             printerName = Printer;
             return true;
@@ -65,10 +64,9 @@ namespace MSProject
         {
             if (ActiveProject == null)
                 throw new COMException("No project is open.");
-            ManagementObject printer = FindPrinter(printerName);
-            if (printer == null)
+            string port = StandIn.Printer.Port(printerName);
+            if (port == null)
                 throw new COMException("No printer is installed.");
-            string port = Convert.ToString(printer["PortName"]).Replace('\\', '/');
 
             List<string> lines = ActiveProject.TableLines();
             int width = lines.Max(l => l.Length) * CharWidth;
@@ -79,36 +77,17 @@ namespace MSProject
             for (int d = 0; d < down; d++)
                 for (int a = 0; a < across; a++)
                 {
-                    var page = new StringBuilder("36 36 540 720 rectclip\n36 756 translate\n");
+                    var page = new StringBuilder("gsave\n/Courier findfont 10 scalefont setfont\n36 36 540 720 rectclip\n36 756 translate\n");
                     if (scale < 1) page.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {0:0.####} scale\n", scale);
                     if (a > 0) page.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 translate\n", -a * PageWidth);
                     int row = 0;
                     foreach (string line in lines.Skip(d * RowsPerPage).Take(RowsPerPage))
-                        page.AppendFormat(CultureInfo.InvariantCulture, "0 {0} moveto ({1}) show\n", -LineHeight * ++row, Escape(line));
-                    pages.Add(page.ToString());
+                        page.AppendFormat(CultureInfo.InvariantCulture, "0 {0} moveto ({1}) show\n", -LineHeight * ++row, StandIn.PostScript.Escape(line));
+                    pages.Add(page.Append("grestore\n").ToString());
                 }
             pages = pages.Skip(Math.Max(FromPage, 1) - 1).ToList();
-
-            var ps = new StringBuilder("%!PS-Adobe-3.0\n");
-            ps.AppendFormat(CultureInfo.InvariantCulture, "%%Title: {0}\n%%Creator: Microsoft Project\n%%Pages: {1}\n%%EndComments\n", ActiveProject.Title, pages.Count);
-            for (int i = 0; i < pages.Count; i++)
-                ps.AppendFormat(CultureInfo.InvariantCulture, "%%Page: {0} {0}\ngsave\n/Courier findfont 10 scalefont setfont\n{1}grestore\nshowpage\n", i + 1, pages[i]);
-            ps.Append("%%EOF\n");
-            File.WriteAllText(port, ps.ToString());
+            StandIn.PostScript.Write(port, ActiveProject.Title, pages, new UTF8Encoding(), "Microsoft Project");
             return true;
-        }
-
-        static ManagementObject FindPrinter(string name)
-        {
-            foreach (ManagementObject printer in new ManagementClass("Win32_Printer").GetInstances())
-                if (name == null ? Convert.ToBoolean(printer["Default"]) : string.Equals(Convert.ToString(printer["Name"]), name, StringComparison.OrdinalIgnoreCase))
-                    return printer;
-            return null;
-        }
-
-        static string Escape(string s)
-        {
-            return s.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)");
         }
     }
 

@@ -8,7 +8,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.IO.Compression;
 using System.Linq;
-using System.Management;
 using System.Text;
 using System.Xml.Linq;
 
@@ -127,40 +126,23 @@ namespace Microsoft.Office.Core
             return Path.DirectorySeparatorChar == '/' ? path.Replace('\\', '/') : path;
         }
 
-        internal static string DefaultPrinterPort()
-        {
-            foreach (ManagementObject printer in new ManagementClass("Win32_Printer").GetInstances())
-                if (Convert.ToBoolean(printer["Default"]))
-                    return Convert.ToString(printer["PortName"]);
-            throw new IOException("There is no default printer");
-        }
+        internal static string DefaultPrinterPort() { return StandIn.Printer.Port() ?? throw new IOException("There is no default printer"); }
 
-        static string Escape(string s)
-        {
-            var b = new StringBuilder();
-            foreach (char c in s)
-            {
-                if (c == '(' || c == ')' || c == '\\') b.Append('\\');
-                b.Append(c < 128 ? c : '?');
-            }
-            return b.ToString();
-        }
+        static string Escape(string s) { return StandIn.PostScript.Escape(new string(s.Select(c => c < 128 ? c : '?').ToArray())); }
 
         internal static void WritePostScript(string path, string title, IList<PrintPage> pages)
         {
-            var ps = new StringBuilder();
-            ps.Append("%!PS-Adobe-3.0\n%%Title: ").Append(title).Append("\n%%Pages: ").Append(pages.Count).Append("\n%%EndComments\n");
-            for (int i = 0; i < pages.Count; i++)
+            var ps = new List<string>();
+            foreach (PrintPage p in pages)
             {
-                PrintPage p = pages[i];
-                ps.AppendFormat("%%Page: {0} {0}\n<< /PageSize [{1} {2}] >> setpagedevice\n", i + 1, Num(p.Width), Num(p.Height));
-                ps.AppendFormat("/Courier findfont {0} scalefont setfont\n", Num(FontSize));
+                var page = new StringBuilder();
+                page.AppendFormat("<< /PageSize [{0} {1}] >> setpagedevice\n", Num(p.Width), Num(p.Height));
+                page.AppendFormat("/Courier findfont {0} scalefont setfont\n", Num(FontSize));
                 foreach (TextLine l in p.Lines)
-                    ps.AppendFormat("{0} {1} moveto ({2}) show\n", Num(l.X), Num(l.Y), Escape(l.Text));
-                ps.Append("showpage\n");
+                    page.AppendFormat("{0} {1} moveto ({2}) show\n", Num(l.X), Num(l.Y), Escape(l.Text));
+                ps.Add(page.ToString());
             }
-            ps.Append("%%EOF\n");
-            File.WriteAllText(LocalPath(path), ps.ToString(), Encoding.ASCII);
+            StandIn.PostScript.Write(LocalPath(path), title, ps, Encoding.ASCII);
         }
 
         internal static void WritePdf(string path, IList<PrintPage> pages, IDictionary<string, string> info)

@@ -10,6 +10,7 @@ using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Text;
+using StandIn;
 
 namespace AxOUTSIDEXLib
 {
@@ -81,22 +82,18 @@ namespace AxOUTSIDEXLib
             foreach (string line in Text().TrimEnd('\r', '\n').Replace("\r\n", "\n").Split('\n', '\r'))
                 for (int i = 0; i == 0 || i < line.Length; i += columns)
                     lines.Add(line.Substring(i, Math.Min(columns, line.Length - i)));
-            int pages = (lines.Count + rows - 1) / rows;
 
-            var ps = new StringBuilder("%!PS-Adobe-3.0\n");
-            ps.AppendFormat(CultureInfo.InvariantCulture, "%%Title: {0}\n%%Pages: {1}\n%%BoundingBox: {2:0} {3:0} {4:0} {5:0}\n%%EndComments\n",
-                Path.GetFileName(viewedPath), pages, left, bottom, PageWidth - right, PageHeight - top);
-            for (int p = 0; p < pages; p++)
+            var pages = new List<string>();
+            for (int p = 0; p * rows < lines.Count; p++)
             {
-                ps.AppendFormat(CultureInfo.InvariantCulture, "%%Page: {0} {0}\n/Courier findfont 10 scalefont setfont\n", p + 1);
+                var ps = new StringBuilder("/Courier findfont 10 scalefont setfont\n");
                 int row = 0;
                 foreach (string line in lines.Skip(p * rows).Take(rows))
-                    ps.AppendFormat(CultureInfo.InvariantCulture, "{0:0.##} {1:0.##} moveto ({2}) show\n", left, PageHeight - top - LineHeight * ++row,
-                        line.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)"));
-                ps.Append("showpage\n");
+                    ps.AppendFormat(CultureInfo.InvariantCulture, "{0:0.##} {1:0.##} moveto ({2}) show\n", left, PageHeight - top - LineHeight * ++row, PostScript.Escape(line));
+                pages.Add(ps.ToString());
             }
-            ps.Append("%%EOF\n");
-            File.WriteAllText(PrinterPort.Replace('\\', '/'), ps.ToString(), Encoding.GetEncoding(28591));
+            PostScript.Write(PrinterPort.Replace('\\', '/'), Path.GetFileName(viewedPath), pages, Encoding.GetEncoding(28591),
+                comments: string.Format(CultureInfo.InvariantCulture, "%%BoundingBox: {0:0} {1:0} {2:0} {3:0}\n", left, bottom, PageWidth - right, PageHeight - top));
         }
 
         string Text()

@@ -8,9 +8,9 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
-using System.Management;
 using System.Text;
 using SnapshotViewerControl;
+using StandIn;
 
 namespace SnapshotViewerStandIn
 {
@@ -45,29 +45,17 @@ namespace SnapshotViewerStandIn
         {
             if (path == null)
                 throw new InvalidOperationException("No snapshot is open");
-            var ps = new StringBuilder();
-            ps.Append("%!PS-Adobe-3.0\n%%Title: ").Append(Path.GetFileName(path))
-              .Append("\n%%Pages: ").Append(PageCount).Append("\n%%EndComments\n");
+            var pages = new List<string>();
             for (int page = 1; page <= PageCount; page++)
             {
-                ps.Append("%%Page: ").Append(page).Append(' ').Append(page)
-                  .Append("\n/Courier findfont 10 scalefont setfont\n");
-                ps.Append("72 756 moveto (").Append(Escape(Path.GetFileName(path) + " - page " + page + " of " + PageCount)).Append(") show\n");
+                var ps = new StringBuilder("/Courier findfont 10 scalefont setfont\n");
+                ps.Append("72 756 moveto (").Append(PostScript.Escape(Path.GetFileName(path) + " - page " + page + " of " + PageCount)).Append(") show\n");
                 int y = 730;
                 for (int i = (page - 1) * LinesPerPage; i < Math.Min(lines.Count, page * LinesPerPage); i++, y -= 11)
-                    ps.Append("72 ").Append(y).Append(" moveto (").Append(Escape(lines[i])).Append(") show\n");
-                ps.Append("showpage\n");
+                    ps.Append("72 ").Append(y).Append(" moveto (").Append(PostScript.Escape(lines[i])).Append(") show\n");
+                pages.Add(ps.ToString());
             }
-            ps.Append("%%EOF\n");
-            File.WriteAllText(DefaultPrinterPort(), ps.ToString(), Encoding.ASCII);
-        }
-
-        static string DefaultPrinterPort()
-        {
-            foreach (ManagementObject printer in new ManagementClass("Win32_Printer").GetInstances())
-                if (Convert.ToBoolean(printer["Default"]))
-                    return ((string)printer["PortName"]).Replace('\\', '/');
-            throw new InvalidOperationException("No default printer");
+            PostScript.Write(Printer.Port() ?? throw new InvalidOperationException("No default printer"), Path.GetFileName(path), pages, Encoding.ASCII);
         }
 
         // Runs of at least 4 printable ASCII characters, cut to 90 characters a line.
@@ -89,11 +77,6 @@ namespace SnapshotViewerStandIn
                     run.Append((char)data[i]);
             }
             return found;
-        }
-
-        static string Escape(string s)
-        {
-            return s.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)");
         }
 
         public void AboutBox() { throw new NotImplementedException(); }
