@@ -9,7 +9,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Management;
 using System.Xml.Linq;
 
 namespace Microsoft.Office.Interop.Excel
@@ -47,7 +46,6 @@ namespace Microsoft.Office.Interop.Excel
         internal string Attr(string name) { return (string)doc.Root.Attribute(name) ?? ""; }
 
         public string Name { get { return Path.GetFileName(path); } }
-        public string FullName { get { return path; } }
         public bool HasVBProject { get { return Attr("vbProject") == "true"; } }
         public object BuiltinDocumentProperties { get { return new DocumentProperties(this); } }
         public Sheets Worksheets { get { return new Sheets(sheets.OfType<WorksheetClass>()); } }
@@ -57,8 +55,6 @@ namespace Microsoft.Office.Interop.Excel
 
         public void Close(object SaveChanges = null, object Filename = null, object RouteWorkbook = null)
         {
-            if (Workbooks.Given(SaveChanges) && Convert.ToBoolean(SaveChanges))
-                doc.Save(Workbooks.Given(Filename) ? (string)Filename : path);
             owner.Closed(this);
         }
 
@@ -99,20 +95,12 @@ namespace Microsoft.Office.Interop.Excel
             if (Workbooks.Given(PrintToFile) && Convert.ToBoolean(PrintToFile) && Workbooks.Given(PrToFileName))
                 file = (string)PrToFileName;
             else
-                file = DefaultPrinterPort();
+                file = StandIn.Printer.Port() ?? throw new InvalidOperationException("No default printer");
             var pages = Print.Range(Print.Pages(this), From, To);
             int copies = Workbooks.Given(Copies) ? Convert.ToInt32(Copies) : 1;
             var all = new List<Print.Page>();
             for (int i = 0; i < copies; i++) all.AddRange(pages);
             Print.WritePostScript(this, all, file);
-        }
-
-        static string DefaultPrinterPort()
-        {
-            foreach (ManagementObject printer in new ManagementClass("Win32_Printer").GetInstances())
-                if (Convert.ToBoolean(printer["Default"]))
-                    return Convert.ToString(printer["PortName"]).Replace('\\', '/');
-            throw new InvalidOperationException("No default printer");
         }
     }
 
@@ -141,11 +129,6 @@ namespace Microsoft.Office.Interop.Excel
     {
         readonly List<SheetBase> list;
         internal Sheets(IEnumerable<SheetBase> items) { list = items.ToList(); }
-        public int Count { get { return list.Count; } }
-        public object this[object Index]
-        {
-            get { return Index is string ? list.First(s => s.Name == (string)Index) : list[Convert.ToInt32(Index) - 1]; }
-        }
         public IEnumerator GetEnumerator() { return list.GetEnumerator(); }
     }
 
