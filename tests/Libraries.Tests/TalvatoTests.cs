@@ -126,19 +126,11 @@ public class TalvatoTests
     [Fact]
     public void CopyLackingARequiredValueAsksForItsCategoryAndCopiesWithTheValue()
     {
-        string content = Path.Combine(Path.GetTempPath(), "content-" + Guid.NewGuid().ToString("N") + ".xml");
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "content.xml"), content);
-        TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
-        probe.Start();
-        int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-        probe.Stop();
-        HttpListener server = ContentServer.Program.Start(content, port);
+        string content;
+        CContext cContext;
+        HttpListener server = StartServer(out content, out cContext);
         try
         {
-            CContext cContext = new CContext();
-            cContext.SRVURL = "http://127.0.0.1";
-            cContext.PORT = port.ToString();
-            cContext.SRVDIR = cContext.REMOVEWSPATH;
             int ret = 0;
             // invoice.doc's Invoice category has no Amount, which /Invoices requires.
             Thread host = new Thread(() => ret = new WSFileOpsManager().Copy(ref cContext, "/Invoices/invoice.doc", "/Users/jdoe/invoice.doc"));
@@ -170,6 +162,22 @@ public class TalvatoTests
         }
     }
 
+    // The content-server stand-in on a copy of its sample data, and a context for it.
+    static HttpListener StartServer(out string content, out CContext cContext)
+    {
+        content = Path.Combine(Path.GetTempPath(), "content-" + Guid.NewGuid().ToString("N") + ".xml");
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "content.xml"), content);
+        TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+        probe.Start();
+        int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+        probe.Stop();
+        cContext = new CContext();
+        cContext.SRVURL = "http://127.0.0.1";
+        cContext.PORT = port.ToString();
+        cContext.SRVDIR = cContext.REMOVEWSPATH;
+        return ContentServer.Program.Start(content, port);
+    }
+
     static WorkflowAtrributeDataObject UserParameter(string name)
     {
         HybridDictionary data = new HybridDictionary();
@@ -183,19 +191,11 @@ public class TalvatoTests
     [Fact]
     public void WorkflowDialogPutsThePickedUserInTheRowOfItsButtonOnly()
     {
-        string content = Path.Combine(Path.GetTempPath(), "content-" + Guid.NewGuid().ToString("N") + ".xml");
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "content.xml"), content);
-        TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
-        probe.Start();
-        int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-        probe.Stop();
-        HttpListener server = ContentServer.Program.Start(content, port);
+        string content;
+        CContext cContext;
+        HttpListener server = StartServer(out content, out cContext);
         try
         {
-            CContext cContext = new CContext();
-            cContext.SRVURL = "http://127.0.0.1";
-            cContext.PORT = port.ToString();
-            cContext.SRVDIR = cContext.REMOVEWSPATH;
             SessionCtx ctx = new SessionCtx();
             ctx.OPERATION = OPERATIONS.DELETE.ToString();
             ctx.SRCUIPATH = "/Approvals/contract.doc";
