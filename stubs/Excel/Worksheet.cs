@@ -150,6 +150,7 @@ namespace Microsoft.Office.Interop.Excel
         {
             var manual = e.Elements(rows ? "rowBreak" : "columnBreak").Select(x => (int)x.Attribute("before")).ToList();
             var result = new List<int>();
+            if (PageSetup.Zoom is bool) return result;
             int last = rows ? lastRow : lastCol;
             int[] titles = Titles(rows);
             double titleSize = titles[0] == 0 ? 0 : rows ? RowsHeight(titles[0], titles[1]) : ColsWidth(titles[0], titles[1]);
@@ -158,8 +159,8 @@ namespace Microsoft.Office.Interop.Excel
             for (int i = 1; i <= last; i++)
             {
                 double size = rows ? RowHeight(i) : ColWidth(i);
-                bool full = PageSetup.Zoom is bool ? false : used > 0 && used + size > avail;
-                if (i > 1 && !(PageSetup.Zoom is bool) && (manual.Contains(i) || full))
+                bool full = used > 0 && used + size > avail;
+                if (i > 1 && (manual.Contains(i) || full))
                 {
                     result.Add(i);
                     used = i > titles[1] ? titleSize : 0;
