@@ -166,14 +166,19 @@ Public Class ProcessManager
 	Public Shared Sub clearDialogs()
 		' Windows are enumerated once after this wait; dialogs opened later are not seen.
 		System.Threading.Thread.Sleep(500)
-		' Throws if m_pid is -1 or no longer names a running process.
-		Dim process As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessById(m_pid)
-		Dim proccessThread As System.Diagnostics.ProcessThread
-		Dim enumCBDelegate As EnumThreadDelegate
-		enumCBDelegate = AddressOf EnumThreadCallback
-		For Each proccessThread In process.Threads
-			EnumThreadWindows(proccessThread.Id, enumCBDelegate, IntPtr.Zero)
-		Next
+		Try
+			' Throws if m_pid is -1 or no longer names a running process.
+			Dim process As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessById(m_pid)
+			Dim proccessThread As System.Diagnostics.ProcessThread
+			Dim enumCBDelegate As EnumThreadDelegate
+			enumCBDelegate = AddressOf EnumThreadCallback
+			For Each proccessThread In process.Threads
+				EnumThreadWindows(proccessThread.Id, enumCBDelegate, IntPtr.Zero)
+			Next
+		Catch ex As Exception
+			' No such process, or it has ended: there are no dialogs to clear, and an exception
+			' left on this thread would end the tool.
+		End Try
 	End Sub
 
 	''' <summary>
@@ -280,7 +285,7 @@ Public Class ProcessManager
 
 
 	<DllImport("kernel32.dll", ExactSpelling:=False, CharSet:=CharSet.Auto, SetLastError:=True)> _
-	Private Shared Function OpenProcess(ByVal dwDesiredAccess As PROCESS_ACCESS, ByVal bInheritHandle As Boolean, ByVal dwProcessId As Long) As IntPtr
+	Private Shared Function OpenProcess(ByVal dwDesiredAccess As PROCESS_ACCESS, ByVal bInheritHandle As Boolean, ByVal dwProcessId As Integer) As IntPtr
 	End Function
 
 

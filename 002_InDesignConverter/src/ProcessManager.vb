@@ -28,7 +28,7 @@ Public Class ProcessManager
     Private Declare Auto Function IsWindowVisible Lib "user32.dll" (ByVal hWnd As IntPtr) As Boolean
     Private Declare Auto Function IsWindow Lib "user32.dll" (ByVal hWnd As IntPtr) As Boolean
     Private Declare Auto Function EnumThreadWindows Lib "user32.dll" (ByVal dwThreadId As UInteger, ByVal lpfn As EnumThreadDelegate, ByVal lParam As IntPtr) As Boolean
-    Private Declare Auto Function OpenProcess Lib "kernel32.dll" (ByVal dwDesiredAccess As PROCESS_ACCESS, ByVal bInheritHandle As Boolean, ByVal dwProcessId As Long) As IntPtr
+    Private Declare Auto Function OpenProcess Lib "kernel32.dll" (ByVal dwDesiredAccess As PROCESS_ACCESS, ByVal bInheritHandle As Boolean, ByVal dwProcessId As Integer) As IntPtr
     Private Declare Auto Function TerminateProcess Lib "kernel32" (ByVal hProcess As IntPtr, ByVal uExitCode As UInteger) As Boolean
     Private Declare Auto Function CloseHandle Lib "kernel32" (ByVal hProcess As IntPtr) As Long
 
@@ -204,10 +204,15 @@ Public Class ProcessManager
         ' Gives the application time to raise dialogs. m_pid must hold a running PID here, or
         ' GetProcessById throws.
         Thread.Sleep(500)
-        Dim appProcess As Process = Process.GetProcessById(ProcessManager.m_pid)
-        For Each myAppThread As ProcessThread In appProcess.Threads
-            EnumThreadWindows(CUInt(myAppThread.Id), New EnumThreadDelegate(AddressOf EnumThreadCallback), IntPtr.Zero)
-        Next
+        Try
+            Dim appProcess As Process = Process.GetProcessById(ProcessManager.m_pid)
+            For Each myAppThread As ProcessThread In appProcess.Threads
+                EnumThreadWindows(CUInt(myAppThread.Id), New EnumThreadDelegate(AddressOf EnumThreadCallback), IntPtr.Zero)
+            Next
+        Catch ex As Exception
+            ' No such process, or it has ended: there are no dialogs to clear, and an exception
+            ' left on this thread would end the converter.
+        End Try
     End Sub
     ''' <summary>
     ''' Returning True keeps EnumThreadWindows going through every top-level window of the thread.

@@ -199,7 +199,8 @@ Public Class ProcessManager
 
     ''' <summary>
     ''' Needs the running id found by loadPostPidList; GetProcessById throws when no process has
-    ''' that id, such as -1. With no host process found (0) there are no windows to clear.
+    ''' that id, such as -1, and the thread then ends, as it does with no host process found (0):
+    ''' there are no windows to clear.
     ''' </summary>
     Public Shared Sub clearDialogs()
         ' When detaching from a non-UI thread, give time for the real dialog to show
@@ -207,20 +208,24 @@ Public Class ProcessManager
 
         If m_pid = 0 Then Return
         Dim winThreads As IEnumerator
-        Dim p As Process = Process.GetProcessById(m_pid)
+        Try
+            Dim p As Process = Process.GetProcessById(m_pid)
 
-        ' Dialogs may belong to any thread of the process, so the windows of each thread are
-        ' enumerated.
-        winThreads = p.Threads.GetEnumerator()
-        While winThreads.MoveNext()
-            Dim pt As ProcessThread = winThreads.Current
-            'Now all we have to do is to enumerate the thread
-            'windows that DON'T have a parent and that are visible.
-            EnumThreadWindows(CType(pt.Id, UInt32), _
-                   New EnumThreadDelegate(AddressOf EnumThreadCallback), _
-                   IntPtr.Zero)
+            ' Dialogs may belong to any thread of the process, so the windows of each thread are
+            ' enumerated.
+            winThreads = p.Threads.GetEnumerator()
+            While winThreads.MoveNext()
+                Dim pt As ProcessThread = winThreads.Current
+                'Now all we have to do is to enumerate the thread
+                'windows that DON'T have a parent and that are visible.
+                EnumThreadWindows(CType(pt.Id, UInt32), _
+                       New EnumThreadDelegate(AddressOf EnumThreadCallback), _
+                       IntPtr.Zero)
 
-        End While
+            End While
+        Catch ex As Exception
+            ' An exception left on this thread would end the converter.
+        End Try
     End Sub
 
     ''' <summary>
@@ -290,7 +295,7 @@ Public Class ProcessManager
     ');
     Private Declare Auto Function OpenProcess Lib "kernel32.dll" (ByVal dwDesiredAccess As PROCESS_ACCESS, _
        ByVal bInheritHandle As Boolean, _
-       ByVal dwProcessId As Long) As IntPtr
+       ByVal dwProcessId As Integer) As IntPtr
 
     ' The TerminateProcess function is used to unconditionally cause a 
     ' process to exit. Use it only in extreme circumstances. The state 

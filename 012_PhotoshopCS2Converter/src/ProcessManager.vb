@@ -179,10 +179,15 @@ Public Class ProcessManager
         ' Gives a dialog time to appear before windows are enumerated. GetProcessById throws
         ' ArgumentException when no process has that PID, including -1.
         Threading.Thread.Sleep(500)
-        Dim dt As Process = Process.GetProcessById(m_pid)
-        For Each thd As ProcessThread In dt.Threads
-            EnumThreadWindows(CUInt(thd.Id), AddressOf EnumThreadCallback, IntPtr.Zero)
-        Next
+        Try
+            Dim dt As Process = Process.GetProcessById(m_pid)
+            For Each thd As ProcessThread In dt.Threads
+                EnumThreadWindows(CUInt(thd.Id), AddressOf EnumThreadCallback, IntPtr.Zero)
+            Next
+        Catch ex As Exception
+            ' No such process, or it has ended: there are no dialogs to clear, and an exception
+            ' left on this thread would end the converter.
+        End Try
     End Sub
 
     Delegate Function EnumThreadDelegate(hWnd As IntPtr, lParam As IntPtr) As Boolean
@@ -235,7 +240,7 @@ Public Class ProcessManager
         End If
         Return True
     End Function
-    Private Declare Auto Function OpenProcess Lib "kernel32.dll" (ByVal dwDesiredAccess As PROCESS_ACCESS, ByVal bInheritHandle As Boolean, ByVal dwProcessId As Long) As IntPtr
+    Private Declare Auto Function OpenProcess Lib "kernel32.dll" (ByVal dwDesiredAccess As PROCESS_ACCESS, ByVal bInheritHandle As Boolean, ByVal dwProcessId As Integer) As IntPtr
     Private Declare Auto Function TerminateProcess Lib "kernel32" (ByVal hProcess As IntPtr, ByVal uExitCode As UInt32) As Boolean
     Private Declare Auto Function CloseHandle Lib "kernel32" (ByVal hProcess As IntPtr) As Long
 End Class

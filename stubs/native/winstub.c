@@ -159,7 +159,7 @@ int WritePrivateProfileString(const char *app, const char *key, const char *valu
 }
 
 /* A process handle here is the process id; ids that name no process, 0 and negatives fail. */
-void *OpenProcess(int access, int inherit, int64_t pid)
+void *OpenProcess(int access, int inherit, unsigned int pid)
 {
     (void)access;
     (void)inherit;
