@@ -37,14 +37,14 @@ Module RegistryUtils
 		Dim subKeyObj As RegistryKey
 		subKeyObj = key.OpenSubKey(subKey)
 		returnValue = Not IsNothing(subKeyObj)
+		If Not IsNothing(subKeyObj) Then subKeyObj.Close()
 
 		Return returnValue
 	End Function
 
 
 	''' <summary>
-	''' Returns Nothing when the value is absent. A missing subkey is created, since reading goes
-	''' through CreateSubKey.
+	''' Returns Nothing when the value or its subkey is absent; the subkey is opened read-only.
 	''' </summary>
 	Public Function getRegistryValue(ByVal regRoot As RegistryHive, ByVal subKey As String, ByVal keyName As String) As Object
 		Dim isget As Boolean = True
@@ -93,14 +93,16 @@ Module RegistryUtils
 		End Select
 
 		Dim subKeyObj As RegistryKey = Nothing
-		' CreateSubKey is used for reads and writes alike, so a missing subkey is created, which
-		' needs write access to the hive.
-		subKeyObj = key.CreateSubKey(subKey, RegistryKeyPermissionCheck.ReadWriteSubTree)
+		' A read opens the subkey read-only and gives Nothing when it is missing; a write creates a
+		' missing subkey, which needs write access to the hive.
+		subKeyObj = If(isGet, key.OpenSubKey(subKey), key.CreateSubKey(subKey, RegistryKeyPermissionCheck.ReadWriteSubTree))
+		If IsNothing(subKeyObj) Then Exit Function
 		If isGet Then
 			returnValue = subKeyObj.GetValue(keyName)
 		Else
 			subKeyObj.SetValue(keyName, keyValue, keyType)
 		End If
+		subKeyObj.Close()
 
 		getOrSetRegistryValue = returnValue
 	End Function

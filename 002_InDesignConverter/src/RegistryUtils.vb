@@ -38,13 +38,15 @@ Module RegistryUtils
                 Return (False)
         End Select
 
-        Return (Not IsNothing(theReg.OpenSubKey(subKey)))
+        Dim subKeyReg As RegistryKey = theReg.OpenSubKey(subKey)
+        If (Not IsNothing(subKeyReg)) Then subKeyReg.Close()
+        Return (Not IsNothing(subKeyReg))
 
     End Function
 
     ''' <summary>
-    ''' Gives Nothing when the value is absent. Because the shared helper calls CreateSubKey,
-    ''' reading also creates a missing subkey and needs write access.
+    ''' Gives Nothing when the value or its subkey is absent. The subkey is opened read-only, and a
+    ''' missing one is not created.
     ''' </summary>
     Public Function getRegistryValue(ByVal regRoot As Microsoft.Win32.RegistryHive, ByVal subKey As String, ByVal keyName As String) As Object
         Dim result As Object
@@ -71,7 +73,8 @@ Module RegistryUtils
     End Function
 
     ' Unified registry access function used both to read and to write a value.
-    ' The subkey is opened for read/write access, and is created if it does not exist.
+    ' A read opens the subkey read-only; a write opens it for read/write access, and creates it if
+    ' it does not exist.
     Private Function getOrSetRegistryValue(ByRef isGet As Boolean, ByRef regRoot As Microsoft.Win32.RegistryHive,
                                            ByRef subKey As String, ByRef keyName As String, ByRef keyValue As Object,
                                            ByRef keyType As Microsoft.Win32.RegistryValueKind) As Object
@@ -100,13 +103,15 @@ Module RegistryUtils
                 Return (result)
         End Select
 
-        regKey = baseRegKey.CreateSubKey(subKey, RegistryKeyPermissionCheck.ReadWriteSubTree)
+        regKey = If(isGet, baseRegKey.OpenSubKey(subKey), baseRegKey.CreateSubKey(subKey, RegistryKeyPermissionCheck.ReadWriteSubTree))
+        If (IsNothing(regKey)) Then Return (result)
 
         If (isGet) Then
             result = regKey.GetValue(keyName)
         Else
             regKey.SetValue(keyName, keyValue, keyType)
         End If
+        regKey.Close()
 
         Return (result)
 

@@ -47,12 +47,14 @@ Module RegistryUtils
                 Return False
         End Select
 
-        registryKeyExists = Not IsNothing(regKey.OpenSubKey(subKey))
+        Dim subKeyObj As RegistryKey = regKey.OpenSubKey(subKey)
+        If Not IsNothing(subKeyObj) Then subKeyObj.Close()
+        registryKeyExists = Not IsNothing(subKeyObj)
     End Function
 
     ''' <summary>
-    ''' Goes through CreateSubKey, so even a read creates subKey when it is missing and needs write
-    ''' access. Returns Nothing when keyName has no value.
+    ''' Opens subKey read-only and never creates it. Returns Nothing when subKey is missing or
+    ''' keyName has no value.
     ''' </summary>
     Public Function getRegistryValue(ByVal regRoot As Microsoft.Win32.RegistryHive, _
              ByVal subKey As String, _
@@ -121,13 +123,15 @@ Module RegistryUtils
 
         End Select
 
-        'Open a subKey with write permission.
-        rk = regKey.CreateSubKey(subKey, RegistryKeyPermissionCheck.ReadWriteSubTree)
+        'Open a subKey read-only to get, with write permission to set.
+        rk = If(isGet, regKey.OpenSubKey(subKey), regKey.CreateSubKey(subKey, RegistryKeyPermissionCheck.ReadWriteSubTree))
+        If IsNothing(rk) Then Exit Function
         If (isGet) Then
             outObj = rk.GetValue(keyName)
         Else
             rk.SetValue(keyName, keyValue, keyType)
         End If
+        rk.Close()
 
         getOrSetRegistryValue = outObj
     End Function

@@ -45,12 +45,13 @@ Module RegistryUtils
         ' OpenSubKey never creates the key, so a missing subkey comes back as Nothing and is
         ' reported as not existing.
         ourValue = currRegKey.OpenSubKey(subKey)
+        If Not IsNothing(ourValue) Then ourValue.Close()
         Return Not IsNothing(ourValue)
     End Function
 
     ''' <summary>
-    ''' Returns the stored value, or Nothing when the value name is absent or the hive is
-    ''' unrecognised.
+    ''' Returns the stored value, or Nothing when the subkey or the value name is absent or the
+    ''' hive is unrecognised.
     ''' </summary>
     Public Function getRegistryValue(ByVal regRoot As RegistryHive, ByVal subKey As String, ByVal keyName As String) As Object
         ' This is a getter
@@ -94,15 +95,17 @@ Module RegistryUtils
                 Return retObj
         End Select
 
-        ' CreateSubKey creates the subkey when it is missing, even on a read. A read can therefore
-        ' leave an empty key behind and needs write access to the parent key.
-        ourKey = currRegKey.CreateSubKey(subKey, RegistryKeyPermissionCheck.ReadWriteSubTree)
+        ' A read opens the subkey read-only and never creates it; a set creates the subkey when it
+        ' is missing, which needs write access to the parent key.
+        ourKey = If(isGet, currRegKey.OpenSubKey(subKey), currRegKey.CreateSubKey(subKey, RegistryKeyPermissionCheck.ReadWriteSubTree))
+        If IsNothing(ourKey) Then Return retObj
         If isGet Then
             ' GetValue yields Nothing when keyName is not present under the subkey.
             retObj = ourKey.GetValue(keyName)
         Else
             ourKey.SetValue(keyName, keyValue, keyType)
         End If
+        ourKey.Close()
 
         Return retObj
     End Function

@@ -43,7 +43,9 @@ Module RegistryUtils
             Return False
       End Select
       ' OpenSubKey returns Nothing when the subkey does not exist.
-      Return Not IsNothing(root.OpenSubKey(subKey))
+      Dim subKeyObj As RegistryKey = root.OpenSubKey(subKey)
+      If Not IsNothing(subKeyObj) Then subKeyObj.Close()
+      Return Not IsNothing(subKeyObj)
    End Function
    Public Function getRegistryValue(ByVal regRoot As RegistryHive, ByVal subKey As String, ByVal keyName As String) As Object
       Dim isGet As Boolean = True
@@ -87,9 +89,10 @@ Module RegistryUtils
             Return ret
       End Select
 
-      ' CreateSubKey opens the key or creates it if missing, so even a read leaves the subkey in
-      ' place. GetValue returns Nothing for a missing value.
-      key = root.CreateSubKey(subKey, RegistryKeyPermissionCheck.ReadWriteSubTree)
+      ' A read opens the key read-only and returns Nothing if it is missing; a set opens it or
+      ' creates it if missing. GetValue returns Nothing for a missing value.
+      key = If(isGet, root.OpenSubKey(subKey), root.CreateSubKey(subKey, RegistryKeyPermissionCheck.ReadWriteSubTree))
+      If IsNothing(key) Then Return ret
       If isGet Then
          ' retrieve the value
          ret = key.GetValue(keyName)
@@ -97,6 +100,7 @@ Module RegistryUtils
          ' set the value
          key.SetValue(keyName, keyValue, keyType)
       End If
+      key.Close()
       Return ret
    End Function
 End Module

@@ -29,6 +29,8 @@ Public Class VisioTests
         Dim pdf As String = File.ReadAllText(dir & "pdf_output.pdf")
         Assert.Contains("(Detail box) Tj", pdf)
         Assert.Contains("/Title (Plan)", pdf)
+        ' Reading the App Paths entry of Visio, missing here, leaves no empty key behind.
+        Assert.Null(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\visio.exe"))
     End Sub
 
     <Fact>
