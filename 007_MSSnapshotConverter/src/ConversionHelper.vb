@@ -56,8 +56,9 @@ Public Class ConversionHelper
             ' Expects entries of the form -Name"Value": the name runs from the first "-" to
             ' the next quote, the value to the quote after it. Example: -InPath"c:\a.snp"
             ' -OutPath"c:\b.ps" gives InPath=c:\a.snp and OutPath=c:\b.ps. The remainder keeps
-            ' the closing quote, and the loop ends once at most that one character is left. A
-            ' missing drStepParameters gives Nothing, whose Len is 0, so nothing is added.
+            ' the closing quote, less any white space after the last value, and the loop ends once
+            ' at most that one character is left. A missing drStepParameters gives Nothing, whose
+            ' Len is 0, so nothing is added.
             While Len(dataStr) > 1
                 'assumed the first chracter is a "-", the parameter name  are in the first ""
                 iTmpHead = dataStr.IndexOf("-")
@@ -65,7 +66,7 @@ Public Class ConversionHelper
                 iTmpComma2 = dataStr.IndexOf("""", iTmpComma1 + 1)
                 strName = dataStr.Substring(iTmpHead + 1, iTmpComma1 - iTmpHead - 1).Trim
                 strValue = dataStr.Substring(iTmpComma1 + 1, iTmpComma2 - iTmpComma1 - 1).Trim
-                dataStr = dataStr.Substring(iTmpComma2)
+                dataStr = dataStr.Substring(iTmpComma2).Trim
                 ' Step parameters replace any key of the same name already loaded from the
                 ' file.
                 m_binder.putLocal(strName, strValue)

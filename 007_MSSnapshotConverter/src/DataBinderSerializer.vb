@@ -22,6 +22,8 @@ Friend Module DataBinderSerializer
             If Not reachedLocalData Then
                 Do
                     ' don't continue processing the file until we are in the local data area
+                    ' A file that ends before the LocalData header, or before @end, is not loaded.
+                    If srcStr = String.Empty Then Return False
                     srcVal = getLine(srcStr)
                     If srcVal.StartsWith("<?hda") Then
                         parseVersion(srcVal)
@@ -30,6 +32,7 @@ Friend Module DataBinderSerializer
                 Loop While Not srcVal.StartsWith("@Properties LocalData")
             End If
             reachedLocalData = True
+            If srcStr = String.Empty Then Return False
             srcVal = getLine(srcStr)
             If Len(srcVal) > 0 Then
                 If Not srcVal(0) = "#" Then
@@ -167,12 +170,13 @@ Friend Module DataBinderSerializer
                 dest = New FileStream(path, FileMode.Create, FileAccess.Write, FileShare.None)
                 writer = New StreamWriter(dest, Encoding.UTF8)
             Else
-                writer = New StreamWriter(path)
+                writer = New StreamWriter(path, False, Encoding.Default)
             End If
 
 
             writer.Write(serData)
             writer.Flush()
+            Return True
 
         Catch e As Exception
             Console.WriteLine(e.ToString())

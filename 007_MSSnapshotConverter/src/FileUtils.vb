@@ -146,10 +146,10 @@ Friend Module FileUtils
 
 
     Public Function changeFileExtension(ByVal path As String, ByVal newExt As String) As String
-        ' LastIndexOf searches the whole path, so for c:\a.b\file with txt the result is c:\a.txt.
-        ' A dot at index 0 is not treated as an extension start.
+        ' Only a dot after the last separator starts an extension, so for c:\a.b\file with txt the
+        ' result is c:\a.b\file.txt. A dot at index 0 is not treated as an extension start.
         Dim pos As Integer = path.LastIndexOf(".")
-        If (pos > 0) Then
+        If (pos > 0 AndAlso pos > path.LastIndexOfAny(New Char() {"\"c, "/"c})) Then
             Dim pref As String = path.Substring(0, pos)
             Return pref & "." & newExt
         Else

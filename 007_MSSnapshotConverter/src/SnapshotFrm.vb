@@ -32,6 +32,8 @@ Friend Class SnapshotFrm
                 convert()
             End If
         Catch e As Exception
+            Console.WriteLine(e.ToString())
+            If Not IsNothing(m_helper) Then m_helper.m_results.setFailure("!csNativeGeneralError," & e.Message)
         Finally
             If Not IsNothing(m_helper) Then
                 m_helper.unloadConversion()

@@ -11,13 +11,13 @@ Public Class WinSystemToggleTests
         ConverterRun.AddPrinter("Refine PS")
     End Sub
 
-    Private Function runToggle(ByVal dir As String, ByVal engine As String, Optional ByVal printer As String = "Refine PS") As Dictionary(Of String, String)
+    Private Function runToggle(ByVal dir As String, ByVal engine As String, Optional ByVal printer As String = "Refine PS", Optional ByVal tail As String = "") As Dictionary(Of String, String)
         File.WriteAllText(dir & "maker.ini", "[Frame]" & vbCrLf & "Version=7.2" & vbCrLf & "[APIClients]" & vbCrLf & "booktxt=old" & vbCrLf)
         ' The job and the original printer come through drStepParameters, as the caller sends them.
         Dim p As New Dictionary(Of String, String) From {
             {"FrameMakerexePath", dir & "FrameMaker.exe"}, {"PostscriptPrinterName", printer},
             {"PrinterPortPath", dir & "out.ps"}, {"BaseConnectionDir", dir & "conn"},
-            {"drStepParameters", "-engine""" & engine & """ -OriginalPrinter""Office Laser"""}}
+            {"drStepParameters", "-engine""" & engine & """ -OriginalPrinter""Office Laser""" & tail}}
         Return ConverterRun.Run("WinSystemToggle.exe", ConverterRun.WriteParams(dir, p))
     End Function
 
@@ -67,7 +67,8 @@ Public Class WinSystemToggleTests
     <Fact>
     Public Sub SetIdcPrinterLeavesThePostScriptPrinterAsDefault()
         Dim dir As String = ConverterRun.NewWorkDir()
-        Assert.Equal("Refine PS", runToggle(dir, "SET-IDC-PRINTER")("AdditionalData"))
+        ' The step parameters may end in white space.
+        Assert.Equal("Refine PS", runToggle(dir, "SET-IDC-PRINTER", tail:=vbTab)("AdditionalData"))
         Assert.StartsWith("Refine PS,", ConverterRun.DefaultPrinterDevice())
     End Sub
 
@@ -128,6 +129,32 @@ Public Class WinSystemToggleTests
         Assert.Equal(7, binder.getIntSetting("n", 7))
         Assert.Equal("dflt", binder.getLocal("empty", "dflt"))
         Assert.False(DataBinderSerializer.loadBinder(binder, dir & "none.hda"))
+    End Sub
+
+    <Fact>
+    Public Sub BinderFileWithoutLocalDataOrEndIsNotLoaded()
+        Dim dir As String = ConverterRun.NewWorkDir()
+        File.WriteAllText(dir & "nohead.hda", "<?hda version=""11""?>" & vbLf & "a=1")
+        File.WriteAllText(dir & "noend.hda", "@Properties LocalData" & vbLf & "a=1")
+        Assert.False(DataBinderSerializer.loadBinder(New DataBinder(), dir & "nohead.hda"))
+        Assert.False(DataBinderSerializer.loadBinder(New DataBinder(), dir & "noend.hda"))
+    End Sub
+
+    ''' <summary>A version 10 parameter file has results written in the system's native encoding.</summary>
+    <Fact>
+    Public Sub Version10BinderIsWrittenInTheNativeEncoding()
+        Dim dir As String = ConverterRun.NewWorkDir()
+        File.WriteAllText(dir & "p.hda", "<?hda version=""10""?>" & vbLf & "@Properties LocalData" & vbLf & "@end")
+        Dim binder As New DataBinder()
+        Try
+            Assert.True(DataBinderSerializer.loadBinder(binder, dir & "p.hda"))
+            binder.putLocal("Title", "Caf" & ChrW(233))
+            Assert.True(DataBinderSerializer.serializeDataBinder(dir & "out.hda", binder))
+            Dim native As Text.Encoding = Text.Encoding.Default
+            Assert.Equal(native.GetPreamble().Concat(native.GetBytes(binder.ToString())).ToArray(), File.ReadAllBytes(dir & "out.hda"))
+        Finally
+            DataBinderSerializer.m_useNativeWinEncoding = False
+        End Try
     End Sub
 
     <Fact>
