@@ -182,9 +182,9 @@ Module OfficeHyperlinkUtils
             startTryingToOpenPgAt += 1
         End While
 
-        ' Writing goes ahead only when access was gained while the count was still below the
-        ' limit. With a limit of 0 the loop never runs, and the failure is logged.
-        If startTryingToOpenPgAt < m_secondsToWaitForPsLock Then
+        ' Writing goes ahead only when access was gained, also on the last allowed check. With a
+        ' limit of 0 the loop never runs, and the failure is logged.
+        If startPgSuccessfully Then
             If (count > 0) Then
                 Dim currentFS As FileStream = Nothing
                 Dim sw As StreamWriter = Nothing
@@ -214,6 +214,7 @@ Module OfficeHyperlinkUtils
                     sw.Flush()
                 Catch ex As Exception
                     Console.WriteLine(ex.ToString)
+                    setConvertionResultsForBadHyperlink("!csCannotWritePDFMarks")
                 Finally
                     If ((IsNothing(currentFS) = False) AndAlso currentFS.CanWrite) Then
                         sw.Close()

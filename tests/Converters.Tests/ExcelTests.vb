@@ -63,7 +63,9 @@ Public Class ExcelTests
     <Fact>
     Public Sub PostScriptJobMarksEachLinkOnItsPage()
         Dim result = runExcel(BOOK, "book.xlsx", New Dictionary(Of String, String) From {
-            {"engine", "EXCEL"}, {"ProcessExcelUrlHyperlinks", "true"}, {"ProcessExcelEmailLinks", "true"}})
+            {"engine", "EXCEL"}, {"ProcessExcelUrlHyperlinks", "true"}, {"ProcessExcelEmailLinks", "true"},
+            {"MaxSecondsToWaitToWritePDFMarks", "10"}})
+        ' 10 allows one access check of the PostScript file: the marks are written when it succeeds.
         Assert.Equal("!csStepSuccess", result("LastErrorDescription"))
         Assert.Equal("application/postscript", result("OutFormat"))
         Assert.Contains("pdfAuthor=Ann Lee", result("AdditionalData"))
