@@ -165,4 +165,10 @@ public class GarsaVikTests : IDisposable
         Assert.Equal(0, new SSOMgr().GetSSOCookie(ref ctx, ref cookie, false));
         Assert.Matches("^ODBSAMLToken1=[^;]+$", cookie);
     }
+
+    [Fact]
+    public void CannotUpdateItemFaultMapsToItsCode()
+    {
+        Assert.Equal(25556, TalveRa.Define.FdkErrorCodes.GetValue("ORACLE.FDK.CannotUpdateItem"));
+    }
 }

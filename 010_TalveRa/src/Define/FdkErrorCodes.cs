@@ -248,6 +248,7 @@ namespace TalveRa.Define
             dictExpDefines.Add(ORACLE_FDK_INFO_PREFIX + "AttributeNotUpdatable", ORACLE_FDK_ATTRIBUTE_NOT_UPDATABLE);
             dictExpDefines.Add(ORACLE_FDK_INFO_PREFIX + "UnexpectedItemType", ORACLE_FDK_UNEXPECTED_ITEM_TYPE);
             dictExpDefines.Add(ORACLE_FDK_INFO_PREFIX + "CannotCreateItem", ORACLE_FDK_CANNOT_CREATE_ITEM);
+            dictExpDefines.Add(ORACLE_FDK_INFO_PREFIX + "CannotUpdateItem", ORACLE_FDK_CANNOT_UPDATE_ITEM);
             dictExpDefines.Add(ORACLE_FDK_INFO_PREFIX + "OperationTimedOut", ORACLE_FDK_OPERATION_TIMED_OUT);
             dictExpDefines.Add(ORACLE_FDK_INFO_PREFIX + "OperationInProgress", ORACLE_FDK_COMPETING_OPERATION_IN_PROGRESS);
             dictExpDefines.Add(ORACLE_FDK_INFO_PREFIX + "DuplicateSearchResults", ORACLE_FDK_DUPLICATE_SEARCH_RESULTS);
