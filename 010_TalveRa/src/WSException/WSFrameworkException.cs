@@ -21,6 +21,7 @@ namespace TalveRa.WSException
         /// both methods must stay identical, or deserialization throws.
         /// </summary>
         protected WSFrameworkException(SerializationInfo info, StreamingContext context)
+            : base(info, context)
         {
             iErrorCode = info.GetInt32("iErrorCode");
             strExpMsg = info.GetString("strExpMsg");
@@ -32,6 +33,7 @@ namespace TalveRa.WSException
         [SecurityPermission(SecurityAction.Demand, SerializationFormatter=true)]
         public override void  GetObjectData(SerializationInfo info, StreamingContext context)
         {
+            base.GetObjectData(info, context);
             info.AddValue("iErrorCode", iErrorCode);
             info.AddValue("strExpMsg", strExpMsg);
         }
