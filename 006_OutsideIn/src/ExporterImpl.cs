@@ -273,7 +273,7 @@ namespace OutsideIn
                 exportResponse = m_lnk.EXRunExport(m_hExport);
 
                 // If the first response is null, the status stays null and the next non-null
-                // response creates it.
+                // response creates it; a later null response adds nothing.
                 if (m_ExportStatus == null)
                 {
                     if (exportResponse != null)
@@ -281,7 +281,7 @@ namespace OutsideIn
                         m_ExportStatus = new ExportStatus(exportResponse);
                     }
                 }
-                else
+                else if (exportResponse != null)
                 {
                     m_ExportStatus.AddStatus(exportResponse);
                 }
@@ -1026,11 +1026,11 @@ namespace OutsideIn
         {
             get
             {
-                // Names longer than 40 characters are cut to their first 39 characters; a name of
+                // Names longer than 40 characters are cut to their first 40 characters; a name of
                 // exactly 40 is returned whole. A null face throws here.
                 if (m_FontFace.Length > 40)
                 {
-                    return m_FontFace.Substring(0, 39);
+                    return m_FontFace.Substring(0, 40);
                 }
                 return m_FontFace;
             }
