@@ -49,7 +49,12 @@ Public Class StepResult
 
     Public Sub setSuccessfulResults(ByVal resultFormat As String, ByVal resultFile As String)
         ' This is :NO: an exact inverse to setFailure() because we don't have a user-message
-        setResults(Nothing, resultFormat, resultFile, CONVERSION_GEN_SUCCESS)
+        ' A step already marked incomplete keeps its code and message.
+        If m_resultCode = CONVERSION_FORCE_INCOMPLETE Then
+            setResults(m_resultMsg, resultFormat, resultFile, m_resultCode)
+        Else
+            setResults(Nothing, resultFormat, resultFile, CONVERSION_GEN_SUCCESS)
+        End If
     End Sub
 
     ''' <summary>

@@ -86,17 +86,22 @@ Public Class ExcelTests
     End Sub
 
     ''' <summary>Pages follow the print order of sheets with both kinds of break; zoom and landscape move the
-    ''' marks with the text; a sheet fitted to pages gets no marks.</summary>
+    ''' marks with the text; a sheet fitted to pages gets no marks; a skipped link leaves the step incomplete.</summary>
     <Fact>
     Public Sub LinkPagesAndPlacesFollowPageSetup()
         Dim breaks As String = "<rowBreak before=""10""/><columnBreak before=""4""/><cell ref=""A12"">a12</cell><cell ref=""D2"">d2</cell>"
         Dim grid As String = "<workbook>" &
             "<worksheet name=""Down"">" & breaks & "<cell ref=""D12"">d12</cell><hyperlink ref=""A12"" address=""http://a.example.com""/>" &
+            "<cell ref=""A1"">bar</cell><hyperlink ref=""A1"" address=""http://g.example.com/a|b""/>" &
             "<hyperlink ref=""D2"" address=""http://b.example.com""/><hyperlink ref=""D12"" address=""http://c.example.com""/></worksheet>" &
             "<worksheet name=""Over"" order=""overThenDown"" orientation=""landscape"" zoom=""50"">" & breaks &
             "<hyperlink ref=""D2"" address=""http://d.example.com""/><hyperlink ref=""A12"" address=""http://e.example.com""/></worksheet>" &
             "<worksheet name=""Fit"" zoom=""false""><cell ref=""A1"">f</cell><hyperlink ref=""A1"" address=""http://f.example.com""/></worksheet></workbook>"
-        runExcel(grid, "grid.xlsx", New Dictionary(Of String, String) From {{"engine", "EXCEL"}, {"ProcessExcelUrlHyperlinks", "true"}})
+        Dim result = runExcel(grid, "grid.xlsx", New Dictionary(Of String, String) From {{"engine", "EXCEL"}, {"ProcessExcelUrlHyperlinks", "true"}})
+        ' The link with a "|" is skipped, which leaves the step incomplete, with its output.
+        Assert.Equal("5", result("ErrorStatusCode"))
+        Assert.Equal("!csWordLinkCharacterError,bar,|", result("LastErrorDescription"))
+        Assert.Equal("application/postscript", result("OutFormat"))
         Dim ps As String = File.ReadAllText(m_dir & "out.ps")
         assertLink(ps, "http://a.example.com", 2, "a12")
         assertLink(ps, "http://b.example.com", 3, "d2")
