@@ -991,9 +991,9 @@ SAFE_EXIT:
 		//pre: The path is absolute path
 		public int CalculateSizeOnURL(ref CContext cContext, string path, ref float size, ref int doccount)
 		{
-			// The total is a float in KB, so above 2^24 KB (16 GB) it can no longer hold every
-			// whole KB.
-			float   size_long = 0;
+			// The total is summed in bytes and handed back as a float in KB, which above 2^24 KB
+			// (16 GB) can no longer hold every whole KB.
+			long    size_long = 0;
 			doccount    = 0;
 
 			try
@@ -1009,7 +1009,7 @@ SAFE_EXIT:
                 // not pass through CreatePathForWebservice.
                 string s = path.Replace("\\", "/");
                 // If the path does not resolve, item is null and the NullReferenceException is
-                // swallowed below, leaving size 0 and doccount 0.
+                // caught below, leaving size 0 and doccount 0 and returning 25001.
                 Item item = fileMgrService.resolvePath(s, null);
                 long[] nFolderIds           = new long[]{item.id}; //Current selection only
 
@@ -1047,12 +1047,9 @@ SAFE_EXIT:
                                 GarsaVik.Webservices.Search.NamedValue[] nameValueAttribute = results[j].requestedAttributes;
                                 foreach (GarsaVik.Webservices.Search.NamedValue fdk in nameValueAttribute)
                                 {
-                                    // Each value is converted to Int32 and divided by 1024 as
-                                    // integers before becoming float, so sizes sum in whole KB:
-                                    // 1500 bytes add 1 and 900 bytes add 0. A value above
-                                    // Int32.MaxValue throws OverflowException, which is swallowed,
-                                    // leaving the partial sum.
-                                    float tmp = System.Convert.ToInt32(fdk.value)/1024;
+                                    // Sizes are summed in bytes and turned into KB once, at the
+                                    // end: 1500 and 900 bytes give 2400/1024 KB.
+                                    long tmp = System.Convert.ToInt64(fdk.value);
                                     size_long = size_long + tmp;
                                 }
                             }
@@ -1066,17 +1063,18 @@ SAFE_EXIT:
 			catch(SoapException e)
 			{
 				e.ToString();
+				return 25001;
 			}
 			catch(Exception exp)
 			{
 				exp.ToString();
+				return 25001;
 			}
 			finally
 			{
-				// The finally block hands back whatever was summed, even after an exception. The
-				// method returns 25000 in every case, so the caller cannot tell a partial total
-				// from a full one.
-				size = size_long;
+				// The finally block hands back whatever was summed, even after an exception, which
+				// returns 25001 so the caller can tell a partial total from a full one.
+				size = size_long / 1024f;
 			}
 			return 25000;
 		}

@@ -10,11 +10,11 @@ namespace GarsaVik.WSOperationMgr
         /// <summary>
         /// Totals the sizes of the items found under the folder at path and counts them. size is in
         /// kilobytes and is written even when a call fails, so it holds whatever was summed before
-        /// the failure. doccount starts at 0.
+        /// the failure, which is then returned as E_CALCULATE_SIZE_FAILED. doccount starts at 0.
         /// </summary>
         public static int CalculateSizeOnURL(ref CContext cContext, string path, ref float  size,ref int doccount )
         {
-            float totalsize = 0;
+            long totalsize = 0;
             doccount = 0;
             try
             {
@@ -34,7 +34,7 @@ namespace GarsaVik.WSOperationMgr
 
                 long[] restrictionids = new long[1];
                 // A null result from resolvePath throws NullReferenceException here. The catch
-                // below handles it, leaving size and doccount at 0.
+                // below handles it, leaving size and doccount at 0 and returning the failure.
                 restrictionids[0] = folderItem.id;
 
                 // Preparing the search expression. Checking for any name under the folder 
@@ -67,7 +67,7 @@ namespace GarsaVik.WSOperationMgr
                     if (returnValue[i].name.Equals("SEARCH_RESULTS"))
                     {
                         // If value is not a Search.Item array this cast throws
-                        // InvalidCastException, which the catch below handles.
+                        // InvalidCastException, which the catch below returns as the failure.
                         GarsaVik.Webservices.Search.Item[] items = (GarsaVik.Webservices.Search.Item[])returnValue[i].value;
                         if (items != null)
                         {
@@ -77,11 +77,9 @@ namespace GarsaVik.WSOperationMgr
                                 // this is one value per item.
                                 foreach (GarsaVik.Webservices.Search.NamedValue val in items[j].requestedAttributes)
                                 {
-                                    // The division is integer before the float conversion, so each
-                                    // size is cut to whole kilobytes: 1500 bytes adds 1 and 1000
-                                    // adds 0. Convert.ToInt32 throws OverflowException above
-                                    // Int32.MaxValue, which ends the loop through the catch below.
-                                    float tmpSize = Convert.ToInt32(val.value) / 1024;
+                                    // Sizes are summed in bytes and turned into kilobytes once, at
+                                    // the end: 1500 and 1000 bytes give 2500/1024 KB.
+                                    long tmpSize = Convert.ToInt64(val.value);
                                     totalsize = totalsize + tmpSize;
                                 }
                             }
@@ -94,17 +92,18 @@ namespace GarsaVik.WSOperationMgr
             catch (SoapException ex)
             {
                 ex.ToString();
+                return (int)GarsaVik.WSOperationMgr.WSCalcSizeAndDocCountOpResult.E_CALCULATE_SIZE_FAILED;
             }
             catch (Exception ex)
             {
                 ex.ToString();
+                return (int)GarsaVik.WSOperationMgr.WSCalcSizeAndDocCountOpResult.E_CALCULATE_SIZE_FAILED;
             }
             finally
             {
                 // Runs on every path, so the caller always receives the sum reached so far.
-                size = totalsize;
+                size = totalsize / 1024f;
             }
-            // This code is returned on every path, including after a caught exception.
             return (int)GarsaVik.WSOperationMgr.WSCalcSizeAndDocCountOpResult.E_CALCULATE_SIZE_SUCCESSFULL;
 
         }
@@ -115,6 +114,7 @@ namespace GarsaVik.WSOperationMgr
     /// </summary>
     public enum WSCalcSizeAndDocCountOpResult
     {
-        E_CALCULATE_SIZE_SUCCESSFULL = TalveRa.Define.ErrorCode.WSF_SUCCESS
+        E_CALCULATE_SIZE_SUCCESSFULL = TalveRa.Define.ErrorCode.WSF_SUCCESS,
+        E_CALCULATE_SIZE_FAILED = TalveRa.Define.ErrorCode.WSF_FAILURE
     }
 }
