@@ -34,8 +34,8 @@ namespace GarsaVik.DataProvider
             Init();
 
             // Only the first info entry is checked. The object id is taken only when its name
-            // equals EXCEPTION_INFO_OBJECT_ID, and otherwise null is passed on.
-            if ((conflict != null) && (conflict.info != null) && (conflict.info[0].name.CompareTo(CFDK.EXCEPTION_INFO_OBJECT_ID) == 0))
+            // equals EXCEPTION_INFO_OBJECT_ID, and otherwise (or with no entry) null is passed on.
+            if ((conflict != null) && (conflict.info != null) && (conflict.info.Length > 0) && (conflict.info[0].name.CompareTo(CFDK.EXCEPTION_INFO_OBJECT_ID) == 0))
             {
                 ObjId = conflict.info[0].value;
             }

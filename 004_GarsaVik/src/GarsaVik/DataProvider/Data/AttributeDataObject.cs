@@ -96,7 +96,7 @@ namespace GarsaVik.DataProvider.Data
         public AttributeDataObject(long classId, HybridDictionary data1, HybridDictionary data2)
             : base(data1, null, data2)
         {
-            // Kept for getOverrideDef, which names this class as the override target.
+            // The class the attribute was read for; getOverrideDef is given its target class.
             m_ClassId = classId;
 
             // translate attribute enumeration from array of item to array of id.
@@ -268,9 +268,9 @@ namespace GarsaVik.DataProvider.Data
             if (args.Count == 0)
                 return null;
             // The class and attribute ids are appended only after the empty check, so they never
-            // make an otherwise empty spec count as an override. The target class comes from
-            // m_ClassId.
-            args.Add(new NamedValue(Attributes.ATTRIBUTE_OVERRIDE_CATEGORY_CLASS, m_ClassId));
+            // make an otherwise empty spec count as an override. The target class is the one
+            // the caller passes.
+            args.Add(new NamedValue(Attributes.ATTRIBUTE_OVERRIDE_CATEGORY_CLASS, classId));
             args.Add(new NamedValue(Attributes.ATTRIBUTE_OVERRIDE_ATTRIBUTE, getId()));
             NamedValue[] overrideSpec = (NamedValue[])args.ToArray(typeof(NamedValue));
 
@@ -724,9 +724,9 @@ namespace GarsaVik.DataProvider.Data
             {
                 String name = (String)attr.attributesMap()[Attributes.ATTRIBUTE_NAME];
                 Object value = valuesMap[name];
-                // valuesMap must hold a non-null entry under the attribute's name, or GetType
-                // throws. Item values are stored as their id, the same as defaults.
-                if (value.GetType() == typeof(Item))
+                // An attribute with no entry in valuesMap keeps a null value. Item values are
+                // stored as their id, the same as defaults.
+                if (value != null && value.GetType() == typeof(Item))
                     value = ((Item)value).getId();
                 data2.Add(ATTRIBUTE_VALUE, value);
             }

@@ -185,7 +185,7 @@ namespace GarsaVik.DataProvider.Data
 				hashMapData.Add(CATEGORY_PATH, categoryPath);
 				hashMapData.Add(CLASS_HIDDEN, classHidden);
 
-				catDosArr[doIndex] = new CategoryDataObject(hashMapData, catIds[doIndex]);
+				catDosArr[doIndex] = new CategoryDataObject(hashMapData, classId);
 			}
 			return catDosArr;
 		}

@@ -186,7 +186,7 @@ namespace GarsaVik.DataProvider.Data
 					Object key = tr.getAttributeName ();
 					Object uiKey = tr.getUIAttributeName();
 					
-					m_Map.Add(uiKey, tr.transform(((Data)m_Map[key]).read));
+					m_Map.Add(uiKey, new Data(tr.transform(((Data)m_Map[key]).read), null, null));
 				}
 			}
 		}

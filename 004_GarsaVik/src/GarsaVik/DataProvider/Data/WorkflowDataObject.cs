@@ -38,7 +38,8 @@ namespace GarsaVik.DataProvider.Data
         /// <summary>
         /// With an id, that configuration is read directly. Without one, the configuration is
         /// resolved from the selection and the operation. An operation other than upload, delete,
-        /// copy or move leaves the operation string empty.
+        /// copy or move leaves the operation string empty. With no configuration for them, null is
+        /// returned.
         /// </summary>
         public static WorkflowDataObject newWorkFlowConfig(ref CContext cContext, Object workflowConfigId, SessionCtx ctx)
         {
@@ -95,7 +96,7 @@ namespace GarsaVik.DataProvider.Data
                 }
 
             }
-            return new WorkflowDataObject(new HybridDictionary{
+            return workflowConfig == null ? null : new WorkflowDataObject(new HybridDictionary{
                 { Define.UNIQUE_KEY, workflowConfig.id.ToString() },
                 { Define.ID, workflowConfig.id },
                 { ATTRIBUTES, arraylist }

@@ -67,11 +67,10 @@ namespace GarsaVik.DataProvider.Utils
 
             if(metaClassIds == null)
             {
-                // Expects one of the two info keys to be present; the Length call needs a non-null
-                // array.
+                // Without the per-attribute list either, the ids stay null for the fallback below.
                 long[][] metaAttributeClassIds = (long[][])conflict.infoMap()[FdkConstants.EXCEPTION_INFO_MISSING_REQUIRED_METADATA_ATTRIBUTE_IDS];
-                metaClassIds = new long[metaAttributeClassIds.Length];
-                for(int i=0; i<metaAttributeClassIds.Length; i++)
+                metaClassIds = metaAttributeClassIds == null ? null : new long[metaAttributeClassIds.Length];
+                for(int i=0; metaClassIds != null && i<metaAttributeClassIds.Length; i++)
                 {
                     metaClassIds[i] = metaAttributeClassIds[i][0];
                 }
@@ -98,8 +97,8 @@ namespace GarsaVik.DataProvider.Utils
             if(metaClassIds == null)
             {
                 long[][] metaAttributeClassIds = (long[][])conflict.infoMap()[FdkConstants.EXCEPTION_INFO_MISSING_REQUIRED_METADATA_ATTRIBUTE_IDS];
-                metaClassIds = new long[metaAttributeClassIds.Length];
-                for(int i=0; i<metaAttributeClassIds.Length; i++)
+                metaClassIds = metaAttributeClassIds == null ? null : new long[metaAttributeClassIds.Length];
+                for(int i=0; metaClassIds != null && i<metaAttributeClassIds.Length; i++)
                 {
                     metaClassIds[i] = metaAttributeClassIds[i][0];
                 }
