@@ -19,6 +19,7 @@ namespace GarsaVik.WSOperationMgr
         private bool m_bShowSSOWindow;
         ManualResetEvent m_DocCompleteEvent; // block until the SSO page completes.
         ManualResetEvent m_BlockEvent; // block until the SSO form is closed.
+        bool m_bFormFailed; // the SSO form failed on the worker thread.
         CContext m_objCtx;
 
         private string m_UrlPath;
@@ -42,6 +43,7 @@ namespace GarsaVik.WSOperationMgr
                 // Both events must exist before Start, because the worker thread uses them.
                 m_DocCompleteEvent = new ManualResetEvent(false); // block until SSO Web page completes
                 m_BlockEvent = new ManualResetEvent(false); // block
+                m_bFormFailed = false;
                 t.Start();
 
                 // wait until the app completes.
@@ -49,9 +51,11 @@ namespace GarsaVik.WSOperationMgr
                 // Waits first for the page to signal completion and then for the form to close.
                 // The cookie is read only after both.
                 m_BlockEvent.WaitOne();
+                m_DocCompleteEvent.Close();
+                m_BlockEvent.Close();
 
                 sCookie = m_sCookie;
-                nret = TalveRa.Define.ErrorCode.NOERROR;
+                nret = m_bFormFailed ? TalveRa.Define.ErrorCode.ERROR_ODWS_UI_SSOCLASS : TalveRa.Define.ErrorCode.NOERROR;
             }
             catch (Exception)
             {
@@ -76,7 +80,9 @@ namespace GarsaVik.WSOperationMgr
             }
             catch (Exception)
             {
-                // Setting both events on failure keeps the caller from staying blocked.
+                // Setting both events on failure keeps the caller from staying blocked; the
+                // caller then returns the failure.
+                m_bFormFailed = true;
                 m_BlockEvent.Set();
                 m_DocCompleteEvent.Set();
                 m_sCookie = "";
@@ -101,14 +107,17 @@ namespace GarsaVik.WSOperationMgr
                 //call member function Work in created thread's processing area.
                 m_DocCompleteEvent = new ManualResetEvent(false); // block until SSO Web page completes
                 m_BlockEvent = new ManualResetEvent(false); // block
+                m_bFormFailed = false;
                 t.Start();
 
                 // wait until the app completes.
                 m_DocCompleteEvent.WaitOne();
                 m_BlockEvent.WaitOne();
+                m_DocCompleteEvent.Close();
+                m_BlockEvent.Close();
 
                 sCookie = m_sCookie;
-                nret = TalveRa.Define.ErrorCode.NOERROR;
+                nret = m_bFormFailed ? TalveRa.Define.ErrorCode.ERROR_ODWS_UI_SSOCLASS : TalveRa.Define.ErrorCode.NOERROR;
             }
             catch (Exception)
             {
@@ -132,6 +141,7 @@ namespace GarsaVik.WSOperationMgr
             }
             catch (Exception)
             {
+                m_bFormFailed = true;
                 m_BlockEvent.Set();
                 m_DocCompleteEvent.Set();
                 m_sCookie = "";
