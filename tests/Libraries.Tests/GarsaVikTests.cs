@@ -1,10 +1,14 @@
 using System;
+using System.Collections;
 using System.Collections.Specialized;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using System.Web.Services.Protocols;
 using System.Xml;
+using GarsaVik.DataProvider;
+using GarsaVik.DataProvider.Data;
+using GarsaVik.DataProvider.Transformers;
 using GarsaVik.Helper;
 using GarsaVik.Webservices;
 using GarsaVik.WebserviceWrappers;
@@ -93,13 +97,93 @@ public class GarsaVikTests : IDisposable
     }
 
     [Fact]
-    public void SizeCountsTheFolderTreesDocumentsInWholeKB()
+    public void SizeSumsTheFolderTreesDocumentsExactlyInKB()
     {
+        // 4096 + 1500 + 900 + 2600 bytes: the KB of the sum, not whole KB per document.
         float size = 0;
         int count = 0;
         Assert.Equal(25000, new WSFileOpsManager().CalculateSizeOnURL(ref ctx, "/Projects", ref size, ref count));
-        Assert.Equal(7f, size);
+        Assert.Equal(9096 / 1024f, size);
         Assert.Equal(4, count);
+
+        // A document over 2 GB (5,000,000,000 bytes in place of 2600) counts in full, in both forms.
+        WSManager.GetFileManager(ref ctx).updateDocument(14, WsUtil.newNamedValueArray(new object[,] { { "SIZE", 5000000000L } }), null);
+        Assert.Equal(25000, new WSFileOpsManager().CalculateSizeOnURL(ref ctx, "/Projects", ref size, ref count));
+        Assert.Equal(5000006496L / 1024f, size);
+        Assert.Equal(25000, WSFileOpsUtility.CalculateSizeOnURL(ref ctx, "/Projects", ref size, ref count));
+        Assert.Equal(5000006496L / 1024f, size);
+        Assert.Equal(4, count);
+
+        // A folder that does not resolve is a failure, not an empty folder.
+        Assert.Equal(25001, WSFileOpsUtility.CalculateSizeOnURL(ref ctx, "/Nope", ref size, ref count));
+    }
+
+    static object Value(NamedValue[] values, string name)
+    {
+        return Array.Find(values, nv => nv.name == name).value;
+    }
+
+    [Fact]
+    public void ADocumentsCategoriesLoadForTheirClassesWithTheirUnsetValues()
+    {
+        // invoice.doc's Invoice (260) and Review (261) categories; Invoice has a Customer, no Amount.
+        CommonManagerServiceWrapper cm = WSManager.GetCommonManager(ref ctx);
+        CategoryDataObject[] cats = CategoryDataObject.getCategories(ref cm, 41, new long[] { 260, 261 });
+
+        Assert.Equal(300L, Value((NamedValue[])cats[0].getCategoryDef().value, TalveRa.Define.Options.CATEGORY_ID));
+        Assert.Equal(310L, Value((NamedValue[])cats[1].getCategoryDef().value, TalveRa.Define.Options.CATEGORY_ID));
+        ArrayList attrs = (ArrayList)cats[0].get(MetadataDataObject.ATTRIBUTES);
+        Assert.Equal("Fabrikam", ((AttributeDataObject)attrs[0]).getAttributeValue());
+        Assert.Null(((AttributeDataObject)attrs[1]).getAttributeValue());
+    }
+
+    [Fact]
+    public void RequiredCategoriesADocumentHasFilledInAreNotOfferedAgain()
+    {
+        // invoice.doc gets the values its categories lack (Amount, Priority); /Invoices requires both.
+        Func<long, string, string, NamedValue[]> def = (cls, name, value) => WsUtil.newNamedValueArray(new object[,] {
+            { TalveRa.Define.Options.CATEGORY_ID, cls },
+            { TalveRa.Define.Options.CATEGORY_DEFINITION_ATTRIBUTES, WsUtil.newNamedValueArray(new object[,] { { name, value } }) } });
+        WSManager.GetFileManager(ref ctx).updateDocument(42, WsUtil.newNamedValueArray(new object[,] {
+            { TalveRa.Define.Options.CATEGORY_DEFINITION, def(300, "Amount", "120") },
+            { TalveRa.Define.Options.CATEGORY_DEFINITION, def(310, "Priority", "High") } }), null);
+
+        RequiredMetadataDataProvider provider = new RequiredMetadataDataProvider();
+        provider.initialize(ref ctx, null, new SessionCtx { OPERATION = "upload", SELECTIONID = 20, FILEID = 42 });
+        Assert.Empty(provider.getCategory());
+    }
+
+    [Fact]
+    public void WorkflowParametersComeFromTheSelectionsConfigurationWhereItHasOne()
+    {
+        // A conflict without info entries: the configuration is that of the selection, /Approvals.
+        WorkflowConflictResolutionDataProvider provider = new WorkflowConflictResolutionDataProvider();
+        provider.initialize(ref ctx, new FdkExceptionEntry { info = new NamedValue[0] }, new SessionCtx { OPERATION = "delete", SELECTIONID = 30 });
+        Assert.Equal(400L, provider.getWorkflow().get(TalveRa.Define.Attributes.ID));
+        Assert.Equal(5, provider.getWorkflow().getAttributes().Count);
+
+        // /Projects has no workflow for deleting.
+        Assert.Null(WorkflowDataObject.newWorkFlowConfig(ref ctx, null, new SessionCtx { OPERATION = "delete", SELECTIONID = 10 }));
+    }
+
+    [Fact]
+    public void AnAttributeOverrideTargetsTheClassItIsMadeFor()
+    {
+        AttributeDataObject attr = AttributeDataObject.newAttribute();
+        attr.setEffectivePrompt(false);
+        Assert.Equal(310L, Value((NamedValue[])attr.getOverrideDef(310).value, TalveRa.Define.Attributes.ATTRIBUTE_OVERRIDE_CATEGORY_CLASS));
+    }
+
+    sealed class Loaded : DataObject
+    {
+        public Loaded(HybridDictionary data, ArrayList transforms) : base(data, transforms, null) { }
+    }
+
+    [Fact]
+    public void ATransformedAttributeReadsAsItsValue()
+    {
+        Loaded item = new Loaded(new HybridDictionary { { TalveRa.Define.Attributes.TYPE, "DOCUMENT" } }, new ArrayList { AttributeTransformers.IS_DOCUMENT });
+        Assert.Equal(true, item.get("isDocument"));
     }
 
     [Fact]
