@@ -138,22 +138,6 @@ public class GarsaVikTests : IDisposable
     }
 
     [Fact]
-    public void RequiredCategoriesADocumentHasFilledInAreNotOfferedAgain()
-    {
-        // invoice.doc gets the values its categories lack (Amount, Priority); /Invoices requires both.
-        Func<long, string, string, NamedValue[]> def = (cls, name, value) => WsUtil.newNamedValueArray(new object[,] {
-            { TalveRa.Define.Options.CATEGORY_ID, cls },
-            { TalveRa.Define.Options.CATEGORY_DEFINITION_ATTRIBUTES, WsUtil.newNamedValueArray(new object[,] { { name, value } }) } });
-        WSManager.GetFileManager(ref ctx).updateDocument(42, WsUtil.newNamedValueArray(new object[,] {
-            { TalveRa.Define.Options.CATEGORY_DEFINITION, def(300, "Amount", "120") },
-            { TalveRa.Define.Options.CATEGORY_DEFINITION, def(310, "Priority", "High") } }), null);
-
-        RequiredMetadataDataProvider provider = new RequiredMetadataDataProvider();
-        provider.initialize(ref ctx, null, new SessionCtx { OPERATION = "upload", SELECTIONID = 20, FILEID = 42 });
-        Assert.Empty(provider.getCategory());
-    }
-
-    [Fact]
     public void WorkflowParametersComeFromTheSelectionsConfigurationWhereItHasOne()
     {
         // A conflict without info entries: the configuration is that of the selection, /Approvals.

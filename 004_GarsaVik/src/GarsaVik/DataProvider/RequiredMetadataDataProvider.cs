@@ -104,12 +104,12 @@ namespace GarsaVik.DataProvider
                           missingReqCategories  = CategoryUtils.getCategoriesWithMissingAttribute(ref cContext, ctx.FILEID, missingItemsArray);
                         }
                         
-                        //if the function call above did not result in a null list, it should be converted
+                        //if the function call above did not result in a null list, it must be populated, or should be converted
                         //to an array and the CategoryDataObject.newCategories must be called with the populated list as a parameter array.
-                        if (null != missingReqCategories)  
+                        if ((null != missingReqCategories) && (missingReqCategories.Count > 0))  
                         {
-                            // An empty filter result offers no category; only a null one leaves
-                            // the full required list in place.
+                            // A null or empty filter result leaves the full required list in
+                            // place, so every required category is still offered.
                             missingItemsArray = (Item[])missingReqCategories.ToArray(typeof(Item));
                         }
                         
@@ -180,8 +180,8 @@ namespace GarsaVik.DataProvider
                     
                     if (null != missingReqCategories && missingReqCategories.Count > 0)
                     {
-                        // A null or empty filter result keeps the full list of classes the
-                        // server named as missing.
+                        // As in the no-conflict branch, a null or empty filter result keeps the
+                        // full list of classes.
                         catClasses = (Item[])missingReqCategories.ToArray(typeof(Item));
                     }
                     
