@@ -89,7 +89,10 @@ public class TalvatoTests
         AttributeDataObject flag = Attr("Approved", 5, true), colour = Attr("Colour", 2, false);
         colour.setEnumerated(true);
         colour.setAttributeEnumeration(new string[] { "red", "green" });
-        MetadataDataObject[] cats = { Category(1, "Document", text, number), Category(2, "Review", flag, colour) };
+        // A date with no value shows and keeps the default it inherits.
+        AttributeDataObject due = Attr("Due", 1, false);
+        due.setAttributeEffectiveDefault(new DateTime(2020, 3, 4));
+        MetadataDataObject[] cats = { Category(1, "Document", text, number), Category(2, "Review", flag, colour, due) };
 
         CTalvato talvato = new CTalvato(null, (int)ConflictType.CONFLICT_METADATA, ref cContext, ref ctx);
         int ret = 0;
@@ -121,6 +124,53 @@ public class TalvatoTests
         Assert.Equal(12, number.getAttributeValue());
         Assert.Equal(true, flag.getAttributeValue());
         Assert.Equal("green", colour.getAttributeValue());
+        Assert.Equal(new DateTime(2020, 3, 4), due.getAttributeValue());
+    }
+
+    // The host's calls return: for a conflict type that opens no dialog, and when the dialog fails
+    // while the host waits for it.
+    [Fact]
+    public void HostCallsReturnForAnUnknownConflictTypeAndAFailedDialog()
+    {
+        CContext cContext = new CContext();
+        SessionCtx ctx = new SessionCtx();
+        ctx.OPERATION = OPERATIONS.COPY.ToString();
+        ctx.DSTUIPATH = "/Projects/plan.doc";
+        MetadataDataObject[] cats = { Category(1, "Document", Attr("Title", 2, true)) };
+        int ret = 0;
+        CTalvato none = new CTalvato(null, 2, ref cContext, ref ctx);
+        Thread host = new Thread(() => ret = none.SetCategoryConflictData(ref cats)) { IsBackground = true };
+        host.Start();
+        Assert.True(host.Join(30000));
+        Assert.Equal(25000, ret);
+
+        CTalvato talvato = new CTalvato(null, (int)ConflictType.CONFLICT_METADATA, ref cContext, ref ctx);
+        host = new Thread(() => ret = talvato.SetCategoryConflictData(ref cats)) { IsBackground = true };
+        host.Start();
+        Form form = OpenForm("MetadataConflictForm");
+        CellControl(form, 1, c => c.TextCtrl);
+        // An error in the dialog's message loop ends its ShowDialog.
+        form.Invoke((MethodInvoker)(() =>
+        {
+            System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer();
+            timer.Interval = 1;
+            timer.Tick += (s, e) => { timer.Stop(); throw new InvalidOperationException("dialog failed"); };
+            timer.Start();
+        }));
+        bool returned = host.Join(30000);
+        form.Dispose();
+        Assert.True(returned);
+        Assert.Equal(25003, ret);
+    }
+
+    [Fact]
+    public void WaitBarStoppedBeforeItsThreadRunsEnds()
+    {
+        CWaitThread wait = new CWaitThread(new ProgressCtrl(), new System.Drawing.Size(570, 408));
+        wait.Wait = false;
+        Thread bar = new Thread(wait.ThreadProc) { IsBackground = true };
+        bar.Start();
+        Assert.True(bar.Join(30000));
     }
 
     [Fact]
@@ -162,6 +212,59 @@ public class TalvatoTests
         }
     }
 
+    // The sign-in form: without a server it opens and navigates nowhere; made with the session
+    // context it keeps the caller's cookie and signals the caller's event with the server's.
+    [Fact]
+    public void SignInFormOpensWithoutAServerAndSignalsTheSessionContextsEvent()
+    {
+        Exception error = null;
+        Thread ui = new Thread(() =>
+        {
+            try
+            {
+                sso blank = new sso(false);
+                blank.Show();
+                blank.Close();
+            }
+            catch (Exception e) { error = e; }
+        }) { IsBackground = true };
+        ui.Start();
+        Assert.True(ui.Join(30000));
+        Assert.Null(error);
+
+        string content;
+        CContext cContext;
+        HttpListener server = StartServer(out content, out cContext);
+        try
+        {
+            ManualResetEvent signed = new ManualResetEvent(false);
+            SessionCtx ctx = new SessionCtx();
+            string cookie = "ODBSAMLToken1=earlier";
+            sso form = null;
+            ui = new Thread(() =>
+            {
+                try
+                {
+                    form = new sso(ref signed, ref cContext, ref ctx, ref cookie, false);
+                    Application.Run(form);
+                }
+                catch (Exception e) { error = e; }
+            }) { IsBackground = true };
+            ui.Start();
+            Assert.True(signed.WaitOne(30000));
+            Assert.True(ui.Join(30000));
+            Assert.Null(error);
+            Assert.Equal("ODBSAMLToken1=earlier", cookie);
+            Assert.StartsWith("ODBSAMLToken1=", form.m_sCookie);
+            Assert.NotEqual(cookie, form.m_sCookie);
+        }
+        finally
+        {
+            server.Stop();
+            File.Delete(content);
+        }
+    }
+
     // The content-server stand-in on a copy of its sample data, and a context for it.
     static HttpListener StartServer(out string content, out CContext cContext)
     {
@@ -178,11 +281,11 @@ public class TalvatoTests
         return ContentServer.Program.Start(content, port);
     }
 
-    static WorkflowAtrributeDataObject UserParameter(string name)
+    static WorkflowAtrributeDataObject Parameter(string name, string validator = "UserValidator")
     {
         HybridDictionary data = new HybridDictionary();
         data.Add(Attributes.WORKFLOW_PARAMETER_NAME, name);
-        data.Add(Attributes.WORKFLOW_PARAMETER_VALIDATOR_NAME, "UserValidator");
+        data.Add(Attributes.WORKFLOW_PARAMETER_VALIDATOR_NAME, validator);
         data.Add(Attributes.WORKFLOW_PARAMETER_REQUIRED, true);
         data.Add(Attributes.WORKFLOW_PARAMETER_PROMPTED, true);
         return new WorkflowAtrributeDataObject(data, 450);
@@ -200,7 +303,7 @@ public class TalvatoTests
             ctx.OPERATION = OPERATIONS.DELETE.ToString();
             ctx.SRCUIPATH = "/Approvals/contract.doc";
             HybridDictionary data = new HybridDictionary();
-            data.Add(WorkflowDataObject.ATTRIBUTES, new ArrayList { UserParameter("Approver"), UserParameter("Deputy") });
+            data.Add(WorkflowDataObject.ATTRIBUTES, new ArrayList { Parameter("Approver"), Parameter("Deputy") });
             WorkflowDataObject workflow = new WorkflowDataObject(data, 450);
 
             CTalvato talvato = new CTalvato(null, (int)ConflictType.CONFLICT_WORKFLOW, ref cContext, ref ctx);
@@ -227,6 +330,36 @@ public class TalvatoTests
             server.Stop();
             File.Delete(content);
         }
+    }
+
+    [Fact]
+    public void WorkflowDialogShowsAnHoursValueItCannotReadAndDrawsItsRows()
+    {
+        CContext cContext = new CContext();
+        SessionCtx ctx = new SessionCtx();
+        ctx.OPERATION = OPERATIONS.DELETE.ToString();
+        ctx.SRCUIPATH = "/Approvals/contract.doc";
+        WorkflowAtrributeDataObject reminder = Parameter("Reminder", "TimePeriodValidator");
+        reminder.setAttributeValue("soon Days");
+        HybridDictionary data = new HybridDictionary();
+        data.Add(WorkflowDataObject.ATTRIBUTES, new ArrayList { Parameter("Approver"), reminder });
+        WorkflowDataObject workflow = new WorkflowDataObject(data, 450);
+
+        CTalvato talvato = new CTalvato(null, (int)ConflictType.CONFLICT_WORKFLOW, ref cContext, ref ctx);
+        int ret = 0;
+        Thread host = new Thread(() => ret = talvato.SetWorkFlowConflictData(ref workflow)) { IsBackground = true };
+        host.Start();
+
+        Form form = OpenForm("WorkflowConflictForm");
+        Form box = OpenForm("MessageBoxForm");
+        Assert.NotEqual("", GetMessage(box));
+        box.Invoke((MethodInvoker)box.Close);
+        CellControl(form, 1, c => c.TextCtrl);
+        Assert.False((bool)form.Invoke((Func<bool>)(() => ((CGridControl)form.Controls["cGridControl"]).LockUpdates)));
+
+        Click(form, "cancel");
+        Assert.True(host.Join(30000));
+        Assert.Equal(25002, ret);
     }
 
     [Fact]
@@ -314,6 +447,36 @@ public class TalvatoTests
         Assert.False(grid.GetCell(1, 0).LabelCtrl.Visible);
         Assert.True(grid.GetCell(0, 0).LabelCtrl.Visible);
         form.Close();
+    }
+
+    [Fact]
+    public void ListCellSelectsItsDefaultWhenItPrefixesTwoItems()
+    {
+        object selected = null;
+        Thread ui = new Thread(() =>
+        {
+            Form form = new Form();
+            CGridControl grid = new CGridControl();
+            grid.Size = new System.Drawing.Size(300, 100);
+            form.Controls.Add(grid);
+            grid.AddRow();
+            grid.AddColumn();
+            CCell cell = grid.GetCell(0, 0);
+            cell.CtrlType = CCell.CTRLTYPE.LISTCTRL;
+            cell.Value = new ArrayList { "ab", "abc", "x" };
+            cell.DefValue = "ab";
+            form.Show();
+            for (int i = 0; i < 500 && cell.ListCtrl == null; i++)
+            {
+                Application.DoEvents();
+                Thread.Sleep(20);
+            }
+            selected = cell.ListCtrl.SelectedItem;
+            form.Close();
+        }) { IsBackground = true };
+        ui.Start();
+        Assert.True(ui.Join(30000));
+        Assert.StartsWith("ab", (string)selected);
     }
 
     // MessageBoxForm keeps its text in a field, not in a control.

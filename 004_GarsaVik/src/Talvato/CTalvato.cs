@@ -44,8 +44,10 @@ namespace Talvato
                 case (int)ConflictType.CONFLICT_WORKFLOW:
                     m_oConflictThread   = new Talvato.GridCtrl.CWorkflowConflictThread(ref m_oInitilized, pHwndParent, ref cContext, ref ctx);
                     break;
-                // For an unknown type no thread is started and both conflict fields stay null.
+                // For an unknown type no thread is started and both conflict fields stay null;
+                // the event is set, so the public methods return at once.
                 default:
+                    m_oInitilized.Set();
                     return;
             }
 

@@ -864,9 +864,10 @@ namespace Talvato.GridCtrl {
                             }
                         }
                         int nSel = -1;
+                        int nFirst = -1;
                         // FindString matches by prefix, ignoring case, searching after nSel and
                         // wrapping to the top. The loop ends when the search hits the first
-                        // selected index, finds nothing, or nSel has reached the last index.
+                        // match again, finds nothing, or nSel has reached the last index.
                         if (DefValue != null)
                         {
                             string str = DefValue.ToString();
@@ -879,9 +880,11 @@ namespace Talvato.GridCtrl {
                                 {
                                     if (m_oListBox.SelectedIndices.Count > 0)
                                     {
-                                        if (nSel == m_oListBox.SelectedIndices[0])
+                                        if (nSel == nFirst)
                                             break;
                                     }
+                                    else
+                                        nFirst = nSel;
 
                                     m_oListBox.SetSelected(nSel,true);
 

@@ -60,8 +60,8 @@ namespace Talvato.GridCtrl
         }
 
         /// <summary>
-        /// Setting false ends the bounce loop. updateWaitBar sets the flag to true on entry, so a
-        /// false set before the loop starts is lost.
+        /// Setting false ends the bounce loop. The constructor sets the flag to true, so a false
+        /// set before the loop starts ends it at once.
         /// </summary>
         public bool Wait
         {
@@ -77,7 +77,6 @@ namespace Talvato.GridCtrl
 
         public void updateWaitBar()
         {
-            m_bWaitEnd  = true;
             bool bInc=true;
 
             WaitBar.Visible = true;

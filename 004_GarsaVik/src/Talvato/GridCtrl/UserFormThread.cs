@@ -154,6 +154,10 @@ namespace Talvato.GridCtrl
             {
                 string strMessage = oException.Message;
                 m_nErrorRet = 25003;
+
+                // Releases a caller waiting in WaitForUserInput also when the dialog failed.
+                if (m_oUIEvent != null)
+                    m_oUIEvent.Set();
             }
         }
     }
@@ -226,6 +230,10 @@ namespace Talvato.GridCtrl
             {
                 string strMessage = oException.Message;
                 m_nErrorRet = 25003;
+
+                // Releases a caller waiting in WaitForUserInput also when the dialog failed.
+                if (m_oUIEvent != null)
+                    m_oUIEvent.Set();
             }
         }
     }

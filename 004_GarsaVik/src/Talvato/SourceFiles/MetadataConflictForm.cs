@@ -925,9 +925,9 @@ namespace Talvato.SourceFiles
 												{
 													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(obj.getAttributeValue());
 												}
-												else if(obj.getAttributeDefault() != null)
+												else if(obj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(obj.getAttributeDefault());													
+													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(obj.getAttributeEffectiveDefault());													
 												}
 												else
 												{

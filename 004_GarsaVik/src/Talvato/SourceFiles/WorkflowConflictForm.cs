@@ -840,7 +840,7 @@ namespace Talvato.SourceFiles
 			try
 			{
 				// Updates stay locked while rows and cells are built and are unlocked after the
-				// last row.
+				// last row, or in the catch below when building them fails.
 				cGridControl.LockUpdates = true;
 				if(m_objWorkflow == null) 
 				{
@@ -1234,7 +1234,10 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception e)
 			{
+				// The rows built before the error are drawn again, and the error is shown.
+				cGridControl.LockUpdates = false;
 				string strEx = e.Message;
+				MessageBox.Show(this, strEx, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 		

@@ -130,9 +130,10 @@ using TalveRa.DataStructures;
       InitializeComponent();
       InitializeSSOFormComponents();
       m_oInitilized = oInitEvent;
+      m_oEvent = oInitEvent;
       m_objCtx = cContext;
       m_oSessionctx = ctx;
-      sCookie = m_sCookie;
+      m_sCookie = sCookie;
       RetCode = 25002;
     }
 
@@ -202,6 +203,9 @@ using TalveRa.DataStructures;
       string sUrl;
       if (string.IsNullOrEmpty(m_sUrlPath))
       {
+        // The one-argument form has no server and no URL, so it navigates nowhere.
+        if (m_objCtx == null)
+          return;
         sUrl = m_objCtx.SRVURL + ":" + m_objCtx.PORT + "/content/app/explorerPage.jspx";      
       }
       else
