@@ -1189,12 +1189,11 @@ namespace Talvato.GridCtrl {
                                 if (myStream != null )
                                 {
                                     m_oImage = new Bitmap(myStream);
+                                    Color clrP = m_oImage.GetPixel(1,1);
+                                    m_oImage.MakeTransparent(clrP);
                                     // x centers the image within the cell width less the right
                                     // margin. Example: a cell 100 wide, a margin of 10 and an
                                     // image 32 wide give (100-10-32)/2 = 29 pixels right of nX.
-                                    g.DrawImage(m_oImage,nX+(rcBound.Width-m_nRightMargin-m_oImage.Size.Width)/2,nY+(rcBound.Height-m_oImage.Size.Height)/2,m_oImage.Size.Width,m_oImage.Size.Height);
-                                    Color clrP = m_oImage.GetPixel(1,1);
-                                    m_oImage.MakeTransparent(clrP);
                                     g.DrawImage(m_oImage,nX+(rcBound.Width-m_nRightMargin-m_oImage.Size.Width)/2,nY+(rcBound.Height-m_oImage.Size.Height)/2,m_oImage.Size.Width,m_oImage.Size.Height);
                                 }
                             }
@@ -1235,7 +1234,8 @@ namespace Talvato.GridCtrl {
             else
                 clrBack = m_clrBackGround;
             // The fill comes first so that the grid lines are drawn on top of the background.
-            g.FillRectangle(new SolidBrush(clrBack), rcBoundRect);
+            using (SolidBrush oBrush = new SolidBrush(clrBack))
+                g.FillRectangle(oBrush, rcBoundRect);
             // The grid's GridLine mode picks which edges may be drawn, and the cell's
             // GridLineStyle bits pick among those. Example: mode Horizontal with GRIDLINE_ALL
             // draws only top and bottom. Any mode other than the three tested draws no lines.

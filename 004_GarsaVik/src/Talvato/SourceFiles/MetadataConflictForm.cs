@@ -669,7 +669,7 @@ namespace Talvato.SourceFiles
 			try
 			{
 				// Grid updates stay locked while the rows are built and are released once the page
-				// is complete.
+				// is complete, or in the catch below when building it fails.
 				cGridControl.LockUpdates = true;
 				
 				if(m_CatDataObj == null)
@@ -978,6 +978,8 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception e)
 			{
+				// The rows built before the error are drawn again.
+				cGridControl.LockUpdates = false;
 				string sErr = e.Message;
 				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
@@ -1062,7 +1064,10 @@ namespace Talvato.SourceFiles
 										string strMsg = MSGBOX_ERROR_MSG;
 										System.Windows.Forms.MessageBox.Show(this, String.Format(strMsg, obj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 										this.cGridControl.EnsureVisible(cGridControl.GetCell(nRow, nCol));
-										this.cGridControl.GetCell(nRow, nCol).TextCtrl.Focus();
+										if(this.cGridControl.GetCell(nRow, nCol).TextCtrl != null)
+										{
+											this.cGridControl.GetCell(nRow, nCol).TextCtrl.Focus();
+										}
 										return false;
 									}
 								}

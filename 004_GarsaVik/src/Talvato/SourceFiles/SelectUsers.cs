@@ -380,6 +380,8 @@ namespace Talvato.SourceFiles
             catch (System.Exception)
             {
                 this.Cursor = prevCursor;
+                MessageBox.Show(m_objResMgr.GetString("SU_MSGBOX_SEARCH_ERROR"), this.Text,  
+                                MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
         }
 

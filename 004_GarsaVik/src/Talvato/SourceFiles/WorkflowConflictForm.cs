@@ -487,8 +487,8 @@ namespace Talvato.SourceFiles
 				
                 // Any exception from here on skips the rest of this block, including the icon and
                 // the wait bar. A missing key is one cause, because GetString then returns null.
-                // Strings not yet read keep their English defaults, and the catch still signals
-                // the init event.
+                // Strings not yet read keep their English defaults, and the catch still hides
+                // Submit and signals the init event.
                 this.Text = m_objResMgr.GetString("WF_FORM_TITLE").Replace("Contoso Drive", "Contoso WebCenter Content");
 				cancel.Text		= m_objResMgr.GetString("WF_BTN_CANCEL");
 				m_btnNext.Text	= m_objResMgr.GetString("WF_BTN_SUBMIT");
@@ -582,6 +582,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception ex)
 			{
+				m_btnNext.Hide();
 				if(m_oInitilized != null && !bInit)	
 				{
 					m_oInitilized.Set();
