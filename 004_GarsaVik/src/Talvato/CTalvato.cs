@@ -20,7 +20,7 @@ namespace Talvato
         private System.Threading.Thread m_oThread;
         private int m_nConflictType = (int)ConflictType.CONFLICT_METADATA;
         
-        protected ManualResetEvent m_oInitilized = null;
+        protected ManualResetEvent m_oInitialized = null;
 
         public CTalvato(IWin32Window pHwndParent, int nConflictType, ref CContext cContext, ref SessionCtx ctx)
         {
@@ -34,20 +34,20 @@ namespace Talvato
         {
             // Created unsignaled before the conflict thread exists, so the worker gets the same
             // event and the public methods have something to wait on.
-            m_oInitilized   = new ManualResetEvent(false);
+            m_oInitialized   = new ManualResetEvent(false);
 
             switch(m_nConflictType)
             {
                 case (int)ConflictType.CONFLICT_METADATA:
-                    m_oConflictThread   = new Talvato.GridCtrl.CMetadataConflictThread(ref m_oInitilized, pHwndParent, ref cContext, ref ctx);
+                    m_oConflictThread   = new Talvato.GridCtrl.CMetadataConflictThread(ref m_oInitialized, pHwndParent, ref cContext, ref ctx);
                     break;
                 case (int)ConflictType.CONFLICT_WORKFLOW:
-                    m_oConflictThread   = new Talvato.GridCtrl.CWorkflowConflictThread(ref m_oInitilized, pHwndParent, ref cContext, ref ctx);
+                    m_oConflictThread   = new Talvato.GridCtrl.CWorkflowConflictThread(ref m_oInitialized, pHwndParent, ref cContext, ref ctx);
                     break;
                 // For an unknown type no thread is started and both conflict fields stay null;
                 // the event is set, so the public methods return at once.
                 default:
-                    m_oInitilized.Set();
+                    m_oInitialized.Set();
                     return;
             }
 
@@ -62,11 +62,11 @@ namespace Talvato
             // Returned unchanged when no conflict thread was created.
             int nRetCode = RETCODE_DEFAULT;
             
-            if (m_oInitilized != null)
+            if (m_oInitialized != null)
             {
                 // Blocks until the event handed to the conflict thread is set, so data never
                 // reaches a form that is not ready.
-                m_oInitilized.WaitOne();
+                m_oInitialized.WaitOne();
 
                 if (m_oConflictThread != null)
                 {
@@ -82,9 +82,9 @@ namespace Talvato
         {
             int nRetCode = RETCODE_DEFAULT;
 
-            if (m_oInitilized != null)
+            if (m_oInitialized != null)
             {
-                m_oInitilized.WaitOne();
+                m_oInitialized.WaitOne();
 
                 if (m_oConflictThread != null)
                 {
@@ -97,10 +97,10 @@ namespace Talvato
 
         public void CloseUserForm()
         {
-            if (m_oInitilized != null)
+            if (m_oInitialized != null)
             {
                 // Waiting first keeps the close request from arriving before the form is ready.
-                m_oInitilized.WaitOne();
+                m_oInitialized.WaitOne();
 
                 if (m_oThread != null)
                 {

@@ -24,7 +24,7 @@ namespace Talvato.GridCtrl
         /// The managed ManualResetEvent used to notify when the form has been 
         /// initialized and is ready to receive data messages.
         /// </summary>
-        protected System.Threading.ManualResetEvent m_oInitilized;
+        protected System.Threading.ManualResetEvent m_oInitialized;
 
         protected IWin32Window m_pHwndParent;
         protected CContext m_oContext;
@@ -90,7 +90,7 @@ namespace Talvato.GridCtrl
         public CMetadataConflictThread(ref ManualResetEvent oInitFinished, IWin32Window pHwndParent, ref CContext cContext, ref SessionCtx ctx)
         {
             this.m_pHwndParent = pHwndParent;
-            this.m_oInitilized = oInitFinished;
+            this.m_oInitialized = oInitFinished;
 
             this.m_oContext = cContext;
             this.m_oSessionctx = ctx;
@@ -131,9 +131,9 @@ namespace Talvato.GridCtrl
         {
             try
             {
-                // The form receives m_oInitilized, through which it signals that it is ready to
+                // The form receives m_oInitialized, through which it signals that it is ready to
                 // receive data.
-                m_oForm = new MetadataConflictForm(ref m_oInitilized, ref m_oContext, ref m_oSessionctx);
+                m_oForm = new MetadataConflictForm(ref m_oInitialized, ref m_oContext, ref m_oSessionctx);
 
                 // ShowDialog blocks this thread until the dialog closes.
                 m_oForm.ShowDialog(m_pHwndParent);
@@ -175,7 +175,7 @@ namespace Talvato.GridCtrl
         public CWorkflowConflictThread(ref ManualResetEvent oInitFinished, IWin32Window pHwndParent, ref CContext cContext, ref SessionCtx ctx)
         {
             this.m_pHwndParent = pHwndParent;
-            this.m_oInitilized = oInitFinished;
+            this.m_oInitialized = oInitFinished;
 
             this.m_oContext = cContext;
             this.m_oSessionctx = ctx;
@@ -212,7 +212,7 @@ namespace Talvato.GridCtrl
         {
             try
             {
-                m_oForm = new WorkflowConflictForm(ref m_oInitilized, ref m_oContext, ref m_oSessionctx);
+                m_oForm = new WorkflowConflictForm(ref m_oInitialized, ref m_oContext, ref m_oSessionctx);
 
                 m_oForm.ShowDialog(m_pHwndParent);
 

@@ -39,7 +39,7 @@ namespace Talvato.SourceFiles
 		private System.Resources.ResourceManager m_objResMgr;
 		private GarsaVik.DataProvider.Data.MetadataDataObject[] m_CatDataObj;
 		private TalveRa.DataStructures.CContext m_objCtx;
-		protected System.Threading.ManualResetEvent m_oInitilized;
+		protected System.Threading.ManualResetEvent m_oInitialized;
         protected TalveRa.DataStructures.SessionCtx m_oSessionctx;
 		private string m_strFilePath = "";
 		
@@ -81,7 +81,7 @@ namespace Talvato.SourceFiles
 			InitializeComponent();
 			cGridControl.Dock = DockStyle.None;
 			
-			m_oInitilized = oInitEvent;
+			m_oInitialized = oInitEvent;
 			m_objCtx = cContext;
             m_oSessionctx = ctx;
 
@@ -610,9 +610,9 @@ namespace Talvato.SourceFiles
 				// This releases the thread waiting for the form to finish loading. The catch below
 				// also sets it if loading failed first, and bInitDone keeps it from being set
 				// twice.
-				if(m_oInitilized != null) 
+				if(m_oInitialized != null) 
 				{
-					m_oInitilized.Set();
+					m_oInitialized.Set();
 					bInitDone = true;
 				}				
 				
@@ -620,11 +620,11 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception ex)
 			{
-				if(m_oInitilized != null) 
+				if(m_oInitialized != null) 
 				{
 					if(!bInitDone) 
 					{
-						m_oInitilized.Set();
+						m_oInitialized.Set();
 					}
 				}
 

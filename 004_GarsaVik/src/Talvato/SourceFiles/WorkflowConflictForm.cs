@@ -36,7 +36,7 @@ namespace Talvato.SourceFiles
 		private ResourceManager m_objResMgr = null;
 		private WorkflowDataObject m_objWorkflow = null;
 		private CContext m_objCtx = null;
-        protected System.Threading.ManualResetEvent m_oInitilized = null;
+        protected System.Threading.ManualResetEvent m_oInitialized = null;
         protected SessionCtx m_oSessionctx = null;
 		private string m_strFilePath = "";
 		
@@ -122,7 +122,7 @@ namespace Talvato.SourceFiles
 			InitializeComponent();
             // Undocked so the grid keeps its designer position and size.
             cGridControl.Dock = DockStyle.None;
-			m_oInitilized = oInitEvent;
+			m_oInitialized = oInitEvent;
 			m_objCtx = cContext;
 			m_oSessionctx = ctx;
 			// For copy and move the header shows the destination path, and for every other
@@ -574,18 +574,18 @@ namespace Talvato.SourceFiles
 				// Tells whoever waits on the init event that the form has loaded. bInit keeps the
 				// catch from signalling a second time, and the catch signals too, so a failed load
 				// never leaves the waiter blocked.
-				if(m_oInitilized != null)
+				if(m_oInitialized != null)
 				{
-					m_oInitilized.Set();
+					m_oInitialized.Set();
 					bInit = true;
 				}
 			}
 			catch(Exception ex)
 			{
 				m_btnNext.Hide();
-				if(m_oInitilized != null && !bInit)	
+				if(m_oInitialized != null && !bInit)	
 				{
-					m_oInitilized.Set();
+					m_oInitialized.Set();
 				}
 				string sEx = ex.Message;
 				

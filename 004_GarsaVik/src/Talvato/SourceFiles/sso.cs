@@ -129,7 +129,7 @@ using TalveRa.DataStructures;
       }
       InitializeComponent();
       InitializeSSOFormComponents();
-      m_oInitilized = oInitEvent;
+      m_oInitialized = oInitEvent;
       m_oEvent = oInitEvent;
       m_objCtx = cContext;
       m_oSessionctx = ctx;
@@ -292,7 +292,7 @@ using TalveRa.DataStructures;
 
       public string m_sCookie;
       private CContext m_objCtx;
-      protected ManualResetEvent m_oInitilized;
+      protected ManualResetEvent m_oInitialized;
       protected SessionCtx m_oSessionctx;
       public bool m_bVisible;
       public ManualResetEvent m_oEvent;
