@@ -64,7 +64,7 @@ namespace Talvato.SourceFiles
 		private int m_nErrorRet = 25002;
 		private SelectUsers m_oSearchUsers;
 		
-		private System.Windows.Forms.Label m_oLableRequired;
+		private System.Windows.Forms.Label m_oLabelRequired;
 		private System.Windows.Forms.PictureBox m_oDocIcon;
 		private System.Windows.Forms.TextBox m_oPath;
 		private System.Windows.Forms.GroupBox groupBox3;
@@ -129,7 +129,7 @@ namespace Talvato.SourceFiles
 			this.m_lblQuickInfo = new System.Windows.Forms.Label();
 			this.m_lblCatName = new System.Windows.Forms.Label();
 			this.pictureBox1 = new System.Windows.Forms.PictureBox();
-			this.m_oLableRequired = new System.Windows.Forms.Label();
+			this.m_oLabelRequired = new System.Windows.Forms.Label();
 			this.m_oDocIcon = new System.Windows.Forms.PictureBox();
 			this.m_oPath = new System.Windows.Forms.TextBox();
 			this.groupBox3 = new System.Windows.Forms.GroupBox();
@@ -223,15 +223,15 @@ namespace Talvato.SourceFiles
 			this.pictureBox1.TabIndex = 8;
 			this.pictureBox1.TabStop = false;
 			//
-			// m_oLableRequired
+			// m_oLabelRequired
 			//
-			this.m_oLableRequired.FlatStyle = System.Windows.Forms.FlatStyle.System;
-			this.m_oLableRequired.Location = new System.Drawing.Point(16, 344);
-			this.m_oLableRequired.Name = "m_oLableRequired";
-			this.m_oLableRequired.Size = new System.Drawing.Size(176, 16);
-			this.m_oLableRequired.Text = "* Required";
-			this.m_oLableRequired.TabIndex = 7;
-			this.m_oLableRequired.Visible = false;
+			this.m_oLabelRequired.FlatStyle = System.Windows.Forms.FlatStyle.System;
+			this.m_oLabelRequired.Location = new System.Drawing.Point(16, 344);
+			this.m_oLabelRequired.Name = "m_oLabelRequired";
+			this.m_oLabelRequired.Size = new System.Drawing.Size(176, 16);
+			this.m_oLabelRequired.Text = "* Required";
+			this.m_oLabelRequired.TabIndex = 7;
+			this.m_oLabelRequired.Visible = false;
 			//
 			// m_oDocIcon
 			//
@@ -310,7 +310,7 @@ namespace Talvato.SourceFiles
 			this.Controls.Add(this.m_btnBack);
 			this.Controls.Add(this.m_btnNext);
 			this.Controls.Add(this.cGridControl);
-			this.Controls.Add(this.m_oLableRequired);
+			this.Controls.Add(this.m_oLabelRequired);
 			this.Controls.Add(this.groupBox3);
 			this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog;
 			this.Icon = ((System.Drawing.Icon)(resources.GetObject("$this.Icon")));
@@ -1141,8 +1141,8 @@ namespace Talvato.SourceFiles
 
 			m_lblQuickInfo.Show();
 			
-			this.m_oLableRequired.Show();	
-			this.m_oLableRequired.Text = m_objResMgr.GetString("BOTTOM_MSG_REQUIRED");
+			this.m_oLabelRequired.Show();	
+			this.m_oLabelRequired.Text = m_objResMgr.GetString("BOTTOM_MSG_REQUIRED");
 			
 			m_lblQuickInfo.Text = String.Format(BOTTOM_MSG, m_nPage + 1, m_nPageCount + 1);
 			

@@ -76,7 +76,7 @@ namespace Talvato.SourceFiles
 		 private System.Windows.Forms.PictureBox pictureBox1;
 		 private SelectUsers m_oSearchUsers = null;
 		 private System.Windows.Forms.FolderBrowserDialog m_oFolderBrowserDialog;
-		 private System.Windows.Forms.Label m_oLableRquired;
+		 private System.Windows.Forms.Label m_oLabelRequired;
 		 private System.Windows.Forms.PictureBox m_oDocIcon;
 		 private System.Windows.Forms.TextBox m_oPath;
         private System.Windows.Forms.GroupBox groupBox3;
@@ -169,7 +169,7 @@ namespace Talvato.SourceFiles
             this.WaitBar = new Talvato.SourceFiles.ProgressCtrl();
             this.cGridControl = new Talvato.GridCtrl.CGridControl();
             this.m_oFolderBrowserDialog = new System.Windows.Forms.FolderBrowserDialog();
-            this.m_oLableRquired = new System.Windows.Forms.Label();
+            this.m_oLabelRequired = new System.Windows.Forms.Label();
             this.m_oDocIcon = new System.Windows.Forms.PictureBox();
             this.m_oPath = new System.Windows.Forms.TextBox();
             this.groupBox3 = new System.Windows.Forms.GroupBox();
@@ -267,14 +267,14 @@ namespace Talvato.SourceFiles
             this.cGridControl.TabIndex = 0;
             this.cGridControl.ToolTips = true;
             // 
-            // m_oLableRquired
+            // m_oLabelRequired
             // 
-            this.m_oLableRquired.Location = new System.Drawing.Point(16, 336);
-            this.m_oLableRquired.Name = "m_oLableRquired";
-            this.m_oLableRquired.Size = new System.Drawing.Size(360, 23);
-            this.m_oLableRquired.TabIndex = 0;
-            this.m_oLableRquired.Text = "* Required";
-            this.m_oLableRquired.Visible = false;
+            this.m_oLabelRequired.Location = new System.Drawing.Point(16, 336);
+            this.m_oLabelRequired.Name = "m_oLabelRequired";
+            this.m_oLabelRequired.Size = new System.Drawing.Size(360, 23);
+            this.m_oLabelRequired.TabIndex = 0;
+            this.m_oLabelRequired.Text = "* Required";
+            this.m_oLabelRequired.Visible = false;
             // 
             // m_oDocIcon
             // 
@@ -315,7 +315,7 @@ namespace Talvato.SourceFiles
             this.ClientSize = new System.Drawing.Size(570, 408);
             this.Controls.Add(this.m_oPath);
             this.Controls.Add(this.m_oDocIcon);
-            this.Controls.Add(this.m_oLableRquired);
+            this.Controls.Add(this.m_oLabelRequired);
             this.Controls.Add(this.pictureBox1);
             this.Controls.Add(this.m_lbInstruction);
             this.Controls.Add(this.cancel);
@@ -796,8 +796,8 @@ namespace Talvato.SourceFiles
 			}
 			
 			m_lbInstruction.Show();
-			m_oLableRquired.Show();
-			m_oLableRquired.Text = m_objResMgr.GetString("BOTTOM_MSG_REQUIRED");
+			m_oLabelRequired.Show();
+			m_oLabelRequired.Text = m_objResMgr.GetString("BOTTOM_MSG_REQUIRED");
 			m_btnNext.Show();
 			m_lbInstruction.Text = m_objResMgr.GetString("WF_ENTER_MSG");
 
