@@ -641,7 +641,7 @@ namespace Talvato.SourceFiles
 			
 			if(this.Handle == (IntPtr) nParent)
 			{
-				Talvato.GridCtrl.Win32Calls.SendMessage(hWnd, 16, IntPtr.Zero, IntPtr.Zero);
+				Talvato.GridCtrl.Win32Calls.SendMessage(hWnd, Talvato.GridCtrl.Macro.WM_CLOSE, IntPtr.Zero, IntPtr.Zero);
 			}
 			// A nonzero return keeps EnumWindows enumerating all top-level windows.
 			return 1;
@@ -651,13 +651,13 @@ namespace Talvato.SourceFiles
 		{
 			// Before the form handles this message itself, it forwards the same message to every
 			// window whose parent is this form and to the user search dialog.
-			if (msg.Msg == 16)
+			if (msg.Msg == Talvato.GridCtrl.Macro.WM_CLOSE)
 			{
 				Talvato.GridCtrl.Win32Calls.EnumWindows(new EnumWindowsDelegate(EnumWindowsCallBackProc),0);
 				
 				if(m_oSearchUsers != null) 
 				{
-					Talvato.GridCtrl.Win32Calls.SendMessage(m_oSearchUsers.Handle, 16, IntPtr.Zero, IntPtr.Zero);
+					Talvato.GridCtrl.Win32Calls.SendMessage(m_oSearchUsers.Handle, Talvato.GridCtrl.Macro.WM_CLOSE, IntPtr.Zero, IntPtr.Zero);
 				}
 			}
 			base.WndProc (ref msg);
