@@ -365,7 +365,7 @@ namespace Talvato.SourceFiles
 
 						if(obj != null && CanRenderAttribute(ref obj)) 
 						{
-							if(obj.getAttributeType() == 6 && cGridControl.GetCell(nRow,1).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL)
+							if(obj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER && cGridControl.GetCell(nRow,1).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL)
 							{
 								// ItemData keeps the chosen user's id while Value shows the name.
 								// If the cell's text editor is open it is updated too, so the new
@@ -788,7 +788,7 @@ namespace Talvato.SourceFiles
 									{
 										switch(obj.getAttributeType())
 										{
-											case 8:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.MEMO:
 												cGridControl.GetCell(nRow, k).CtrlType  = Talvato.GridCtrl.CCell.CTRLTYPE.EDITLONGCTRL;
 
 												if(obj.getAttributeValue() != null) 
@@ -803,7 +803,7 @@ namespace Talvato.SourceFiles
 												cGridControl.GetCell(nRow,k).TipText = TOOLTIP_NUMERIC;
 											break;
 											
-											case 4:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.INTEGER:
 												cGridControl.GetCell(nRow, k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.EDITINTCTRL;
 
 												if(obj.getAttributeValue() != null) 
@@ -817,7 +817,7 @@ namespace Talvato.SourceFiles
 												cGridControl.GetCell(nRow,k).TipText = TOOLTIP_NUMERIC;
 											break;
 
-											case 3:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.FLOAT:
 												cGridControl.GetCell(nRow, k).CtrlType  = Talvato.GridCtrl.CCell.CTRLTYPE.EDITNUMCTRL;
 												
 												if(obj.getAttributeValue() != null) 
@@ -831,7 +831,7 @@ namespace Talvato.SourceFiles
 												cGridControl.GetCell(nRow,k).TipText = TOOLTIP_NUMERIC;
 											break;
 
-											case 2:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.STRING:
 												cGridControl.GetCell(nRow, k).CtrlType	= Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL;
 
 												if(obj.getAttributeValue() != null) 
@@ -849,7 +849,7 @@ namespace Talvato.SourceFiles
 												cGridControl.GetCell(nRow, k).TipText = TOOLTIP_STRING;
 											break;
 											
-											case 6:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER:
 												cGridControl.GetCell(nRow, k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL;
 																								
 												// The cell shows the user name and ItemData keeps
@@ -868,7 +868,7 @@ namespace Talvato.SourceFiles
 												cGridControl.GetCell(nRow, k).TipText = TOOLTIP_USER;
 											break;
 											
-											case 5:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.BOOLEAN:
 												cGridControl.GetCell(nRow, k).CtrlType	= Talvato.GridCtrl.CCell.CTRLTYPE.COMBOCTRL;												
 												ArrayList oBoolValues = new ArrayList(2);
 												
@@ -918,7 +918,7 @@ namespace Talvato.SourceFiles
 												cGridControl.GetCell(nRow, k).TipText = TOOLTIP_BOOL;
 											break;
 											
-											case 1:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.DATE:
 												cGridControl.GetCell(nRow, k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.DATETIMECTRL;
 												
 												if(obj.getAttributeValue() != null) 
@@ -946,7 +946,7 @@ namespace Talvato.SourceFiles
 									// The third column carries the user search button for user
 									// attributes and is an empty label for all others.
 									cGridControl.GetCell(nRow,k).m_objCol.Virtual = true;
-									if(obj.getAttributeType() == 6) 
+									if(obj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER) 
 									{
 										cGridControl.GetCell(nRow,k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.BUTTONCTRL;
 										cGridControl.GetCell(nRow,k).Value = "ODWSFramework.Resource.search.gif";
@@ -1014,7 +1014,7 @@ namespace Talvato.SourceFiles
 						
 						// The combo shows localized true/false text. It is mapped back to "True"
 						// or "False" before storing, and any other text is stored unchanged.
-						if(obj.getAttributeType() == 5) 
+						if(obj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.BOOLEAN) 
 						{
 							if(Convert.ToString(uiVal).Equals(this.m_objResMgr.GetString("CBO_TRUE"))) 
 							{
@@ -1039,7 +1039,7 @@ namespace Talvato.SourceFiles
 							}
 						}
 						
-						if(	(obj.getAttributeType() == 6) && 
+						if(	(obj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER) && 
 							(cGridControl.GetCell(nRow, nCol).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL) )
 						{
 							if(uiVal != null) 
