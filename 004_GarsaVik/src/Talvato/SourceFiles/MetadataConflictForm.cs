@@ -385,8 +385,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception e1)
 			{
-				string sErr = e1.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e1.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
 			}
 		}
@@ -448,8 +447,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(System.Exception e1)
 			{
-				string sErr = e1.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e1.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
 			}
 			
@@ -501,8 +499,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(System.Exception e1)
 			{
-				string sErr = e1.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e1.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
 
 			}
@@ -980,8 +977,7 @@ namespace Talvato.SourceFiles
 			{
 				// The rows built before the error are drawn again.
 				cGridControl.LockUpdates = false;
-				string sErr = e.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
 			}
 		}
@@ -1032,8 +1028,7 @@ namespace Talvato.SourceFiles
 						{
 							if(obj.isEffectiveRequired() && !cGridControl.GetCell(nRow, nCol).ValidateCellValue())
 							{
-								string strMsg = MSGBOX_ERROR_MSG;
-								System.Windows.Forms.MessageBox.Show(this, String.Format(strMsg, obj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+								System.Windows.Forms.MessageBox.Show(this, String.Format(MSGBOX_ERROR_MSG, obj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 								this.cGridControl.EnsureVisible(cGridControl.GetCell(nRow, nCol));
 								return false;
 							}
@@ -1061,8 +1056,7 @@ namespace Talvato.SourceFiles
 									}
 									else
 									{
-										string strMsg = MSGBOX_ERROR_MSG;
-										System.Windows.Forms.MessageBox.Show(this, String.Format(strMsg, obj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+										System.Windows.Forms.MessageBox.Show(this, String.Format(MSGBOX_ERROR_MSG, obj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 										this.cGridControl.EnsureVisible(cGridControl.GetCell(nRow, nCol));
 										if(this.cGridControl.GetCell(nRow, nCol).TextCtrl != null)
 										{
@@ -1098,8 +1092,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception e)
 			{
-				string sErr = e.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return false;
 				
 			}
@@ -1185,8 +1178,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception e)
 			{
-				string sErr = e.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
 
 			}	

@@ -696,9 +696,7 @@ namespace Talvato.SourceFiles
 				// below.
 				if(attributeObj.isRequired() == true && cGridControl.GetCell(i,j).ValidateCellValue() == false)
 				{
-					string strMsg = MSGBOX_ERROR_MSG;
-					
-					MessageBox.Show(this, string.Format(strMsg,GetDisplayName(attributeObj.getAttributeName()) ), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+					MessageBox.Show(this, string.Format(MSGBOX_ERROR_MSG,GetDisplayName(attributeObj.getAttributeName()) ), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
 					cGridControl.EnsureVisible(cGridControl.GetCell(i,j));
 
 					return false;
@@ -736,9 +734,7 @@ namespace Talvato.SourceFiles
 					if(attributeObj.validateAttributeValue(ref m_objCtx, oValue) == false) 
 					{
 						cGridControl.GetCell(i, j).SetFocus();
-						string strMsg = MSGBOX_ERROR_MSG;
-						
-						MessageBox.Show(this, string.Format(strMsg,GetDisplayName(attributeObj.getAttributeName()) ), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+						MessageBox.Show(this, string.Format(MSGBOX_ERROR_MSG,GetDisplayName(attributeObj.getAttributeName()) ), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
 						cGridControl.EnsureVisible(cGridControl.GetCell(i,j));
 						return false;
 					}
@@ -1237,8 +1233,7 @@ namespace Talvato.SourceFiles
 			{
 				// The rows built before the error are drawn again, and the error is shown.
 				cGridControl.LockUpdates = false;
-				string strEx = e.Message;
-				MessageBox.Show(this, strEx, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+				MessageBox.Show(this, e.Message, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 		
