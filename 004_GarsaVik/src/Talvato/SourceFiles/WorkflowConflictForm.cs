@@ -514,9 +514,8 @@ namespace Talvato.SourceFiles
 				MSGBOX_ERROR_MSG = m_objResMgr.GetString("RC_MSGBOX_ERROR_MSG");
 				
 				//Draw icon
-				String strTemp = m_strFilePath;
                 // Slashes become backslashes for the shell icon lookup and for the path shown.
-                m_strFilePath = strTemp.Replace('/', '\\');
+                m_strFilePath = m_strFilePath.Replace('/', '\\');
                 // The icon and path text are only set when a service name exists; otherwise the
                 // path box keeps its designer text.
                 if (m_objCtx.SERVICENAME != null)
@@ -541,8 +540,7 @@ namespace Talvato.SourceFiles
 						// The native icon handle is released only when one was returned.
 						if(iconNativeHandle != new System.IntPtr(0))
 						{
-							Bitmap tempBmap = Bitmap.FromHicon(iconNativeHandle);
-							m_oDocIcon.Image = tempBmap;
+							m_oDocIcon.Image = Bitmap.FromHicon(iconNativeHandle);
 							//Free Native memory
 							Talvato.GridCtrl.ExtractImage.DestroyImage(iconNativeHandle);
 						}
