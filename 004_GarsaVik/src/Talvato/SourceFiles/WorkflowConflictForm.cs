@@ -1190,7 +1190,7 @@ namespace Talvato.SourceFiles
                                                 // The search button opens the user picker for this
                                                 // attribute type.
                                                 cGridControl.GetCell(curRow, j).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.BUTTONCTRL;
-                                                cGridControl.GetCell(curRow, j).Value = cGridControl.GetCell(curRow, j).Value = "ODWSFramework.Resource.search.gif";
+                                                cGridControl.GetCell(curRow, j).Value = "ODWSFramework.Resource.search.gif";
                                                 cGridControl.GetCell(curRow, j).m_evtClick = new System.EventHandler(this.FindUser_Click);
                                                 break;
                                             }
