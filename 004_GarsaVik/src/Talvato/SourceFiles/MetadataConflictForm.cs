@@ -515,7 +515,7 @@ namespace Talvato.SourceFiles
 				
 				Assembly myAssembly = System.Reflection.Assembly.GetExecutingAssembly();
 				
-				string sLangID = String.Format("talvato.{0}", Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
+				string sLangID = String.Format(Talvato.GridCtrl.Macro.RESOURCE_NAME, Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
 						
 				// Only English gets a region suffix: "en" gives "talvato.en-US", while "de" stays
 				// "talvato.de". The resource files are looked up next to the executing assembly.

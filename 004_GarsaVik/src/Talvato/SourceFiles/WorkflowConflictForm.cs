@@ -477,7 +477,7 @@ namespace Talvato.SourceFiles
 				// The resource base name is "talvato." plus the installed language, so "de" gives
 				// "talvato.de". Only "en" or "EN" becomes "talvato.en-US". The files are looked up in the
 				// folder of this assembly.
-				String strFilePath = String.Format("talvato.{0}", Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
+				String strFilePath = String.Format(Talvato.GridCtrl.Macro.RESOURCE_NAME, Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
 				
 				//Appending the United States identifier to make it region specific
 				if(Talvato.GridCtrl.RegUtil.GetInstalledLanguage() == "en" || Talvato.GridCtrl.RegUtil.GetInstalledLanguage() == "EN")
