@@ -515,16 +515,16 @@ namespace Talvato.SourceFiles
 				
 				Assembly myAssembly = System.Reflection.Assembly.GetExecutingAssembly();
 				
-				string sLangID = String.Format(Talvato.GridCtrl.Macro.RESOURCE_NAME, Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
+				string strResourceName = String.Format(Talvato.GridCtrl.Macro.RESOURCE_NAME, Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
 						
 				// Only English gets a region suffix: "en" gives "talvato.en-US", while "de" stays
 				// "talvato.de". The resource files are looked up next to the executing assembly.
 				if((Talvato.GridCtrl.RegUtil.GetInstalledLanguage() == "en") || (Talvato.GridCtrl.RegUtil.GetInstalledLanguage() == "EN"))
 				{
-					sLangID +="-US";
+					strResourceName +="-US";
 				}
 
-				m_objResMgr = ResourceManager.CreateFileBasedResourceManager(sLangID, Path.GetDirectoryName(myAssembly.Location), null);
+				m_objResMgr = ResourceManager.CreateFileBasedResourceManager(strResourceName, Path.GetDirectoryName(myAssembly.Location), null);
 
 				this.Text = m_objResMgr.GetString("RC_FORM_TITLE").Replace("Fabrikam Drive", "Fabrikam WebCenter Content");	
 				cancel.Text = m_objResMgr.GetString("RC_BTN_CANCEL");

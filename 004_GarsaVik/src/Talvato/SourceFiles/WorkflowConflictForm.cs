@@ -477,13 +477,13 @@ namespace Talvato.SourceFiles
 				// The resource base name is "talvato." plus the installed language, so "de" gives
 				// "talvato.de". Only "en" or "EN" becomes "talvato.en-US". The files are looked up in the
 				// folder of this assembly.
-				String strFilePath = String.Format(Talvato.GridCtrl.Macro.RESOURCE_NAME, Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
+				String strResourceName = String.Format(Talvato.GridCtrl.Macro.RESOURCE_NAME, Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
 				
 				//Appending the United States identifier to make it region specific
 				if(Talvato.GridCtrl.RegUtil.GetInstalledLanguage() == "en" || Talvato.GridCtrl.RegUtil.GetInstalledLanguage() == "EN")
-					strFilePath +="-US";
+					strResourceName +="-US";
 
-                m_objResMgr = ResourceManager.CreateFileBasedResourceManager(strFilePath, Path.GetDirectoryName(thisExe.Location), null);
+                m_objResMgr = ResourceManager.CreateFileBasedResourceManager(strResourceName, Path.GetDirectoryName(thisExe.Location), null);
 				
                 // Any exception from here on skips the rest of this block, including the icon and
                 // the wait bar. A missing key is one cause, because GetString then returns null.
