@@ -759,13 +759,13 @@ namespace Talvato.SourceFiles
 		public void CreateWaitBar()
 		{
 			m_objWait = new Talvato.GridCtrl.CWaitThread(WaitBar, this.Size);
-			Thread m_objThread = new Thread(new ThreadStart(m_objWait.ThreadProc));
+			Thread oThread = new Thread(new ThreadStart(m_objWait.ThreadProc));
 			
 			// Move the progress bar to the center of the form
 			WaitBar.Location = new Point(this.ClientRectangle.Left + this.ClientRectangle.Width/2 - WaitBar.ClientRectangle.Width/2, 
 				this.ClientRectangle.Top + this.ClientRectangle.Height/2 - WaitBar.ClientRectangle.Height/2);
 			
-			m_objThread.Start();
+			oThread.Start();
 		}
 		
 		/// <summary>
