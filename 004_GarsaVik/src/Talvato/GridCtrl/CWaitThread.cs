@@ -28,7 +28,7 @@ namespace Talvato.GridCtrl
         /// <summary>
         /// Its true when waiting otherwise false
         /// </summary>
-        private bool m_bWaitEnd;
+        private bool m_bWaiting;
 
         /// <summary>
         /// Progress Max length
@@ -44,7 +44,7 @@ namespace Talvato.GridCtrl
         {
             WaitBar = oProgbar;
             szParent = szLocation;
-            m_bWaitEnd = true;
+            m_bWaiting = true;
 
             // set default max length.
             m_nProgMax = 1000;
@@ -65,12 +65,12 @@ namespace Talvato.GridCtrl
         /// </summary>
         public bool Wait
         {
-            get { return m_bWaitEnd; }
+            get { return m_bWaiting; }
             set
             {
                 lock (this)
                 {
-                    m_bWaitEnd = value;
+                    m_bWaiting = value;
                 }
             }
         }
@@ -86,7 +86,7 @@ namespace Talvato.GridCtrl
 
             int nIncVal = 10;
             // It will loop until receive then set.
-            while (m_bWaitEnd)
+            while (m_bWaiting)
             {
                 if (bInc == true)
                 {
