@@ -39,11 +39,11 @@ namespace Talvato.GridCtrl
         /// Constructor. Initialize all the default values
         /// </summary>
         /// <param name="oProgbar">ProgressBar component</param>
-        /// <param name="szLocation">Parent form Size</param>
-        public CWaitThread(ProgressCtrl oProgbar, Size szLocation)
+        /// <param name="szParentSize">Parent form Size</param>
+        public CWaitThread(ProgressCtrl oProgbar, Size szParentSize)
         {
             WaitBar = oProgbar;
-            szParent = szLocation;
+            szParent = szParentSize;
             m_bWaiting = true;
 
             // set default max length.
