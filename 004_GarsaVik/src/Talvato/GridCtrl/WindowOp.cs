@@ -59,20 +59,20 @@ namespace Talvato.GridCtrl
             IntPtr nForeThreadID = GetWindowThreadProcessId(GetForegroundWindow(), IntPtr.Zero);
 
             //get the handle of thread which owns the window
-            IntPtr mAppThreadID = GetWindowThreadProcessId(this.m_hWnd, IntPtr.Zero);
+            IntPtr nAppThreadID = GetWindowThreadProcessId(this.m_hWnd, IntPtr.Zero);
 
             //if the thread which owns window is not the current thread
             //attach it
-            if (nForeThreadID != mAppThreadID)
+            if (nForeThreadID != nAppThreadID)
             {
                 //attach current window to the thread, and allow the thread to receive the signal
-                AttachThreadInput(nForeThreadID, mAppThreadID, 1);
+                AttachThreadInput(nForeThreadID, nAppThreadID, 1);
 
                 //let the window show on the active top between the attached thread
                 SetForegroundWindow(this.m_hWnd);
 
                 //detached it
-                AttachThreadInput(nForeThreadID, mAppThreadID, 0);
+                AttachThreadInput(nForeThreadID, nAppThreadID, 0);
             }
             //else,the thread which owns the window is the current thread,just make the target window to be the active one
             else
