@@ -1035,7 +1035,7 @@ namespace Talvato.GridCtrl {
                         // This captures RowCol as it is now, and a later change to RowCol does not
                         // reach an existing button's Tag. RowCol must therefore be set before the
                         // first draw; until then it is 0xffffffff.
-                        m_oButton.Tag = (uint)m_rowcol;
+                        m_oButton.Tag = m_rowcol;
                         
                         if ( m_objValue != null)
                         {

@@ -217,7 +217,7 @@ using TalveRa.DataStructures;
       // headers.
       object oUrl = sUrl;
       object oEmpty = "";
-      object nFlags = (int)0;
+      object nFlags = 0;
       axWebBrowserSSO.Navigate2( ref oUrl, ref nFlags, ref nFlags, ref oEmpty, ref oEmpty );
     } /// sso_Load
 
