@@ -1050,8 +1050,7 @@ namespace Talvato.GridCtrl {
                                 m_oButton.Image = m_oImage;
                                 // The color of pixel (1,1) becomes transparent, so the image must
                                 // be at least 2 by 2 pixels or GetPixel throws.
-                                Color clrP = m_oImage.GetPixel(1,1);
-                                m_oImage.MakeTransparent(clrP);
+                                m_oImage.MakeTransparent(m_oImage.GetPixel(1,1));
                                 m_oButton.Image = m_oImage;
                             }
                         }
@@ -1189,8 +1188,7 @@ namespace Talvato.GridCtrl {
                                 if (myStream != null )
                                 {
                                     m_oImage = new Bitmap(myStream);
-                                    Color clrP = m_oImage.GetPixel(1,1);
-                                    m_oImage.MakeTransparent(clrP);
+                                    m_oImage.MakeTransparent(m_oImage.GetPixel(1,1));
                                     // x centers the image within the cell width less the right
                                     // margin. Example: a cell 100 wide, a margin of 10 and an
                                     // image 32 wide give (100-10-32)/2 = 29 pixels right of nX.
