@@ -2,6 +2,7 @@ using System;
 using System.Windows.Forms;
 using System.Threading;
 using TalveRa.DataStructures;
+using TalveRa.Define;
 
 using GarsaVik.DataProvider.Data;
 
@@ -153,7 +154,7 @@ namespace Talvato.GridCtrl
             catch (Exception oException)
             {
                 string strMessage = oException.Message;
-                m_nErrorRet = 25003;
+                m_nErrorRet = ErrorCode.WSF_UNKNOWNERROR;
 
                 // Releases a caller waiting in WaitForUserInput also when the dialog failed.
                 if (m_oUIEvent != null)
@@ -229,7 +230,7 @@ namespace Talvato.GridCtrl
             catch (Exception oException)
             {
                 string strMessage = oException.Message;
-                m_nErrorRet = 25003;
+                m_nErrorRet = ErrorCode.WSF_UNKNOWNERROR;
 
                 // Releases a caller waiting in WaitForUserInput also when the dialog failed.
                 if (m_oUIEvent != null)

@@ -12,6 +12,7 @@ using System.Text;
 
 using GarsaVik.DataProvider;
 using GarsaVik.DataProvider.Data;
+using TalveRa.Define;
 
 namespace Talvato.SourceFiles
 {
@@ -61,7 +62,7 @@ namespace Talvato.SourceFiles
 		private string TOOLTIP_BOOL = "Bool";
 		private string TOOLTIP_DATE = "Date";
 		private string MSGBOX_ERROR_MSG = "Enter a valid value for: {0}";
-		private int m_nErrorRet = 25002;
+		private int m_nErrorRet = ErrorCode.WSF_CANCELLED;
 		private SelectUsers m_oSearchUsers;
 		
 		private System.Windows.Forms.Label m_oLabelRequired;
@@ -98,7 +99,7 @@ namespace Talvato.SourceFiles
 
 			// The form starts out holding the same code that Cancel sets, so any way of closing
 			// other than Finish reports the same result as Cancel.
-			RetCode = 25002;
+			RetCode = ErrorCode.WSF_CANCELLED;
 		}
 
 		/// <summary>
@@ -328,7 +329,7 @@ namespace Talvato.SourceFiles
 		#endregion
 		private void cancel_Click(object sender, System.EventArgs e)
 		{
-			RetCode = 25002;
+			RetCode = ErrorCode.WSF_CANCELLED;
 			this.Close();
 		}
 
@@ -341,7 +342,7 @@ namespace Talvato.SourceFiles
 				m_oSearchUsers = new SelectUsers(ref m_objCtx);
 				m_oSearchUsers.ShowDialog();
 			
-				if(m_oSearchUsers.RetCode != 25002)
+				if(m_oSearchUsers.RetCode != ErrorCode.WSF_CANCELLED)
 				{
 				
 					ArrayList aryAttrObjs = m_CatDataObj[m_nPage].getAttributes();
@@ -432,7 +433,7 @@ namespace Talvato.SourceFiles
 				}
 				else
 				{
-					RetCode = 25000;
+					RetCode = ErrorCode.WSF_SUCCESS;
 					this.Cursor = oOldCur;
 					Close();
 					return;
@@ -1049,7 +1050,7 @@ namespace Talvato.SourceFiles
 									// unchanged.
 									long lVal = GarsaVik.DataProvider.UserBrowseDataProvider.getUserIdFromName(ref m_objCtx, strVal);
 
-									if(lVal != 25014L)
+									if(lVal != ErrorCode.WSF_DONOTEXIST)
 									{
 										obj.setAttributeValue(lVal);
 										obj.setUserName(strVal);

@@ -8,6 +8,7 @@ using System.IO;
 using Talvato.GridCtrl;
 using TalveRa.Interface;
 using TalveRa.DataStructures;
+using TalveRa.Define;
 using TalveRa;
 
 namespace Talvato.SourceFiles
@@ -55,7 +56,7 @@ namespace Talvato.SourceFiles
             m_oContext = ctx;
             // Starts with the same code Cancel_Click sets, so closing the dialog without pressing
             // OK reports the same result as Cancel.
-            RetCode = 25002;
+            RetCode = ErrorCode.WSF_CANCELLED;
 		}
 
 		/// <summary>
@@ -350,7 +351,7 @@ namespace Talvato.SourceFiles
 
                 // A return of 25023 ends the search with a warning. The grid keeps its previous
                 // contents.
-                if ( dataProvider.initialize(ref m_oContext, null, sessionCtx) == 25023)
+                if ( dataProvider.initialize(ref m_oContext, null, sessionCtx) == (int)GarsaVik.DataProvider.Define.CDataProvider.PS_INPUT_INVALID)
                 {
                     MessageBox.Show(m_objResMgr.GetString("SU_MSGBOX_SEARCH_ERROR"), this.Text,  
                                     MessageBoxButtons.OK, MessageBoxIcon.Warning);
@@ -444,14 +445,14 @@ namespace Talvato.SourceFiles
                 }
             } // iRow
 
-            RetCode = 25000;
+            RetCode = ErrorCode.WSF_SUCCESS;
 
             Close();
         }
 
         private void Cancel_Click(object sender, System.EventArgs e)
         {
-            RetCode = 25002;
+            RetCode = ErrorCode.WSF_CANCELLED;
             Close();
         }
 

@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using System.Runtime.InteropServices;
 using System.Threading;
 using TalveRa.DataStructures;
+using TalveRa.Define;
 
   /// <summary>
   /// Summary description for sso.
@@ -134,7 +135,7 @@ using TalveRa.DataStructures;
       m_objCtx = cContext;
       m_oSessionctx = ctx;
       m_sCookie = sCookie;
-      RetCode = 25002;
+      RetCode = ErrorCode.WSF_CANCELLED;
     }
 
     /// <summary>
@@ -302,6 +303,6 @@ using TalveRa.DataStructures;
       /// Required designer variable.
       /// </summary>
       private System.ComponentModel.Container components = null;
-      private int m_nErrorRet = 25002;
+      private int m_nErrorRet = ErrorCode.WSF_CANCELLED;
   }
 } // namespace
