@@ -362,11 +362,11 @@ namespace Talvato.SourceFiles
 
 					while(ie.MoveNext())
 					{
-						AttributeDataObject obj = (AttributeDataObject)ie.Current;
+						AttributeDataObject attributeObj = (AttributeDataObject)ie.Current;
 
-						if(obj != null && CanRenderAttribute(ref obj)) 
+						if(attributeObj != null && CanRenderAttribute(ref attributeObj)) 
 						{
-							if(obj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER && cGridControl.GetCell(nRow,1).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL)
+							if(attributeObj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER && cGridControl.GetCell(nRow,1).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL)
 							{
 								// ItemData keeps the chosen user's id while Value shows the name.
 								// If the cell's text editor is open it is updated too, so the new
@@ -687,9 +687,9 @@ namespace Talvato.SourceFiles
 				int nRows = 0;
 				while(ie.MoveNext())
 				{
-					AttributeDataObject obj = (AttributeDataObject)ie.Current;
+					AttributeDataObject attributeObj = (AttributeDataObject)ie.Current;
 
-					if(CanRenderAttribute(ref obj)) 
+					if(CanRenderAttribute(ref attributeObj)) 
 					{
 						nRows++;
 					}
@@ -728,9 +728,9 @@ namespace Talvato.SourceFiles
 				// maps to the n-th renderable attribute.
 				while(ie.MoveNext())
 				{
-					AttributeDataObject obj = (AttributeDataObject)ie.Current;
+					AttributeDataObject attributeObj = (AttributeDataObject)ie.Current;
 
-					if(obj != null && CanRenderAttribute(ref obj)) 
+					if(attributeObj != null && CanRenderAttribute(ref attributeObj)) 
 					{
 						for(int k = 0; k < nCols; k++)
 						{	
@@ -743,31 +743,31 @@ namespace Talvato.SourceFiles
 								case 0:
 									
 									cGridControl.GetCell(nRow, k).CtrlType	= Talvato.GridCtrl.CCell.CTRLTYPE.LABELCTRL;	
-									if(obj.isEffectiveRequired()) 
+									if(attributeObj.isEffectiveRequired()) 
 									{
 										string strLabel = "* ";
-										strLabel += obj.getAttributeDisplayName();
+										strLabel += attributeObj.getAttributeDisplayName();
 										cGridControl.GetCell(nRow, k).Value = strLabel;
 									}
 									else 
 									{
-										cGridControl.GetCell(nRow, k).Value = obj.getAttributeDisplayName();
+										cGridControl.GetCell(nRow, k).Value = attributeObj.getAttributeDisplayName();
 									}
 								break;
 
 								case 1:
-									if(obj.isEnumerated()) 
+									if(attributeObj.isEnumerated()) 
 									{
 										cGridControl.GetCell(nRow, k).CtrlType	= Talvato.GridCtrl.CCell.CTRLTYPE.COMBOCTRL;						
-										object oEnumeration = obj.getAttributeEnumeration();
+										object oEnumeration = attributeObj.getAttributeEnumeration();
 										
-										if(obj.getAttributeValue() != null) 
+										if(attributeObj.getAttributeValue() != null) 
 										{
-											cGridControl.GetCell(nRow,k).DefValue = obj.getAttributeValue();
+											cGridControl.GetCell(nRow,k).DefValue = attributeObj.getAttributeValue();
 										}
-										else if(obj.getAttributeEffectiveDefault() != null)
+										else if(attributeObj.getAttributeEffectiveDefault() != null)
 										{
-											cGridControl.GetCell(nRow,k).DefValue = obj.getAttributeEffectiveDefault();
+											cGridControl.GetCell(nRow,k).DefValue = attributeObj.getAttributeEffectiveDefault();
 										}
 										
 										// The leading empty entry lets the user leave the value
@@ -784,18 +784,18 @@ namespace Talvato.SourceFiles
 									}
 									else 
 									{
-										switch(obj.getAttributeType())
+										switch(attributeObj.getAttributeType())
 										{
 											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.MEMO:
 												cGridControl.GetCell(nRow, k).CtrlType  = Talvato.GridCtrl.CCell.CTRLTYPE.EDITLONGCTRL;
 
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeValue();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeValue();
 												} 
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeEffectiveDefault();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeEffectiveDefault();
 												}
 												
 												cGridControl.GetCell(nRow,k).TipText = TOOLTIP_NUMERIC;
@@ -804,13 +804,13 @@ namespace Talvato.SourceFiles
 											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.INTEGER:
 												cGridControl.GetCell(nRow, k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.EDITINTCTRL;
 
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeValue();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeValue();
 												} 
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeEffectiveDefault();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeEffectiveDefault();
 												}
 												cGridControl.GetCell(nRow,k).TipText = TOOLTIP_NUMERIC;
 											break;
@@ -818,13 +818,13 @@ namespace Talvato.SourceFiles
 											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.FLOAT:
 												cGridControl.GetCell(nRow, k).CtrlType  = Talvato.GridCtrl.CCell.CTRLTYPE.EDITNUMCTRL;
 												
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeValue();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeValue();
 												} 
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeEffectiveDefault();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeEffectiveDefault();
 												}
 												cGridControl.GetCell(nRow,k).TipText = TOOLTIP_NUMERIC;
 											break;
@@ -832,13 +832,13 @@ namespace Talvato.SourceFiles
 											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.STRING:
 												cGridControl.GetCell(nRow, k).CtrlType	= Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL;
 
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
-													cGridControl.GetCell(nRow, k).Value = obj.getAttributeValue();
+													cGridControl.GetCell(nRow, k).Value = attributeObj.getAttributeValue();
 												} 
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow, k).Value = obj.getAttributeEffectiveDefault();
+													cGridControl.GetCell(nRow, k).Value = attributeObj.getAttributeEffectiveDefault();
 												}
 												else 
 												{
@@ -852,10 +852,10 @@ namespace Talvato.SourceFiles
 																								
 												// The cell shows the user name and ItemData keeps
 												// the stored value. Without a name both are cleared.
-												if(obj.getUserName() != null) 
+												if(attributeObj.getUserName() != null) 
 												{
-													cGridControl.GetCell(nRow, k).Value = obj.getUserName();
-													cGridControl.GetCell(nRow, 1).ItemData = obj.getAttributeValue();
+													cGridControl.GetCell(nRow, k).Value = attributeObj.getUserName();
+													cGridControl.GetCell(nRow, 1).ItemData = attributeObj.getAttributeValue();
 
 												}
 												else 
@@ -870,37 +870,37 @@ namespace Talvato.SourceFiles
 												cGridControl.GetCell(nRow, k).CtrlType	= Talvato.GridCtrl.CCell.CTRLTYPE.COMBOCTRL;												
 												ArrayList oBoolValues = new ArrayList(2);
 												
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
 													// Stored booleans are compared case-insensitively
 													// and shown as the localized combo entries that
 													// SetAttributeValue maps back.
-													if(obj.getAttributeValue().ToString().ToLower() == "true") 
+													if(attributeObj.getAttributeValue().ToString().ToLower() == "true") 
 													{
 														cGridControl.GetCell(nRow, k).DefValue = m_objResMgr.GetString("CBO_TRUE");												
 													}
-													else if(obj.getAttributeValue().ToString().ToLower() == "false")
+													else if(attributeObj.getAttributeValue().ToString().ToLower() == "false")
 													{
 														cGridControl.GetCell(nRow, k).DefValue = m_objResMgr.GetString("CBO_FALSE");																						
 													} 
 													else 
 													{
-														cGridControl.GetCell(nRow,k).DefValue = obj.getAttributeValue();													
+														cGridControl.GetCell(nRow,k).DefValue = attributeObj.getAttributeValue();													
 													}
 												} 
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													if(obj.getAttributeEffectiveDefault().ToString().ToLower() == "true") 
+													if(attributeObj.getAttributeEffectiveDefault().ToString().ToLower() == "true") 
 													{
 														cGridControl.GetCell(nRow, k).DefValue = m_objResMgr.GetString("CBO_TRUE");												
 													}
-													else if(obj.getAttributeEffectiveDefault().ToString().ToLower() == "false")
+													else if(attributeObj.getAttributeEffectiveDefault().ToString().ToLower() == "false")
 													{
 														cGridControl.GetCell(nRow, k).DefValue = m_objResMgr.GetString("CBO_FALSE");												
 													} 
 													else 
 													{
-														cGridControl.GetCell(nRow,k).DefValue = obj.getAttributeEffectiveDefault();
+														cGridControl.GetCell(nRow,k).DefValue = attributeObj.getAttributeEffectiveDefault();
 													}
 												}
 												else
@@ -919,13 +919,13 @@ namespace Talvato.SourceFiles
 											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.DATE:
 												cGridControl.GetCell(nRow, k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.DATETIMECTRL;
 												
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
-													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(obj.getAttributeValue());
+													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(attributeObj.getAttributeValue());
 												}
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(obj.getAttributeEffectiveDefault());													
+													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(attributeObj.getAttributeEffectiveDefault());													
 												}
 												else
 												{
@@ -944,7 +944,7 @@ namespace Talvato.SourceFiles
 									// The third column carries the user search button for user
 									// attributes and is an empty label for all others.
 									cGridControl.GetCell(nRow,k).m_objCol.Virtual = true;
-									if(obj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER) 
+									if(attributeObj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER) 
 									{
 										cGridControl.GetCell(nRow,k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.BUTTONCTRL;
 										cGridControl.GetCell(nRow,k).Value = "ODWSFramework.Resource.search.gif";
@@ -1004,14 +1004,14 @@ namespace Talvato.SourceFiles
 				int nCol = 1;
 				while(ie.MoveNext())
 				{
-					AttributeDataObject obj = (AttributeDataObject)ie.Current;
-					if(obj != null && CanRenderAttribute(ref obj)) 
+					AttributeDataObject attributeObj = (AttributeDataObject)ie.Current;
+					if(attributeObj != null && CanRenderAttribute(ref attributeObj)) 
 					{
 					    object uiVal =  cGridControl.GetCell(nRow, nCol).Value;
 						
 						// The combo shows localized true/false text. It is mapped back to "True"
 						// or "False" before storing, and any other text is stored unchanged.
-						if(obj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.BOOLEAN) 
+						if(attributeObj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.BOOLEAN) 
 						{
 							if(Convert.ToString(uiVal).Equals(this.m_objResMgr.GetString("CBO_TRUE"))) 
 							{
@@ -1027,15 +1027,15 @@ namespace Talvato.SourceFiles
 						// empty. Next checks them and stays on the page at the first failure.
 						if(bValidate)
 						{
-							if(obj.isEffectiveRequired() && !cGridControl.GetCell(nRow, nCol).ValidateCellValue())
+							if(attributeObj.isEffectiveRequired() && !cGridControl.GetCell(nRow, nCol).ValidateCellValue())
 							{
-								System.Windows.Forms.MessageBox.Show(this, String.Format(MSGBOX_ERROR_MSG, obj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+								System.Windows.Forms.MessageBox.Show(this, String.Format(MSGBOX_ERROR_MSG, attributeObj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 								this.cGridControl.EnsureVisible(cGridControl.GetCell(nRow, nCol));
 								return false;
 							}
 						}
 						
-						if(	(obj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER) && 
+						if(	(attributeObj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER) && 
 							(cGridControl.GetCell(nRow, nCol).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL) )
 						{
 							if(uiVal != null) 
@@ -1052,12 +1052,12 @@ namespace Talvato.SourceFiles
 
 									if(lVal != ErrorCode.WSF_DONOTEXIST)
 									{
-										obj.setAttributeValue(lVal);
-										obj.setUserName(strVal);
+										attributeObj.setAttributeValue(lVal);
+										attributeObj.setUserName(strVal);
 									}
 									else
 									{
-										System.Windows.Forms.MessageBox.Show(this, String.Format(MSGBOX_ERROR_MSG, obj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+										System.Windows.Forms.MessageBox.Show(this, String.Format(MSGBOX_ERROR_MSG, attributeObj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 										this.cGridControl.EnsureVisible(cGridControl.GetCell(nRow, nCol));
 										if(this.cGridControl.GetCell(nRow, nCol).TextCtrl != null)
 										{
@@ -1077,7 +1077,7 @@ namespace Talvato.SourceFiles
 								// Required ones have already been caught above when validating.
 								if(cGridControl.GetCell(nRow, nCol).ValidateCellValue())
 								{
-									obj.setAttributeValue(uiVal);								
+									attributeObj.setAttributeValue(uiVal);								
 								}
 							}
 						}
