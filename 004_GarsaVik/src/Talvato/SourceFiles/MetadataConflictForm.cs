@@ -1048,11 +1048,11 @@ namespace Talvato.SourceFiles
 									// result of 25014 blocks leaving the page. Any other result is
 									// stored with the name, and an empty name leaves the attribute
 									// unchanged.
-									long lVal = GarsaVik.DataProvider.UserBrowseDataProvider.getUserIdFromName(ref m_objCtx, strVal);
+									long lUserID = GarsaVik.DataProvider.UserBrowseDataProvider.getUserIdFromName(ref m_objCtx, strVal);
 
-									if(lVal != ErrorCode.WSF_DONOTEXIST)
+									if(lUserID != ErrorCode.WSF_DONOTEXIST)
 									{
-										attributeObj.setAttributeValue(lVal);
+										attributeObj.setAttributeValue(lUserID);
 										attributeObj.setUserName(strVal);
 									}
 									else
