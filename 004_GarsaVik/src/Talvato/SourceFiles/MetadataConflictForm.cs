@@ -333,7 +333,7 @@ namespace Talvato.SourceFiles
 			this.Close();
 		}
 
-		private void Button_Click(object sender, System.EventArgs e)
+		private void FindUser_Click(object sender, System.EventArgs e)
 		{
 			uint nRowCol = ((uint)((System.Windows.Forms.Button)sender).Tag);
 
@@ -948,7 +948,7 @@ namespace Talvato.SourceFiles
 									{
 										cGridControl.GetCell(nRow,k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.BUTTONCTRL;
 										cGridControl.GetCell(nRow,k).Value = "ODWSFramework.Resource.search.gif";
-										cGridControl.GetCell(nRow,k).m_evtClick = new EventHandler(Button_Click);
+										cGridControl.GetCell(nRow,k).m_evtClick = new EventHandler(FindUser_Click);
 									}
 									else 
 									{
