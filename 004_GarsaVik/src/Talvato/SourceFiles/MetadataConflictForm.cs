@@ -12,6 +12,7 @@ using System.Text;
 
 using GarsaVik.DataProvider;
 using GarsaVik.DataProvider.Data;
+using TalveRa.Define;
 
 namespace Talvato.SourceFiles
 {
@@ -39,7 +40,7 @@ namespace Talvato.SourceFiles
 		private System.Resources.ResourceManager m_objResMgr;
 		private GarsaVik.DataProvider.Data.MetadataDataObject[] m_CatDataObj;
 		private TalveRa.DataStructures.CContext m_objCtx;
-		protected System.Threading.ManualResetEvent m_oInitilized;
+		protected System.Threading.ManualResetEvent m_oInitialized;
         protected TalveRa.DataStructures.SessionCtx m_oSessionctx;
 		private string m_strFilePath = "";
 		
@@ -61,10 +62,10 @@ namespace Talvato.SourceFiles
 		private string TOOLTIP_BOOL = "Bool";
 		private string TOOLTIP_DATE = "Date";
 		private string MSGBOX_ERROR_MSG = "Enter a valid value for: {0}";
-		private int m_nErrorRet = 25002;
+		private int m_nErrorRet = ErrorCode.WSF_CANCELLED;
 		private SelectUsers m_oSearchUsers;
 		
-		private System.Windows.Forms.Label m_oLableRequired;
+		private System.Windows.Forms.Label m_oLabelRequired;
 		private System.Windows.Forms.PictureBox m_oDocIcon;
 		private System.Windows.Forms.TextBox m_oPath;
 		private System.Windows.Forms.GroupBox groupBox3;
@@ -81,7 +82,7 @@ namespace Talvato.SourceFiles
 			InitializeComponent();
 			cGridControl.Dock = DockStyle.None;
 			
-			m_oInitilized = oInitEvent;
+			m_oInitialized = oInitEvent;
 			m_objCtx = cContext;
             m_oSessionctx = ctx;
 
@@ -98,7 +99,7 @@ namespace Talvato.SourceFiles
 
 			// The form starts out holding the same code that Cancel sets, so any way of closing
 			// other than Finish reports the same result as Cancel.
-			RetCode = 25002;
+			RetCode = ErrorCode.WSF_CANCELLED;
 		}
 
 		/// <summary>
@@ -129,7 +130,7 @@ namespace Talvato.SourceFiles
 			this.m_lblQuickInfo = new System.Windows.Forms.Label();
 			this.m_lblCatName = new System.Windows.Forms.Label();
 			this.pictureBox1 = new System.Windows.Forms.PictureBox();
-			this.m_oLableRequired = new System.Windows.Forms.Label();
+			this.m_oLabelRequired = new System.Windows.Forms.Label();
 			this.m_oDocIcon = new System.Windows.Forms.PictureBox();
 			this.m_oPath = new System.Windows.Forms.TextBox();
 			this.groupBox3 = new System.Windows.Forms.GroupBox();
@@ -223,15 +224,15 @@ namespace Talvato.SourceFiles
 			this.pictureBox1.TabIndex = 8;
 			this.pictureBox1.TabStop = false;
 			//
-			// m_oLableRequired
+			// m_oLabelRequired
 			//
-			this.m_oLableRequired.FlatStyle = System.Windows.Forms.FlatStyle.System;
-			this.m_oLableRequired.Location = new System.Drawing.Point(16, 344);
-			this.m_oLableRequired.Name = "m_oLableRequired";
-			this.m_oLableRequired.Size = new System.Drawing.Size(176, 16);
-			this.m_oLableRequired.Text = "* Required";
-			this.m_oLableRequired.TabIndex = 7;
-			this.m_oLableRequired.Visible = false;
+			this.m_oLabelRequired.FlatStyle = System.Windows.Forms.FlatStyle.System;
+			this.m_oLabelRequired.Location = new System.Drawing.Point(16, 344);
+			this.m_oLabelRequired.Name = "m_oLabelRequired";
+			this.m_oLabelRequired.Size = new System.Drawing.Size(176, 16);
+			this.m_oLabelRequired.Text = "* Required";
+			this.m_oLabelRequired.TabIndex = 7;
+			this.m_oLabelRequired.Visible = false;
 			//
 			// m_oDocIcon
 			//
@@ -310,7 +311,7 @@ namespace Talvato.SourceFiles
 			this.Controls.Add(this.m_btnBack);
 			this.Controls.Add(this.m_btnNext);
 			this.Controls.Add(this.cGridControl);
-			this.Controls.Add(this.m_oLableRequired);
+			this.Controls.Add(this.m_oLabelRequired);
 			this.Controls.Add(this.groupBox3);
 			this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog;
 			this.Icon = ((System.Drawing.Icon)(resources.GetObject("$this.Icon")));
@@ -328,11 +329,11 @@ namespace Talvato.SourceFiles
 		#endregion
 		private void cancel_Click(object sender, System.EventArgs e)
 		{
-			RetCode = 25002;
+			RetCode = ErrorCode.WSF_CANCELLED;
 			this.Close();
 		}
 
-		private void Button_Click(object sender, System.EventArgs e)
+		private void FindUser_Click(object sender, System.EventArgs e)
 		{
 			uint nRowCol = ((uint)((System.Windows.Forms.Button)sender).Tag);
 
@@ -341,7 +342,7 @@ namespace Talvato.SourceFiles
 				m_oSearchUsers = new SelectUsers(ref m_objCtx);
 				m_oSearchUsers.ShowDialog();
 			
-				if(m_oSearchUsers.RetCode != 25002)
+				if(m_oSearchUsers.RetCode != ErrorCode.WSF_CANCELLED)
 				{
 				
 					ArrayList aryAttrObjs = m_CatDataObj[m_nPage].getAttributes();
@@ -361,11 +362,11 @@ namespace Talvato.SourceFiles
 
 					while(ie.MoveNext())
 					{
-						AttributeDataObject obj = (AttributeDataObject)ie.Current;
+						AttributeDataObject attributeObj = (AttributeDataObject)ie.Current;
 
-						if(obj != null && CanRenderAttribute(ref obj)) 
+						if(attributeObj != null && CanRenderAttribute(ref attributeObj)) 
 						{
-							if(obj.getAttributeType() == 6 && cGridControl.GetCell(nRow,1).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL)
+							if(attributeObj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER && cGridControl.GetCell(nRow,1).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL)
 							{
 								// ItemData keeps the chosen user's id while Value shows the name.
 								// If the cell's text editor is open it is updated too, so the new
@@ -385,8 +386,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception e1)
 			{
-				string sErr = e1.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e1.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
 			}
 		}
@@ -433,7 +433,7 @@ namespace Talvato.SourceFiles
 				}
 				else
 				{
-					RetCode = 25000;
+					RetCode = ErrorCode.WSF_SUCCESS;
 					this.Cursor = oOldCur;
 					Close();
 					return;
@@ -448,8 +448,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(System.Exception e1)
 			{
-				string sErr = e1.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e1.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
 			}
 			
@@ -501,8 +500,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(System.Exception e1)
 			{
-				string sErr = e1.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e1.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
 
 			}
@@ -518,16 +516,16 @@ namespace Talvato.SourceFiles
 				
 				Assembly myAssembly = System.Reflection.Assembly.GetExecutingAssembly();
 				
-				string sLangID = String.Format("talvato.{0}", Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
+				string strResourceName = String.Format(Talvato.GridCtrl.Macro.RESOURCE_NAME, Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
 						
 				// Only English gets a region suffix: "en" gives "talvato.en-US", while "de" stays
 				// "talvato.de". The resource files are looked up next to the executing assembly.
 				if((Talvato.GridCtrl.RegUtil.GetInstalledLanguage() == "en") || (Talvato.GridCtrl.RegUtil.GetInstalledLanguage() == "EN"))
 				{
-					sLangID +="-US";
+					strResourceName +="-US";
 				}
 
-				m_objResMgr = ResourceManager.CreateFileBasedResourceManager(sLangID, Path.GetDirectoryName(myAssembly.Location), null);
+				m_objResMgr = ResourceManager.CreateFileBasedResourceManager(strResourceName, Path.GetDirectoryName(myAssembly.Location), null);
 
 				this.Text = m_objResMgr.GetString("RC_FORM_TITLE").Replace("Fabrikam Drive", "Fabrikam WebCenter Content");	
 				cancel.Text = m_objResMgr.GetString("RC_BTN_CANCEL");
@@ -610,9 +608,9 @@ namespace Talvato.SourceFiles
 				// This releases the thread waiting for the form to finish loading. The catch below
 				// also sets it if loading failed first, and bInitDone keeps it from being set
 				// twice.
-				if(m_oInitilized != null) 
+				if(m_oInitialized != null) 
 				{
-					m_oInitilized.Set();
+					m_oInitialized.Set();
 					bInitDone = true;
 				}				
 				
@@ -620,11 +618,11 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception ex)
 			{
-				if(m_oInitilized != null) 
+				if(m_oInitialized != null) 
 				{
 					if(!bInitDone) 
 					{
-						m_oInitilized.Set();
+						m_oInitialized.Set();
 					}
 				}
 
@@ -641,7 +639,7 @@ namespace Talvato.SourceFiles
 			
 			if(this.Handle == (IntPtr) nParent)
 			{
-				Talvato.GridCtrl.Win32Calls.SendMessage(hWnd, 16, IntPtr.Zero, IntPtr.Zero);
+				Talvato.GridCtrl.Win32Calls.SendMessage(hWnd, Talvato.GridCtrl.Macro.WM_CLOSE, IntPtr.Zero, IntPtr.Zero);
 			}
 			// A nonzero return keeps EnumWindows enumerating all top-level windows.
 			return 1;
@@ -651,13 +649,13 @@ namespace Talvato.SourceFiles
 		{
 			// Before the form handles this message itself, it forwards the same message to every
 			// window whose parent is this form and to the user search dialog.
-			if (msg.Msg == 16)
+			if (msg.Msg == Talvato.GridCtrl.Macro.WM_CLOSE)
 			{
 				Talvato.GridCtrl.Win32Calls.EnumWindows(new EnumWindowsDelegate(EnumWindowsCallBackProc),0);
 				
 				if(m_oSearchUsers != null) 
 				{
-					Talvato.GridCtrl.Win32Calls.SendMessage(m_oSearchUsers.Handle, 16, IntPtr.Zero, IntPtr.Zero);
+					Talvato.GridCtrl.Win32Calls.SendMessage(m_oSearchUsers.Handle, Talvato.GridCtrl.Macro.WM_CLOSE, IntPtr.Zero, IntPtr.Zero);
 				}
 			}
 			base.WndProc (ref msg);
@@ -689,9 +687,9 @@ namespace Talvato.SourceFiles
 				int nRows = 0;
 				while(ie.MoveNext())
 				{
-					AttributeDataObject obj = (AttributeDataObject)ie.Current;
+					AttributeDataObject attributeObj = (AttributeDataObject)ie.Current;
 
-					if(CanRenderAttribute(ref obj)) 
+					if(CanRenderAttribute(ref attributeObj)) 
 					{
 						nRows++;
 					}
@@ -730,9 +728,9 @@ namespace Talvato.SourceFiles
 				// maps to the n-th renderable attribute.
 				while(ie.MoveNext())
 				{
-					AttributeDataObject obj = (AttributeDataObject)ie.Current;
+					AttributeDataObject attributeObj = (AttributeDataObject)ie.Current;
 
-					if(obj != null && CanRenderAttribute(ref obj)) 
+					if(attributeObj != null && CanRenderAttribute(ref attributeObj)) 
 					{
 						for(int k = 0; k < nCols; k++)
 						{	
@@ -745,31 +743,31 @@ namespace Talvato.SourceFiles
 								case 0:
 									
 									cGridControl.GetCell(nRow, k).CtrlType	= Talvato.GridCtrl.CCell.CTRLTYPE.LABELCTRL;	
-									if(obj.isEffectiveRequired()) 
+									if(attributeObj.isEffectiveRequired()) 
 									{
 										string strLabel = "* ";
-										strLabel += obj.getAttributeDisplayName();
+										strLabel += attributeObj.getAttributeDisplayName();
 										cGridControl.GetCell(nRow, k).Value = strLabel;
 									}
 									else 
 									{
-										cGridControl.GetCell(nRow, k).Value = obj.getAttributeDisplayName();
+										cGridControl.GetCell(nRow, k).Value = attributeObj.getAttributeDisplayName();
 									}
 								break;
 
 								case 1:
-									if(obj.isEnumerated()) 
+									if(attributeObj.isEnumerated()) 
 									{
 										cGridControl.GetCell(nRow, k).CtrlType	= Talvato.GridCtrl.CCell.CTRLTYPE.COMBOCTRL;						
-										object oEnumeration = obj.getAttributeEnumeration();
+										object oEnumeration = attributeObj.getAttributeEnumeration();
 										
-										if(obj.getAttributeValue() != null) 
+										if(attributeObj.getAttributeValue() != null) 
 										{
-											cGridControl.GetCell(nRow,k).DefValue = obj.getAttributeValue();
+											cGridControl.GetCell(nRow,k).DefValue = attributeObj.getAttributeValue();
 										}
-										else if(obj.getAttributeEffectiveDefault() != null)
+										else if(attributeObj.getAttributeEffectiveDefault() != null)
 										{
-											cGridControl.GetCell(nRow,k).DefValue = obj.getAttributeEffectiveDefault();
+											cGridControl.GetCell(nRow,k).DefValue = attributeObj.getAttributeEffectiveDefault();
 										}
 										
 										// The leading empty entry lets the user leave the value
@@ -786,61 +784,61 @@ namespace Talvato.SourceFiles
 									}
 									else 
 									{
-										switch(obj.getAttributeType())
+										switch(attributeObj.getAttributeType())
 										{
-											case 8:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.MEMO:
 												cGridControl.GetCell(nRow, k).CtrlType  = Talvato.GridCtrl.CCell.CTRLTYPE.EDITLONGCTRL;
 
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeValue();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeValue();
 												} 
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeEffectiveDefault();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeEffectiveDefault();
 												}
 												
 												cGridControl.GetCell(nRow,k).TipText = TOOLTIP_NUMERIC;
 											break;
 											
-											case 4:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.INTEGER:
 												cGridControl.GetCell(nRow, k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.EDITINTCTRL;
 
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeValue();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeValue();
 												} 
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeEffectiveDefault();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeEffectiveDefault();
 												}
 												cGridControl.GetCell(nRow,k).TipText = TOOLTIP_NUMERIC;
 											break;
 
-											case 3:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.FLOAT:
 												cGridControl.GetCell(nRow, k).CtrlType  = Talvato.GridCtrl.CCell.CTRLTYPE.EDITNUMCTRL;
 												
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeValue();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeValue();
 												} 
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow,k).Value = obj.getAttributeEffectiveDefault();
+													cGridControl.GetCell(nRow,k).Value = attributeObj.getAttributeEffectiveDefault();
 												}
 												cGridControl.GetCell(nRow,k).TipText = TOOLTIP_NUMERIC;
 											break;
 
-											case 2:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.STRING:
 												cGridControl.GetCell(nRow, k).CtrlType	= Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL;
 
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
-													cGridControl.GetCell(nRow, k).Value = obj.getAttributeValue();
+													cGridControl.GetCell(nRow, k).Value = attributeObj.getAttributeValue();
 												} 
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow, k).Value = obj.getAttributeEffectiveDefault();
+													cGridControl.GetCell(nRow, k).Value = attributeObj.getAttributeEffectiveDefault();
 												}
 												else 
 												{
@@ -849,15 +847,15 @@ namespace Talvato.SourceFiles
 												cGridControl.GetCell(nRow, k).TipText = TOOLTIP_STRING;
 											break;
 											
-											case 6:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER:
 												cGridControl.GetCell(nRow, k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL;
 																								
 												// The cell shows the user name and ItemData keeps
 												// the stored value. Without a name both are cleared.
-												if(obj.getUserName() != null) 
+												if(attributeObj.getUserName() != null) 
 												{
-													cGridControl.GetCell(nRow, k).Value = obj.getUserName();
-													cGridControl.GetCell(nRow, 1).ItemData = obj.getAttributeValue();
+													cGridControl.GetCell(nRow, k).Value = attributeObj.getUserName();
+													cGridControl.GetCell(nRow, 1).ItemData = attributeObj.getAttributeValue();
 
 												}
 												else 
@@ -868,41 +866,41 @@ namespace Talvato.SourceFiles
 												cGridControl.GetCell(nRow, k).TipText = TOOLTIP_USER;
 											break;
 											
-											case 5:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.BOOLEAN:
 												cGridControl.GetCell(nRow, k).CtrlType	= Talvato.GridCtrl.CCell.CTRLTYPE.COMBOCTRL;												
 												ArrayList oBoolValues = new ArrayList(2);
 												
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
 													// Stored booleans are compared case-insensitively
 													// and shown as the localized combo entries that
 													// SetAttributeValue maps back.
-													if(obj.getAttributeValue().ToString().ToLower() == "true") 
+													if(attributeObj.getAttributeValue().ToString().ToLower() == "true") 
 													{
 														cGridControl.GetCell(nRow, k).DefValue = m_objResMgr.GetString("CBO_TRUE");												
 													}
-													else if(obj.getAttributeValue().ToString().ToLower() == "false")
+													else if(attributeObj.getAttributeValue().ToString().ToLower() == "false")
 													{
 														cGridControl.GetCell(nRow, k).DefValue = m_objResMgr.GetString("CBO_FALSE");																						
 													} 
 													else 
 													{
-														cGridControl.GetCell(nRow,k).DefValue = obj.getAttributeValue();													
+														cGridControl.GetCell(nRow,k).DefValue = attributeObj.getAttributeValue();													
 													}
 												} 
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													if(obj.getAttributeEffectiveDefault().ToString().ToLower() == "true") 
+													if(attributeObj.getAttributeEffectiveDefault().ToString().ToLower() == "true") 
 													{
 														cGridControl.GetCell(nRow, k).DefValue = m_objResMgr.GetString("CBO_TRUE");												
 													}
-													else if(obj.getAttributeEffectiveDefault().ToString().ToLower() == "false")
+													else if(attributeObj.getAttributeEffectiveDefault().ToString().ToLower() == "false")
 													{
 														cGridControl.GetCell(nRow, k).DefValue = m_objResMgr.GetString("CBO_FALSE");												
 													} 
 													else 
 													{
-														cGridControl.GetCell(nRow,k).DefValue = obj.getAttributeEffectiveDefault();
+														cGridControl.GetCell(nRow,k).DefValue = attributeObj.getAttributeEffectiveDefault();
 													}
 												}
 												else
@@ -918,16 +916,16 @@ namespace Talvato.SourceFiles
 												cGridControl.GetCell(nRow, k).TipText = TOOLTIP_BOOL;
 											break;
 											
-											case 1:
+											case (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.DATE:
 												cGridControl.GetCell(nRow, k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.DATETIMECTRL;
 												
-												if(obj.getAttributeValue() != null) 
+												if(attributeObj.getAttributeValue() != null) 
 												{
-													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(obj.getAttributeValue());
+													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(attributeObj.getAttributeValue());
 												}
-												else if(obj.getAttributeEffectiveDefault() != null)
+												else if(attributeObj.getAttributeEffectiveDefault() != null)
 												{
-													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(obj.getAttributeEffectiveDefault());													
+													cGridControl.GetCell(nRow, k).Value = Convert.ToDateTime(attributeObj.getAttributeEffectiveDefault());													
 												}
 												else
 												{
@@ -946,11 +944,11 @@ namespace Talvato.SourceFiles
 									// The third column carries the user search button for user
 									// attributes and is an empty label for all others.
 									cGridControl.GetCell(nRow,k).m_objCol.Virtual = true;
-									if(obj.getAttributeType() == 6) 
+									if(attributeObj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER) 
 									{
 										cGridControl.GetCell(nRow,k).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.BUTTONCTRL;
 										cGridControl.GetCell(nRow,k).Value = "ODWSFramework.Resource.search.gif";
-										cGridControl.GetCell(nRow,k).m_evtClick = new EventHandler(Button_Click);
+										cGridControl.GetCell(nRow,k).m_evtClick = new EventHandler(FindUser_Click);
 									}
 									else 
 									{
@@ -980,8 +978,7 @@ namespace Talvato.SourceFiles
 			{
 				// The rows built before the error are drawn again.
 				cGridControl.LockUpdates = false;
-				string sErr = e.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
 			}
 		}
@@ -1007,14 +1004,14 @@ namespace Talvato.SourceFiles
 				int nCol = 1;
 				while(ie.MoveNext())
 				{
-					AttributeDataObject obj = (AttributeDataObject)ie.Current;
-					if(obj != null && CanRenderAttribute(ref obj)) 
+					AttributeDataObject attributeObj = (AttributeDataObject)ie.Current;
+					if(attributeObj != null && CanRenderAttribute(ref attributeObj)) 
 					{
 					    object uiVal =  cGridControl.GetCell(nRow, nCol).Value;
 						
 						// The combo shows localized true/false text. It is mapped back to "True"
 						// or "False" before storing, and any other text is stored unchanged.
-						if(obj.getAttributeType() == 5) 
+						if(attributeObj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.BOOLEAN) 
 						{
 							if(Convert.ToString(uiVal).Equals(this.m_objResMgr.GetString("CBO_TRUE"))) 
 							{
@@ -1030,16 +1027,15 @@ namespace Talvato.SourceFiles
 						// empty. Next checks them and stays on the page at the first failure.
 						if(bValidate)
 						{
-							if(obj.isEffectiveRequired() && !cGridControl.GetCell(nRow, nCol).ValidateCellValue())
+							if(attributeObj.isEffectiveRequired() && !cGridControl.GetCell(nRow, nCol).ValidateCellValue())
 							{
-								string strMsg = MSGBOX_ERROR_MSG;
-								System.Windows.Forms.MessageBox.Show(this, String.Format(strMsg, obj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+								System.Windows.Forms.MessageBox.Show(this, String.Format(MSGBOX_ERROR_MSG, attributeObj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 								this.cGridControl.EnsureVisible(cGridControl.GetCell(nRow, nCol));
 								return false;
 							}
 						}
 						
-						if(	(obj.getAttributeType() == 6) && 
+						if(	(attributeObj.getAttributeType() == (int)CAttributeData.SEAB_GVT_CVT_META_TYPES.USER) && 
 							(cGridControl.GetCell(nRow, nCol).CtrlType == Talvato.GridCtrl.CCell.CTRLTYPE.EDITSTRCTRL) )
 						{
 							if(uiVal != null) 
@@ -1052,17 +1048,16 @@ namespace Talvato.SourceFiles
 									// result of 25014 blocks leaving the page. Any other result is
 									// stored with the name, and an empty name leaves the attribute
 									// unchanged.
-									long lVal = GarsaVik.DataProvider.UserBrowseDataProvider.getUserIdFromName(ref m_objCtx, strVal);
+									long lUserID = GarsaVik.DataProvider.UserBrowseDataProvider.getUserIdFromName(ref m_objCtx, strVal);
 
-									if(lVal != 25014L)
+									if(lUserID != ErrorCode.WSF_DONOTEXIST)
 									{
-										obj.setAttributeValue(lVal);
-										obj.setUserName(strVal);
+										attributeObj.setAttributeValue(lUserID);
+										attributeObj.setUserName(strVal);
 									}
 									else
 									{
-										string strMsg = MSGBOX_ERROR_MSG;
-										System.Windows.Forms.MessageBox.Show(this, String.Format(strMsg, obj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+										System.Windows.Forms.MessageBox.Show(this, String.Format(MSGBOX_ERROR_MSG, attributeObj.getAttributeDisplayName().ToString()), this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 										this.cGridControl.EnsureVisible(cGridControl.GetCell(nRow, nCol));
 										if(this.cGridControl.GetCell(nRow, nCol).TextCtrl != null)
 										{
@@ -1082,7 +1077,7 @@ namespace Talvato.SourceFiles
 								// Required ones have already been caught above when validating.
 								if(cGridControl.GetCell(nRow, nCol).ValidateCellValue())
 								{
-									obj.setAttributeValue(uiVal);								
+									attributeObj.setAttributeValue(uiVal);								
 								}
 							}
 						}
@@ -1098,8 +1093,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception e)
 			{
-				string sErr = e.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return false;
 				
 			}
@@ -1141,8 +1135,8 @@ namespace Talvato.SourceFiles
 
 			m_lblQuickInfo.Show();
 			
-			this.m_oLableRequired.Show();	
-			this.m_oLableRequired.Text = m_objResMgr.GetString("BOTTOM_MSG_REQUIRED");
+			this.m_oLabelRequired.Show();	
+			this.m_oLabelRequired.Text = m_objResMgr.GetString("BOTTOM_MSG_REQUIRED");
 			
 			m_lblQuickInfo.Text = String.Format(BOTTOM_MSG, m_nPage + 1, m_nPageCount + 1);
 			
@@ -1185,8 +1179,7 @@ namespace Talvato.SourceFiles
 			}
 			catch(Exception e)
 			{
-				string sErr = e.Message;
-				System.Windows.Forms.MessageBox.Show(this, sErr, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				System.Windows.Forms.MessageBox.Show(this, e.Message, this.Text, MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
 				return;
 
 			}	

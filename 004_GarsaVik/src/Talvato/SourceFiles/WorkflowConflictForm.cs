@@ -36,7 +36,7 @@ namespace Talvato.SourceFiles
 		private ResourceManager m_objResMgr = null;
 		private WorkflowDataObject m_objWorkflow = null;
 		private CContext m_objCtx = null;
-        protected System.Threading.ManualResetEvent m_oInitilized = null;
+        protected System.Threading.ManualResetEvent m_oInitialized = null;
         protected SessionCtx m_oSessionctx = null;
 		private string m_strFilePath = "";
 		
@@ -76,7 +76,7 @@ namespace Talvato.SourceFiles
 		 private System.Windows.Forms.PictureBox pictureBox1;
 		 private SelectUsers m_oSearchUsers = null;
 		 private System.Windows.Forms.FolderBrowserDialog m_oFolderBrowserDialog;
-		 private System.Windows.Forms.Label m_oLableRquired;
+		 private System.Windows.Forms.Label m_oLabelRequired;
 		 private System.Windows.Forms.PictureBox m_oDocIcon;
 		 private System.Windows.Forms.TextBox m_oPath;
         private System.Windows.Forms.GroupBox groupBox3;
@@ -122,7 +122,7 @@ namespace Talvato.SourceFiles
 			InitializeComponent();
             // Undocked so the grid keeps its designer position and size.
             cGridControl.Dock = DockStyle.None;
-			m_oInitilized = oInitEvent;
+			m_oInitialized = oInitEvent;
 			m_objCtx = cContext;
 			m_oSessionctx = ctx;
 			// For copy and move the header shows the destination path, and for every other
@@ -169,7 +169,7 @@ namespace Talvato.SourceFiles
             this.WaitBar = new Talvato.SourceFiles.ProgressCtrl();
             this.cGridControl = new Talvato.GridCtrl.CGridControl();
             this.m_oFolderBrowserDialog = new System.Windows.Forms.FolderBrowserDialog();
-            this.m_oLableRquired = new System.Windows.Forms.Label();
+            this.m_oLabelRequired = new System.Windows.Forms.Label();
             this.m_oDocIcon = new System.Windows.Forms.PictureBox();
             this.m_oPath = new System.Windows.Forms.TextBox();
             this.groupBox3 = new System.Windows.Forms.GroupBox();
@@ -267,14 +267,14 @@ namespace Talvato.SourceFiles
             this.cGridControl.TabIndex = 0;
             this.cGridControl.ToolTips = true;
             // 
-            // m_oLableRquired
+            // m_oLabelRequired
             // 
-            this.m_oLableRquired.Location = new System.Drawing.Point(16, 336);
-            this.m_oLableRquired.Name = "m_oLableRquired";
-            this.m_oLableRquired.Size = new System.Drawing.Size(360, 23);
-            this.m_oLableRquired.TabIndex = 0;
-            this.m_oLableRquired.Text = "* Required";
-            this.m_oLableRquired.Visible = false;
+            this.m_oLabelRequired.Location = new System.Drawing.Point(16, 336);
+            this.m_oLabelRequired.Name = "m_oLabelRequired";
+            this.m_oLabelRequired.Size = new System.Drawing.Size(360, 23);
+            this.m_oLabelRequired.TabIndex = 0;
+            this.m_oLabelRequired.Text = "* Required";
+            this.m_oLabelRequired.Visible = false;
             // 
             // m_oDocIcon
             // 
@@ -315,7 +315,7 @@ namespace Talvato.SourceFiles
             this.ClientSize = new System.Drawing.Size(570, 408);
             this.Controls.Add(this.m_oPath);
             this.Controls.Add(this.m_oDocIcon);
-            this.Controls.Add(this.m_oLableRquired);
+            this.Controls.Add(this.m_oLabelRequired);
             this.Controls.Add(this.pictureBox1);
             this.Controls.Add(this.m_lbInstruction);
             this.Controls.Add(this.cancel);
@@ -477,13 +477,13 @@ namespace Talvato.SourceFiles
 				// The resource base name is "talvato." plus the installed language, so "de" gives
 				// "talvato.de". Only "en" or "EN" becomes "talvato.en-US". The files are looked up in the
 				// folder of this assembly.
-				String strFilePath = String.Format("talvato.{0}", Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
+				String strResourceName = String.Format(Talvato.GridCtrl.Macro.RESOURCE_NAME, Talvato.GridCtrl.RegUtil.GetInstalledLanguage());
 				
 				//Appending the United States identifier to make it region specific
 				if(Talvato.GridCtrl.RegUtil.GetInstalledLanguage() == "en" || Talvato.GridCtrl.RegUtil.GetInstalledLanguage() == "EN")
-					strFilePath +="-US";
+					strResourceName +="-US";
 
-                m_objResMgr = ResourceManager.CreateFileBasedResourceManager(strFilePath, Path.GetDirectoryName(thisExe.Location), null);
+                m_objResMgr = ResourceManager.CreateFileBasedResourceManager(strResourceName, Path.GetDirectoryName(thisExe.Location), null);
 				
                 // Any exception from here on skips the rest of this block, including the icon and
                 // the wait bar. A missing key is one cause, because GetString then returns null.
@@ -514,9 +514,8 @@ namespace Talvato.SourceFiles
 				MSGBOX_ERROR_MSG = m_objResMgr.GetString("RC_MSGBOX_ERROR_MSG");
 				
 				//Draw icon
-				String strTemp = m_strFilePath;
                 // Slashes become backslashes for the shell icon lookup and for the path shown.
-                m_strFilePath = strTemp.Replace('/', '\\');
+                m_strFilePath = m_strFilePath.Replace('/', '\\');
                 // The icon and path text are only set when a service name exists; otherwise the
                 // path box keeps its designer text.
                 if (m_objCtx.SERVICENAME != null)
@@ -541,8 +540,7 @@ namespace Talvato.SourceFiles
 						// The native icon handle is released only when one was returned.
 						if(iconNativeHandle != new System.IntPtr(0))
 						{
-							Bitmap tempBmap = Bitmap.FromHicon(iconNativeHandle);
-							m_oDocIcon.Image = tempBmap;
+							m_oDocIcon.Image = Bitmap.FromHicon(iconNativeHandle);
 							//Free Native memory
 							Talvato.GridCtrl.ExtractImage.DestroyImage(iconNativeHandle);
 						}
@@ -574,18 +572,18 @@ namespace Talvato.SourceFiles
 				// Tells whoever waits on the init event that the form has loaded. bInit keeps the
 				// catch from signalling a second time, and the catch signals too, so a failed load
 				// never leaves the waiter blocked.
-				if(m_oInitilized != null)
+				if(m_oInitialized != null)
 				{
-					m_oInitilized.Set();
+					m_oInitialized.Set();
 					bInit = true;
 				}
 			}
 			catch(Exception ex)
 			{
 				m_btnNext.Hide();
-				if(m_oInitilized != null && !bInit)	
+				if(m_oInitialized != null && !bInit)	
 				{
-					m_oInitilized.Set();
+					m_oInitialized.Set();
 				}
 				string sEx = ex.Message;
 				
@@ -696,9 +694,7 @@ namespace Talvato.SourceFiles
 				// below.
 				if(attributeObj.isRequired() == true && cGridControl.GetCell(i,j).ValidateCellValue() == false)
 				{
-					string strMsg = MSGBOX_ERROR_MSG;
-					
-					MessageBox.Show(this, string.Format(strMsg,GetDisplayName(attributeObj.getAttributeName()) ), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+					MessageBox.Show(this, string.Format(MSGBOX_ERROR_MSG,GetDisplayName(attributeObj.getAttributeName()) ), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
 					cGridControl.EnsureVisible(cGridControl.GetCell(i,j));
 
 					return false;
@@ -736,9 +732,7 @@ namespace Talvato.SourceFiles
 					if(attributeObj.validateAttributeValue(ref m_objCtx, oValue) == false) 
 					{
 						cGridControl.GetCell(i, j).SetFocus();
-						string strMsg = MSGBOX_ERROR_MSG;
-						
-						MessageBox.Show(this, string.Format(strMsg,GetDisplayName(attributeObj.getAttributeName()) ), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+						MessageBox.Show(this, string.Format(MSGBOX_ERROR_MSG,GetDisplayName(attributeObj.getAttributeName()) ), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
 						cGridControl.EnsureVisible(cGridControl.GetCell(i,j));
 						return false;
 					}
@@ -765,13 +759,13 @@ namespace Talvato.SourceFiles
 		public void CreateWaitBar()
 		{
 			m_objWait = new Talvato.GridCtrl.CWaitThread(WaitBar, this.Size);
-			Thread m_objThread = new Thread(new ThreadStart(m_objWait.ThreadProc));
+			Thread oThread = new Thread(new ThreadStart(m_objWait.ThreadProc));
 			
 			// Move the progress bar to the center of the form
 			WaitBar.Location = new Point(this.ClientRectangle.Left + this.ClientRectangle.Width/2 - WaitBar.ClientRectangle.Width/2, 
 				this.ClientRectangle.Top + this.ClientRectangle.Height/2 - WaitBar.ClientRectangle.Height/2);
 			
-			m_objThread.Start();
+			oThread.Start();
 		}
 		
 		/// <summary>
@@ -796,8 +790,8 @@ namespace Talvato.SourceFiles
 			}
 			
 			m_lbInstruction.Show();
-			m_oLableRquired.Show();
-			m_oLableRquired.Text = m_objResMgr.GetString("BOTTOM_MSG_REQUIRED");
+			m_oLabelRequired.Show();
+			m_oLabelRequired.Text = m_objResMgr.GetString("BOTTOM_MSG_REQUIRED");
 			m_btnNext.Show();
 			m_lbInstruction.Text = m_objResMgr.GetString("WF_ENTER_MSG");
 
@@ -1196,7 +1190,7 @@ namespace Talvato.SourceFiles
                                                 // The search button opens the user picker for this
                                                 // attribute type.
                                                 cGridControl.GetCell(curRow, j).CtrlType = Talvato.GridCtrl.CCell.CTRLTYPE.BUTTONCTRL;
-                                                cGridControl.GetCell(curRow, j).Value = cGridControl.GetCell(curRow, j).Value = "ODWSFramework.Resource.search.gif";
+                                                cGridControl.GetCell(curRow, j).Value = "ODWSFramework.Resource.search.gif";
                                                 cGridControl.GetCell(curRow, j).m_evtClick = new System.EventHandler(this.FindUser_Click);
                                                 break;
                                             }
@@ -1237,8 +1231,7 @@ namespace Talvato.SourceFiles
 			{
 				// The rows built before the error are drawn again, and the error is shown.
 				cGridControl.LockUpdates = false;
-				string strEx = e.Message;
-				MessageBox.Show(this, strEx, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+				MessageBox.Show(this, e.Message, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 		

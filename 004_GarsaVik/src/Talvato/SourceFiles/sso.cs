@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using System.Runtime.InteropServices;
 using System.Threading;
 using TalveRa.DataStructures;
+using TalveRa.Define;
 
   /// <summary>
   /// Summary description for sso.
@@ -129,12 +130,12 @@ using TalveRa.DataStructures;
       }
       InitializeComponent();
       InitializeSSOFormComponents();
-      m_oInitilized = oInitEvent;
+      m_oInitialized = oInitEvent;
       m_oEvent = oInitEvent;
       m_objCtx = cContext;
       m_oSessionctx = ctx;
       m_sCookie = sCookie;
-      RetCode = 25002;
+      RetCode = ErrorCode.WSF_CANCELLED;
     }
 
     /// <summary>
@@ -217,7 +218,7 @@ using TalveRa.DataStructures;
       // headers.
       object oUrl = sUrl;
       object oEmpty = "";
-      object nFlags = (int)0;
+      object nFlags = 0;
       axWebBrowserSSO.Navigate2( ref oUrl, ref nFlags, ref nFlags, ref oEmpty, ref oEmpty );
     } /// sso_Load
 
@@ -292,7 +293,7 @@ using TalveRa.DataStructures;
 
       public string m_sCookie;
       private CContext m_objCtx;
-      protected ManualResetEvent m_oInitilized;
+      protected ManualResetEvent m_oInitialized;
       protected SessionCtx m_oSessionctx;
       public bool m_bVisible;
       public ManualResetEvent m_oEvent;
@@ -302,6 +303,6 @@ using TalveRa.DataStructures;
       /// Required designer variable.
       /// </summary>
       private System.ComponentModel.Container components = null;
-      private int m_nErrorRet = 25002;
+      private int m_nErrorRet = ErrorCode.WSF_CANCELLED;
   }
 } // namespace
