@@ -281,14 +281,14 @@ public class TalvatoTests
         return ContentServer.Program.Start(content, port);
     }
 
-    static WorkflowAtrributeDataObject Parameter(string name, string validator = "UserValidator")
+    static WorkflowAttributeDataObject Parameter(string name, string validator = "UserValidator")
     {
         HybridDictionary data = new HybridDictionary();
         data.Add(Attributes.WORKFLOW_PARAMETER_NAME, name);
         data.Add(Attributes.WORKFLOW_PARAMETER_VALIDATOR_NAME, validator);
         data.Add(Attributes.WORKFLOW_PARAMETER_REQUIRED, true);
         data.Add(Attributes.WORKFLOW_PARAMETER_PROMPTED, true);
-        return new WorkflowAtrributeDataObject(data, 450);
+        return new WorkflowAttributeDataObject(data, 450);
     }
 
     [Fact]
@@ -339,7 +339,7 @@ public class TalvatoTests
         SessionCtx ctx = new SessionCtx();
         ctx.OPERATION = OPERATIONS.DELETE.ToString();
         ctx.SRCUIPATH = "/Approvals/contract.doc";
-        WorkflowAtrributeDataObject reminder = Parameter("Reminder", "TimePeriodValidator");
+        WorkflowAttributeDataObject reminder = Parameter("Reminder", "TimePeriodValidator");
         reminder.setAttributeValue("soon Days");
         HybridDictionary data = new HybridDictionary();
         data.Add(WorkflowDataObject.ATTRIBUTES, new ArrayList { Parameter("Approver"), reminder });

@@ -409,7 +409,7 @@ namespace Talvato.SourceFiles
 					
 					while(iEnum.MoveNext())
 					{
-						WorkflowAtrributeDataObject attributeObj = (WorkflowAtrributeDataObject) iEnum.Current;
+						WorkflowAttributeDataObject attributeObj = (WorkflowAttributeDataObject) iEnum.Current;
 						
 						if(!CanRenderAttribute(ref attributeObj))
 						{
@@ -684,7 +684,7 @@ namespace Talvato.SourceFiles
 			
 			while(iEnum.MoveNext()) 
 			{
-				WorkflowAtrributeDataObject attributeObj = (WorkflowAtrributeDataObject) iEnum.Current;
+				WorkflowAttributeDataObject attributeObj = (WorkflowAttributeDataObject) iEnum.Current;
 	
 				if(attributeObj == null || !CanRenderAttribute(ref attributeObj)) 
 				{
@@ -822,7 +822,7 @@ namespace Talvato.SourceFiles
 		/// An attribute gets a row only when it is required or prompted. Every loop that maps
 		/// attributes to grid rows skips all others.
 		/// </summary>
-		private bool CanRenderAttribute(ref WorkflowAtrributeDataObject attrObj)
+		private bool CanRenderAttribute(ref WorkflowAttributeDataObject attrObj)
 		{
 
 			if (!attrObj.isRequired() && !attrObj.isPrompted())
@@ -860,7 +860,7 @@ namespace Talvato.SourceFiles
 				
 				while(iEnum.MoveNext()) 
 				{
-					WorkflowAtrributeDataObject attributeObj = (WorkflowAtrributeDataObject) iEnum.Current;
+					WorkflowAttributeDataObject attributeObj = (WorkflowAttributeDataObject) iEnum.Current;
 					// The row of each attribute depends on this filter and on the list order,
 					// which must be the same here, in SetAttributeValue and in FindUser_Click.
 					if(!CanRenderAttribute(ref attributeObj))
@@ -898,7 +898,7 @@ namespace Talvato.SourceFiles
 				
 				while(iEnum.MoveNext())
 				{
-					WorkflowAtrributeDataObject attributeObj = (WorkflowAtrributeDataObject) iEnum.Current;
+					WorkflowAttributeDataObject attributeObj = (WorkflowAttributeDataObject) iEnum.Current;
 					if(!CanRenderAttribute(ref attributeObj)) {
 						continue;
 					}

@@ -91,7 +91,7 @@ namespace GarsaVik.DataProvider.Data
                     {
                         // Each parameter carries the workflow's id, not the configuration id,
                         // because that id is used in validation.
-                        arraylist.Add(new WorkflowAtrributeDataObject(params_array[i].attributesMap(), workflow.id));
+                        arraylist.Add(new WorkflowAttributeDataObject(params_array[i].attributesMap(), workflow.id));
                     }                   
                 }
 
@@ -112,7 +112,7 @@ namespace GarsaVik.DataProvider.Data
             IEnumerator etor = this.getAttributes().GetEnumerator();
             while (etor.MoveNext())
             {
-                WorkflowAtrributeDataObject attrObj = (WorkflowAtrributeDataObject)etor.Current;
+                WorkflowAttributeDataObject attrObj = (WorkflowAttributeDataObject)etor.Current;
                 attrs.Add(new NamedValue(attrObj.getAttributeName(), attrObj.getAttributeValueToString()));            
             }
             return (NamedValue[])attrs.ToArray(typeof(NamedValue));

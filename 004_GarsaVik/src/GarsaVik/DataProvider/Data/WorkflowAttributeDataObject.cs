@@ -14,12 +14,12 @@ namespace GarsaVik.DataProvider.Data
     /// One workflow parameter. The class id is the workflow id and is sent along when the server
     /// validates a value.
     /// </summary>
-    public class WorkflowAtrributeDataObject : DataObject 
+    public class WorkflowAttributeDataObject : DataObject 
     {
         long m_classID = -1L;       
         private static String WORKFLOW_PARAMETER_VALUE ="WORKFLOW_PARAMETER_VALUE";
        
-        public WorkflowAtrributeDataObject(HybridDictionary data, long classID) : base(data, null, null) 
+        public WorkflowAttributeDataObject(HybridDictionary data, long classID) : base(data, null, null) 
         {
             m_classID = classID;
         }
