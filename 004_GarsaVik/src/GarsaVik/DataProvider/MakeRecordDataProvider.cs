@@ -147,7 +147,7 @@ namespace GarsaVik.DataProvider
 
             val = new Param(mepParams, null);
 
-            return 0;
+            return TalveRa.Define.ErrorCode.NOERROR;
         }
     }
 }

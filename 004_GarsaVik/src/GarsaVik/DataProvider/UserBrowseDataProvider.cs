@@ -60,9 +60,9 @@ namespace GarsaVik.DataProvider
 
                     if (info != null)
                     {
-                        if ((int)info == 25560)
+                        if ((int)info == TalveRa.Define.FdkErrorCodes.ORACLE_FDK_SEARCH_RESULT_TOO_LARGE)
                             return (int)DataProvider.Define.CDataProvider.PS_INPUT_INVALID;
-                        if ((int)info == 25532)
+                        if ((int)info == TalveRa.Define.FdkErrorCodes.ORACLE_FDK_INVALID_OPTION)
                             return (int)Define.CDataProvider.PS_NOT_AUTHORIZED;
                     }
                     throw se;  
@@ -151,7 +151,7 @@ namespace GarsaVik.DataProvider
         public static long getUserIdFromName(ref CContext cContext, String userName)
         {
             // Returned unchanged whenever the lookup throws, for any exception type.
-            long userId = 25014;
+            long userId = TalveRa.Define.ErrorCode.WSF_DONOTEXIST;
             try
             {
                 userId = WSManager.GetUserManager(ref cContext).getUser(userName, null).id;

@@ -71,7 +71,7 @@ namespace GarsaVik.WSException
 		static public int HandleAction(ref TalveRa.DataStructures.CContext cContext,
 			ref TalveRa.DataStructures.SessionCtx ctx, ref GarsaVik.WSException.Action act){
 			
-			int	iRetValue	=	25000;
+			int	iRetValue	=	ErrorCode.WSF_SUCCESS;
 
 			if(delegateLst.Contains(act.ACTION)){
 
@@ -170,11 +170,11 @@ namespace GarsaVik.WSException
 				iRetValue = (int)obj;
  				switch(iRetValue){
 					
-					case	25911:
-					case	25912:
+					case	FdkErrorCodes.ORACLE_FDK_METADATA_REQUIRED:
+					case	FdkErrorCodes.ORACLE_FDK_METADATA_ATTRIBUTE_REQUIRED:
 						action	=	new GarsaVik.WSException.Action(ActionID.OD_APPLY_METADATA, entry);
 						break;
-					case	26012:
+					case	FdkErrorCodes.ORACLE_FDK_WORKFLOW_PARAMETER_PROMPT_REQUIRED:
 						action	=	new GarsaVik.WSException.Action(ActionID.OD_APPLY_WRKFLWPARAM, entry);
 						break;
 
@@ -183,7 +183,7 @@ namespace GarsaVik.WSException
 				}
 				return;
 			}
-			throw new TalveRa.WSException.WSFrameworkException(25510, strExp);
+			throw new TalveRa.WSException.WSFrameworkException(FdkErrorCodes.ORACLE_FDK_UNEXPECTED_ERROR, strExp);
 		}
 
 		static private void MapException(ref Action action, FdkExceptionEntry[] entries){

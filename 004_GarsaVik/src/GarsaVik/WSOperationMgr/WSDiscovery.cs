@@ -28,7 +28,7 @@ namespace GarsaVik.WSOperationMgr
             {
                 if (oEx.Message.IndexOf("404", 0, oEx.Message.Length) != -1 || oEx.Message.IndexOf("The underlying connection was closed", 0, oEx.Message.Length) != -1)
                 {
-                    nRet = 25022;
+                    nRet = TalveRa.Define.ErrorCode.WSF_NOSERVICEAVAILBLE;
                 }
             }
 

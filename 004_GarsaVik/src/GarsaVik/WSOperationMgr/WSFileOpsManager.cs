@@ -51,7 +51,7 @@ namespace GarsaVik.WSOperationMgr
 		/// <param name="param"></param>
 		private int ApplyMetaData(ref CContext cContext, SessionCtx ctx, ref NamedValue[] savedParam, Param param)
 		{
-			int			iErr = 25000;
+			int			iErr = ErrorCode.WSF_SUCCESS;
 			FileManagerServiceWrapper fileMgr = WSManager.GetFileManager(ref cContext);
 
 			// When nothing is saved yet, the handler's array itself becomes savedParam, without a
@@ -84,7 +84,7 @@ namespace GarsaVik.WSOperationMgr
 					// The update is still sent when no saved definition is set; the result is then
 					// 25008 instead of 25000.
 					if(ctx.DOCDEFID == 0)
-						iErr = 25008;
+						iErr = ErrorCode.WSF_UPLOADAGAIN;
 				}
 				else //since file does not exist create the file with metadata
 					fileMgr.createDocument(savedParam, null, null);
@@ -100,7 +100,7 @@ namespace GarsaVik.WSOperationMgr
 				fileMgr.copy(new long[]{ctx.APPLYID}, null, namedValueSetArray);
 			}
 			else
-				iErr = 25004;
+				iErr = ErrorCode.WSF_UNSUPPORTED;
 
 			ctx.LogStream += "**ApplyMetaData END<--\r\n";
 			return iErr;
@@ -117,7 +117,7 @@ namespace GarsaVik.WSOperationMgr
 		{
 			// Only an unknown operation changes the result, to 25004; every call that reaches the
 			// server returns 25007.
-			int			iErr = 25007;
+			int			iErr = ErrorCode.WSF_SUBMITTEDFORWRKFLW;
 			GarsaVik.WebserviceWrappers.FileManagerServiceWrapper fileMgr = GarsaVik.Helper.WSManager.GetFileManager(ref cContext);
 
 			ctx.LogStream += "\r\n-->ApplyWorkflowParam START**";
@@ -143,7 +143,7 @@ namespace GarsaVik.WSOperationMgr
 				fileMgr.delete(new long[]{ctx.APPLYID}, (NamedValue[])param.WPARAM, null);
 			}
 			else
-				iErr = 25004;
+				iErr = ErrorCode.WSF_UNSUPPORTED;
 			ctx.LogStream += "**ApplyWorkflowParam END<--\r\n";
 			return iErr;
 		}
@@ -156,7 +156,7 @@ namespace GarsaVik.WSOperationMgr
 		/// <param name="param"></param>
 		private int ApplyFileOpsAction(ref CContext cContext, SessionCtx ctx, ref NamedValue[] savedParam, int iAction, Param param)
 		{
-			int			iErr = 25000;
+			int			iErr = ErrorCode.WSF_SUCCESS;
 			// Action codes: 0 applies metadata, 1 applies workflow values, 2 makes a record; any
 			// other code throws 25003. Case 2 leaves the result at 25000.
 			switch(iAction)
@@ -181,7 +181,7 @@ namespace GarsaVik.WSOperationMgr
 				}
 
 				default:
-					throw new WSFrameworkException(25003, "");
+					throw new WSFrameworkException(ErrorCode.WSF_UNKNOWNERROR, "");
 			}
 			return iErr;
 		}
@@ -220,7 +220,7 @@ namespace GarsaVik.WSOperationMgr
 			ctx.LogStream = "****** Rename START *******";
 			ctx.LogStream += "\r\nRename " + strSrcPath + " to " + strDstPath;
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			NamedValue[] objMoveOptions = null;
 
 			try
@@ -234,7 +234,7 @@ namespace GarsaVik.WSOperationMgr
 				Item sourceFile = fileMgr.resolvePath(strSrcPath, null);
 				if(sourceFile == null)
 				{
-					iErr = 25014;
+					iErr = ErrorCode.WSF_DONOTEXIST;
 					goto SAFE_EXIT;
 				}
 
@@ -245,7 +245,7 @@ namespace GarsaVik.WSOperationMgr
 			}
 			catch(Exception exp)
 			{
-				iErr = 25001;
+				iErr = ErrorCode.WSF_FAILURE;
 				CatchException(ctx, exp, cContext.LOGFILE, ref ctx.LogStream, "Rename");
 			}
 SAFE_EXIT:
@@ -275,7 +275,7 @@ SAFE_EXIT:
 			ctx.LogStream = "****** Copy START *******";
 			ctx.LogStream += "\r\nCopy " + strSrcPath + " to " + strDstPath;
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			Action doAction = null;
 			NamedValue[] savedParam = null;
 
@@ -302,7 +302,7 @@ SAFE_EXIT:
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
 
-					iErr = 25014;
+					iErr = ErrorCode.WSF_DONOTEXIST;
 					goto SAFE_EXIT;
 				}
 				ctx.APPLYID = sourceFile.id;
@@ -313,7 +313,7 @@ SAFE_EXIT:
 				{
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 				}
 				ctx.SELECTIONID = destFolder.id; 
 
@@ -414,7 +414,7 @@ SAFE_EXIT:
 			ctx.LogStream = "****** Move START *******";
 			ctx.LogStream += "\r\nMove " + strSrcPath + " to " + strDstPath;
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			Action doAction = null;
 			NamedValue[] savedParam = null;
 
@@ -438,7 +438,7 @@ SAFE_EXIT:
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
 
-					iErr = 25014;
+					iErr = ErrorCode.WSF_DONOTEXIST;
 					goto SAFE_EXIT;
 				}
 				ctx.APPLYID = sourceFile.id;
@@ -449,7 +449,7 @@ SAFE_EXIT:
 				{
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 				}
 				ctx.SELECTIONID = destFolder.id; 
 				savedParam = WsUtil.newNamedValueArray(new object[,]	{{Attributes.NAME, strFile},
@@ -539,7 +539,7 @@ SAFE_EXIT:
 			ctx.OPERATION   = OPERATIONS.DELETE.ToString();	//save opr
 			ctx.SRCPATH     = strFilePath;					//save source path
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			Action doAction = null;
 			NamedValue[] savedParam = null;
 			string strPath;
@@ -570,7 +570,7 @@ SAFE_EXIT:
 					ctx.TYPE = fileToDelete.type;
 				}
 				else
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 
 				//check the return capabilities fields to see if this user can actually delete
 				HybridDictionary nReturnAttr = fileToDelete.attributesMap();
@@ -586,7 +586,7 @@ SAFE_EXIT:
 						if(nReturnAttr != null)
 						{
 							int iReason = GarsaVik.Helper.ClientUtils.FailureReason(ref nReturnAttr);
-							if(iReason != 25499)
+							if(iReason != ErrorCode.WSF_UNKNOWN)
 							{
 								iErr = iReason;
 								goto SAFE_EXIT;
@@ -666,7 +666,7 @@ SAFE_EXIT:
 			ctx.LogStream = "****** ResolveMetadataConflictOnUpload START *******";
 			ctx.LogStream += "\r\nResolveMetadataConflictOnUpload " + strRemoteFilePath;
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			Action doAction = null;
 			Item destFolder = null;
 			NamedValue[] savedParam = null;
@@ -702,7 +702,7 @@ SAFE_EXIT:
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
 
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 				}
 				ctx.SELECTIONID = destFolder.id; 
 
@@ -834,7 +834,7 @@ SAFE_EXIT:
 			ctx.LogStream = "****** ResolveWorkflowConflictOnUpload START *******";
 			ctx.LogStream += "\r\nResolveWorkflowConflictOnUpload " + strRemoteFilePath;
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			Item destFolder = null;
 			NamedValue[] savedParam = null;
 
@@ -866,7 +866,7 @@ SAFE_EXIT:
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
 
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 				}
 				ctx.SELECTIONID = destFolder.id; 
 
@@ -880,7 +880,7 @@ SAFE_EXIT:
 				}
 				else
 				{
-					throw new WSFrameworkException(25004, "Docdefid is null");
+					throw new WSFrameworkException(ErrorCode.WSF_UNSUPPORTED, "Docdefid is null");
 				}
 
 				iErr = GarsaVik.WSException.ActionHandler.HandleAction(ref cContext, ref ctx, ref doPostUploadAction);
@@ -936,7 +936,7 @@ SAFE_EXIT:
 					new AttributeRequest(Attributes.CAN_RECORDIZE)
 				};
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			bool bCanRecordize = false;
 			NamedValue[] savedParam = null;
 
@@ -955,7 +955,7 @@ SAFE_EXIT:
 					ctx.FILEID = ctx.SELECTIONID = remoteFile.id;;
 				}
 				else
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 
 				//then do getAttribute
 				HybridDictionary nAttrCollection = remoteFile.attributesMap();
@@ -966,7 +966,7 @@ SAFE_EXIT:
 					// record is attempted anyway.
 					bCanRecordize = (bool)nAttrCollection[Attributes.CAN_RECORDIZE];
 					if(bCanRecordize == false)
-						return 25009;
+						return ErrorCode.WSF_CANNOTRECORDIZE;
 				}
 				//finished attribute get, now make the record
 				Action doPostUploadAction = new Action(2, null);
@@ -1063,12 +1063,12 @@ SAFE_EXIT:
 			catch(SoapException e)
 			{
 				e.ToString();
-				return 25001;
+				return ErrorCode.WSF_FAILURE;
 			}
 			catch(Exception exp)
 			{
 				exp.ToString();
-				return 25001;
+				return ErrorCode.WSF_FAILURE;
 			}
 			finally
 			{
@@ -1076,7 +1076,7 @@ SAFE_EXIT:
 				// returns 25001 so the caller can tell a partial total from a full one.
 				size = size_long / 1024f;
 			}
-			return 25000;
+			return ErrorCode.WSF_SUCCESS;
 		}
 		//--------------------------------------------------------------------
 		//** End of Local Method Section ***********************************************
@@ -1130,7 +1130,7 @@ SAFE_EXIT:
 				else
 				{
 					//generic error
-					throw new WSFrameworkException(25510, fdkException.detailedErrorCode);
+					throw new WSFrameworkException(FdkErrorCodes.ORACLE_FDK_UNEXPECTED_ERROR, fdkException.detailedErrorCode);
 				}
 			}
 			else if(exp.GetType() == typeof(TalveRa.WSException.WSFrameworkException))
@@ -1153,7 +1153,7 @@ SAFE_EXIT:
 					WSFrameworkLogger.Write(logfilePath, log);
 				}
 				//General exceptions
-				throw new WSFrameworkException(25510, (string)exp.Message);
+				throw new WSFrameworkException(FdkErrorCodes.ORACLE_FDK_UNEXPECTED_ERROR, (string)exp.Message);
 			}
 		}
 	}//of class

@@ -144,7 +144,7 @@ namespace GarsaVik.DataProvider.Utils
 
             if(!path.StartsWith("/"))
             {
-                throw new WSFrameworkException(25551, "");
+                throw new WSFrameworkException(FdkErrorCodes.ORACLE_FDK_ITEM_NOT_FOUND, "");
             }
 
             // The leading slash leaves an empty first element, so the loop starts at 1. A doubled
@@ -180,7 +180,7 @@ namespace GarsaVik.DataProvider.Utils
                 // followed by more segments.
                 if(_current == null)
                 {
-                    throw new WSFrameworkException(25551, "");
+                    throw new WSFrameworkException(FdkErrorCodes.ORACLE_FDK_ITEM_NOT_FOUND, "");
                 }
                 parent = _current;
             }
