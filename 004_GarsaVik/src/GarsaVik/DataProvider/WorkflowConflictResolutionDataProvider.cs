@@ -57,7 +57,7 @@ namespace GarsaVik.DataProvider
             if (ctx.WINDOW == null)
             {
                 // A window is created only when the context does not already carry one.
-                ctx.WINDOW = new CTalvato(null, 1, ref cContext, ref ctx);
+                ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_WORKFLOW, ref cContext, ref ctx);
             }
 
             CommonManagerServiceWrapper wrapper = WSManager.GetCommonManager(ref cContext);

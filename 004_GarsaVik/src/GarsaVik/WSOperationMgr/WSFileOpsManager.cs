@@ -161,15 +161,15 @@ namespace GarsaVik.WSOperationMgr
 			// other code throws 25003. Case 2 leaves the result at 25000.
 			switch(iAction)
 			{
-				case 0:
+				case ActionID.OD_APPLY_METADATA:
 					iErr = ApplyMetaData(ref cContext, ctx, ref savedParam, (Param)param);
 					break;
 
-				case 1:
+				case ActionID.OD_APPLY_WRKFLWPARAM:
 					iErr = ApplyWorkflowParam(ref cContext, ctx, ref savedParam, param);
 					break;
 
-				case 2:
+				case ActionID.OD_APPLY_MAKERECORD:
 				{
 					RecordsManagerServiceWrapper recordsMgr = GarsaVik.Helper.WSManager.GetRecordsManager(ref cContext);
 					// For a record the handler must leave a Hashtable in WPARAM with a boxed long
@@ -600,7 +600,7 @@ SAFE_EXIT:
 				if(bShowWaitUI)
 				{
 					if(ctx.WINDOW == null)
-						ctx.WINDOW = new CTalvato(null, 1, ref cContext, ref ctx);
+						ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_WORKFLOW, ref cContext, ref ctx);
 				}
 				fileMgr.delete(new long[]{fileToDelete.id}, null, null);
 			}
@@ -682,7 +682,7 @@ SAFE_EXIT:
 			strFile = strRemoteFilePath.Substring(strRemoteFilePath.LastIndexOf("/")+1);
 			// The wait form is opened before any server call. The early return below and
 			// CatchException close it.
-			ctx.WINDOW = new CTalvato(null, 0, ref cContext, ref ctx);
+			ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_METADATA, ref cContext, ref ctx);
 
 			try
 			{
@@ -690,7 +690,7 @@ SAFE_EXIT:
 
 				// Action 0 is fixed. The handler runs first, and only on a success code is the
 				// metadata applied.
-				Action doPostUploadAction = new Action(0, null);
+				Action doPostUploadAction = new Action(ActionID.OD_APPLY_METADATA, null);
 				Item remoteFile = fileMgr.resolvePath(strRemoteFilePath, null);
 				if(remoteFile != null)
 					ctx.FILEID = remoteFile.id;
@@ -793,7 +793,7 @@ SAFE_EXIT:
 			ctx.OPERATION   = OPERATIONS.MOVE.ToString();	
 			// ctx is handed to Move by ref, so the form opened here is closed by Move's early
 			// returns and by CatchException.
-			ctx.WINDOW = new CTalvato(null, 0, ref cContext, ref ctx);
+			ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_METADATA, ref cContext, ref ctx);
 
 			return Move(ref cContext, strDestPath, strSrcPath, ref ctx);
 		}
@@ -813,7 +813,7 @@ SAFE_EXIT:
 			ctx.OPERATION   = OPERATIONS.MOVE.ToString();	
 			// This is the same hand-over as the metadata resolver, with the form created with 1
 			// instead of 0.
-			ctx.WINDOW = new CTalvato(null, 1, ref cContext, ref ctx);
+			ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_WORKFLOW, ref cContext, ref ctx);
 
 			return Move(ref cContext, strDestPath, strSrcPath, ref ctx);
 		}
@@ -847,7 +847,7 @@ SAFE_EXIT:
 			string strPath, strFile;
 			strPath = strRemoteFilePath.Substring(0, strRemoteFilePath.LastIndexOf("/", strRemoteFilePath.Length - 1));
 			strFile = strRemoteFilePath.Substring(strRemoteFilePath.LastIndexOf("/")+1);
-			ctx.WINDOW = new CTalvato(null, 1, ref cContext, ref ctx);
+			ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_WORKFLOW, ref cContext, ref ctx);
 		
 			try
 			{
@@ -857,7 +857,7 @@ SAFE_EXIT:
 				// metadata and the handler's values as workflow, so a saved definition is
 				// required. Without one, the 25004 thrown below is rethrown by CatchException to
 				// the caller.
-				Action doPostUploadAction = new Action(1, null);
+				Action doPostUploadAction = new Action(ActionID.OD_APPLY_WRKFLWPARAM, null);
 
 				//dest folder
 				destFolder = fileMgr.resolvePath(strPath, null);
@@ -969,7 +969,7 @@ SAFE_EXIT:
 						return ErrorCode.WSF_CANNOTRECORDIZE;
 				}
 				//finished attribute get, now make the record
-				Action doPostUploadAction = new Action(2, null);
+				Action doPostUploadAction = new Action(ActionID.OD_APPLY_MAKERECORD, null);
 				iErr = GarsaVik.WSException.ActionHandler.HandleAction(ref cContext, ref ctx, ref doPostUploadAction);
 				if(!ClientUtils.IsSuccessErrorCode(iErr))
 					goto SAFE_EXIT;
