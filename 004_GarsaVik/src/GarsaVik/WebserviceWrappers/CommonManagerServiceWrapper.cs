@@ -62,8 +62,8 @@ namespace GarsaVik.WebserviceWrappers
             // SecurityProtocol is process-wide. Every wrapper construction overwrites it for all
             // connections opened afterwards in the process.
             System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls
-                                                            | (System.Net.SecurityProtocolType)768
-                                                            | (System.Net.SecurityProtocolType)3072;
+                                                            | System.Net.SecurityProtocolType.Tls11
+                                                            | System.Net.SecurityProtocolType.Tls12;
         }
 
         // see WebserviceWrappers.FileManagerServiceWrapper for explanation

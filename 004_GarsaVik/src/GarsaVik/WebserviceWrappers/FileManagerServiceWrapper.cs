@@ -55,8 +55,8 @@ namespace GarsaVik.WebserviceWrappers
             // SecurityProtocol is process-wide, and each new wrapper overwrites it for every later
             // connection in the process.
             System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls
-                                                            | (System.Net.SecurityProtocolType)768
-                                                            | (System.Net.SecurityProtocolType)3072;
+                                                            | System.Net.SecurityProtocolType.Tls11
+                                                            | System.Net.SecurityProtocolType.Tls12;
         }
 
         // Why the "retryCount--;" ? e.g. newCount=FileManagerService.copy()
