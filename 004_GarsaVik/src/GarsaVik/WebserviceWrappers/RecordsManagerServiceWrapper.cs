@@ -16,10 +16,10 @@ namespace GarsaVik.WebserviceWrappers
 		public RecordsManagerServiceWrapper(ref CContext cContext)
 		{
 			m_cContext = cContext;
-			String strWSDirtectoryURL	= cContext.SRVURL + ":" + cContext.PORT + 
+			String strWSDirectoryURL	= cContext.SRVURL + ":" + cContext.PORT + 
 				cContext.WSDIR + CommonURLDefines.RECORDSMGR;
 			
-			m_RecordMgrSrv		= new GarsaVik.Webservices.RecordsManagerService(strWSDirtectoryURL);
+			m_RecordMgrSrv		= new GarsaVik.Webservices.RecordsManagerService(strWSDirectoryURL);
 
 			m_RecordMgrSrv.UserAgent = global::Version.ODriveVersion.ODRIVEVERSIONSTR;
 
@@ -47,7 +47,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item[] listFilePlans(NamedValue[] def, AttributeRequest[] attreqs)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item[] fplans			=	null;
 			while(true)
 			{
@@ -59,9 +59,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -78,7 +78,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item[] listRecordCategories(long parentId, NamedValue[] def, AttributeRequest[] attreqs)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item[] rcategories		=	null;
 			while(true)
 			{
@@ -90,9 +90,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -109,7 +109,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item[] listRecordFolders(long parentId, NamedValue[] def, AttributeRequest[] attributeRequests)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item[] rfolders			=	null;
 			while(true)
 			{
@@ -121,9 +121,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -140,7 +140,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item[] listRecordSeries(long fileplanId, NamedValue[] def, AttributeRequest[] attreqs)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item[] rseries			=	null;
 			while(true)
 			{
@@ -152,9 +152,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -171,7 +171,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item makeRecord(long parentId, long docId, NamedValue[] attrs, AttributeRequest[] attributes)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item rec				=	null;
 			while(true)
 			{
@@ -183,9 +183,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -202,7 +202,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item getFilePlan(String fpname, AttributeRequest[] attributes)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item fp					=	null;
 			while(true)
 			{
@@ -214,9 +214,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -233,7 +233,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item getRecordCategory(long parentId, String rcname, AttributeRequest[] attributes)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item rc					=	null;
 			while(true)
 			{
@@ -245,9 +245,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -264,7 +264,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item getRecordFolder(long parentId, String rfname, AttributeRequest[] attributes)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item rf					=	null;
 			while(true)
 			{
@@ -276,9 +276,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -295,7 +295,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item getRecordSeries(long fileplanId, String rsname, AttributeRequest[] attributes)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item rs					=	null;
 			while(true)
 			{
@@ -307,9 +307,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}

@@ -16,10 +16,10 @@ namespace GarsaVik.WebserviceWrappers
 		public UserManagerServiceWrapper(ref CContext cContext)
 		{
 			m_cContext	= cContext;
-			String strWSDirtectoryURL	= cContext.SRVURL + ":" + cContext.PORT + 
+			String strWSDirectoryURL	= cContext.SRVURL + ":" + cContext.PORT + 
 				cContext.WSDIR + CommonURLDefines.USRWMGR;
 			
-			m_UsrMgrSrv		= new GarsaVik.Webservices.UserManagerService(strWSDirtectoryURL);
+			m_UsrMgrSrv		= new GarsaVik.Webservices.UserManagerService(strWSDirectoryURL);
 
 			m_UsrMgrSrv.UserAgent = global::Version.ODriveVersion.ODRIVEVERSIONSTR;
 			
@@ -47,7 +47,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item[] findDomainUsers(NamedValue[] options, AttributeRequest[] attrs)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item[] users			=	null;
 			while(true)
 			{
@@ -59,9 +59,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -78,7 +78,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item getUser(String	name, AttributeRequest[] attributes)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item usr				=	null;
 			while(true)
 			{
@@ -90,9 +90,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -109,7 +109,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Preference getUserPreference(String key, AttributeRequest[] attributes)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Preference pref			=	null;
 			while(true)
 			{
@@ -121,9 +121,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}

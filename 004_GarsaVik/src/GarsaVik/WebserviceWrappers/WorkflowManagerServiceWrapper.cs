@@ -16,10 +16,10 @@ namespace GarsaVik.WebserviceWrappers
 		public WorkflowManagerServiceWrapper(ref CContext cContext)
 		{
 			m_cContext	=  cContext;
-			String strWSDirtectoryURL	= cContext.SRVURL + ":" + cContext.PORT + 
+			String strWSDirectoryURL	= cContext.SRVURL + ":" + cContext.PORT + 
 				cContext.WSDIR + CommonURLDefines.WRFLWMGR;
 			
-			m_WrkFlowMgrSrv		= new GarsaVik.Webservices.WorkflowManagerService(strWSDirtectoryURL);
+			m_WrkFlowMgrSrv		= new GarsaVik.Webservices.WorkflowManagerService(strWSDirectoryURL);
 
 			m_WrkFlowMgrSrv.UserAgent = global::Version.ODriveVersion.ODRIVEVERSIONSTR;
 
@@ -47,7 +47,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item getRequestForWorkflowProcess(long workflowPid, AttributeRequest[] attrs)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item item				=	null;
 			while(true)
 			{
@@ -60,9 +60,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -79,7 +79,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item getWorkflowConfiguration(long id, String operation, bool direct, AttributeRequest[] attrs)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item config				=	null;
 			while(true)
 			{
@@ -91,9 +91,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -110,7 +110,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public Item[] getWorkflowConfigurations(long id, AttributeRequest[] attrs)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			Item [] config			=	null;
 			while(true)
 			{
@@ -122,9 +122,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
@@ -141,7 +141,7 @@ namespace GarsaVik.WebserviceWrappers
 		 */
 		public String validateWorkflowParameterValue(long workflowId, String paramName, String value)
 		{
-			int incrementingWaitTime					=	COUNT.RETRYCOUNT;
+			int retryCount					=	COUNT.RETRYCOUNT;
 			String strValidateWorkfParam			=	null;
 			while(true)
 			{
@@ -153,9 +153,9 @@ namespace GarsaVik.WebserviceWrappers
 				catch(WebException webExp)
 				{
 					HttpWebResponse webResp = webExp.Response as HttpWebResponse;                                                        
-					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && incrementingWaitTime > 0)
+					if (webResp != null && webResp.StatusCode == HttpStatusCode.Conflict && retryCount > 0)
 					{
-						incrementingWaitTime -- ;
+						retryCount -- ;
 						Thread.Sleep(0);                                                        
 						continue;
 					}
