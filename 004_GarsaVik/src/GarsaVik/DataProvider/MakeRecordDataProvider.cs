@@ -49,8 +49,7 @@ namespace GarsaVik.DataProvider
 
             Add(FILE_PLAN, recordsManger.listFilePlans(null, null));
          
-            int result = (int)DataProvider.Define.CDataProvider.PS_OK;
-            return result;
+            return (int)DataProvider.Define.CDataProvider.PS_OK;
        }
 
         public void reset()
@@ -63,11 +62,8 @@ namespace GarsaVik.DataProvider
         public static RecordDataObject getSelectedCategory(ref CContext cContext, SessionCtx ctx, long classId)
         {
             CommonManagerServiceWrapper cmnManagerWrapper = WSManager.GetCommonManager(ref cContext);
-            RecordDataObject selectedCategory;
             // The new record is created under the current selection with the given category id.
-            selectedCategory = (RecordDataObject)RecordDataObject.newRecord(ref cmnManagerWrapper, ctx.SELECTIONID, classId);
-
-            return selectedCategory;
+            return RecordDataObject.newRecord(ref cmnManagerWrapper, ctx.SELECTIONID, classId);
         }
         
         public Item[] GetFilePlan()

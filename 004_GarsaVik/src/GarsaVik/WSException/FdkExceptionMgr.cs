@@ -210,7 +210,7 @@ namespace GarsaVik.WSException
 								=	new MemoryStream();
 
 				XmlTextWriter	xmlWriter
-								=	new XmlTextWriter((Stream)faultXMLStream	,
+								=	new XmlTextWriter(faultXMLStream	,
 													System.Text.Encoding.UTF8);
 				xmlWriter.WriteRaw(strFaultXML);
 				xmlWriter.Flush();

@@ -162,7 +162,7 @@ namespace GarsaVik.WSOperationMgr
 			switch(iAction)
 			{
 				case ActionID.OD_APPLY_METADATA:
-					iErr = ApplyMetaData(ref cContext, ctx, ref savedParam, (Param)param);
+					iErr = ApplyMetaData(ref cContext, ctx, ref savedParam, param);
 					break;
 
 				case ActionID.OD_APPLY_WRKFLWPARAM:
@@ -442,7 +442,7 @@ SAFE_EXIT:
 					goto SAFE_EXIT;
 				}
 				ctx.APPLYID = sourceFile.id;
-				ctx.TYPE	= sourceFile.type;; 
+				ctx.TYPE	= sourceFile.type; 
 
 				Item destFolder = fileMgr.resolvePath(strDest, null);
 				if(destFolder == null)
@@ -952,7 +952,7 @@ SAFE_EXIT:
 				{
 					// The file id is stored as both FILEID and SELECTIONID; makeRecord reads
 					// FILEID.
-					ctx.FILEID = ctx.SELECTIONID = remoteFile.id;;
+					ctx.FILEID = ctx.SELECTIONID = remoteFile.id;
 				}
 				else
 					return ErrorCode.WSF_DONOTEXIST;
@@ -1049,8 +1049,7 @@ SAFE_EXIT:
                                 {
                                     // Sizes are summed in bytes and turned into KB once, at the
                                     // end: 1500 and 900 bytes give 2400/1024 KB.
-                                    long tmp = System.Convert.ToInt64(fdk.value);
-                                    size_long = size_long + tmp;
+                                    size_long = size_long + System.Convert.ToInt64(fdk.value);
                                 }
                             }
                             // doccount is set only after every item of a result array is summed,
@@ -1153,7 +1152,7 @@ SAFE_EXIT:
 					WSFrameworkLogger.Write(logfilePath, log);
 				}
 				//General exceptions
-				throw new WSFrameworkException(FdkErrorCodes.ORACLE_FDK_UNEXPECTED_ERROR, (string)exp.Message);
+				throw new WSFrameworkException(FdkErrorCodes.ORACLE_FDK_UNEXPECTED_ERROR, exp.Message);
 			}
 		}
 	}//of class

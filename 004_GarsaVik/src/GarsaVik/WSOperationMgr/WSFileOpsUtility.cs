@@ -79,8 +79,7 @@ namespace GarsaVik.WSOperationMgr
                                 {
                                     // Sizes are summed in bytes and turned into kilobytes once, at
                                     // the end: 1500 and 1000 bytes give 2500/1024 KB.
-                                    long tmpSize = Convert.ToInt64(val.value);
-                                    totalsize = totalsize + tmpSize;
+                                    totalsize = totalsize + Convert.ToInt64(val.value);
                                 }
                             }
                             // Counts the items returned, whether or not they carried a size.

@@ -373,7 +373,7 @@ protected override System.Net.WebRequest GetWebRequest(Uri uri)
         /// </summary>
         public HybridDictionary attributesMap ()
         {
-            return GarsaVik.Helper.ClientUtils.namedValuesToMap ((NamedValue[])requestedAttributes);
+            return GarsaVik.Helper.ClientUtils.namedValuesToMap (requestedAttributes);
         }
 
     }

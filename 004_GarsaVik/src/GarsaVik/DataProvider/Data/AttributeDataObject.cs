@@ -610,7 +610,7 @@ namespace GarsaVik.DataProvider.Data
             long attrClassId = (long)attr.attributesMap()[ATTRIBUTE_CLASS_OBJECT_ID];           
             // The attribute is inherited when the class that declares it differs from the
             // requested class.
-            bool isInherited = !(System.Convert.ToInt64(attrClassId) == classId);
+            bool isInherited = !(attrClassId == classId);
             data2.Add(ATTRIBUTE_IS_INHERITED, isInherited);
 
             // setup enumeration

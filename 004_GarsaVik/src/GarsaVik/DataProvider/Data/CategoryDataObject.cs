@@ -80,7 +80,7 @@ namespace GarsaVik.DataProvider.Data
 			while (attrsEnum.MoveNext())
 			{
 				AttributeDataObject attrDo = (AttributeDataObject)attrsEnum.Current;
-				String name = (String) attrDo.getAttributeName();
+				String name = attrDo.getAttributeName();
 				Object value = attrDo.getAttributeValue();
 				if (!attrDo.isReadOnly())
 				{

@@ -52,10 +52,9 @@ namespace GarsaVik.DataProvider.Data
 		{
 			m_ClassId = classId;
 			//Populates Visible attributes and prompt attributes.
-			ArrayList atts = (this.getAttributes ());
 			// Re-adding ATTRIBUTES stores the list as uiData; the visible and prompt lists are new
 			// keys and land in readWrite.
-			setAttributes(atts);
+			setAttributes(this.getAttributes ());
 		}
 
 		public void reset()

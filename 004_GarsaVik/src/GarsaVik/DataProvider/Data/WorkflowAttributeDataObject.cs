@@ -69,9 +69,8 @@ namespace GarsaVik.DataProvider.Data
             {
                 WSManager.GetWorkflowManager(ref ctx).validateWorkflowParameterValue(m_classID, getAttributeName(), value.ToString());
             }
-            catch (Exception exception)
+            catch (Exception)
             {
-                String msg = exception.Message;
                 retVal = false;
             }
             return retVal;

@@ -60,8 +60,6 @@ namespace GarsaVik.DataProvider.Utils
         /// </summary>
         public static Item[] getNextRequiredMetadata(ref CommonManagerServiceWrapper cm, FdkExceptionEntry conflict)
         {
-            long knownId = conflict.getId();
-
             long[] metaClassIds = null;
             metaClassIds = (long[])conflict.infoMap()[FdkConstants.EXCEPTION_INFO_MISSING_REQUIRED_METADATA_IDS];
 
@@ -89,8 +87,6 @@ namespace GarsaVik.DataProvider.Utils
         /// </summary>
         public static Item[] getRequiredMetadata(ref CommonManagerServiceWrapper cm, FdkExceptionEntry conflict)
 		{
-			long knownId = conflict.getId();
-
             long[] metaClassIds = null;
             metaClassIds = (long[])conflict.infoMap()[FdkConstants.EXCEPTION_INFO_MISSING_REQUIRED_METADATA_IDS];
 
