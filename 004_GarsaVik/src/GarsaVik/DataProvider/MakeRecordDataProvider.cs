@@ -45,9 +45,9 @@ namespace GarsaVik.DataProvider
         {
             Init();
             //load up the filePlan/RecordSeries/RecordCategory info
-            RecordsManagerServiceWrapper recordsManger = WSManager.GetRecordsManager(ref cContext);
+            RecordsManagerServiceWrapper recordsManager = WSManager.GetRecordsManager(ref cContext);
 
-            Add(FILE_PLAN, recordsManger.listFilePlans(null, null));
+            Add(FILE_PLAN, recordsManager.listFilePlans(null, null));
          
             return (int)DataProvider.Define.CDataProvider.PS_OK;
        }
@@ -114,34 +114,34 @@ namespace GarsaVik.DataProvider
         {
             CommonManagerServiceWrapper wrapper = WSManager.GetCommonManager(ref cContext);
 
-            MakeRecordDataProvider conflict = new MakeRecordDataProvider();
+            MakeRecordDataProvider provider = new MakeRecordDataProvider();
 
             //Load up all required DocProviderData
-            conflict.initialize(ref cContext, (FdkExceptionEntry) val, ctx);            
+            provider.initialize(ref cContext, (FdkExceptionEntry) val, ctx);            
 
             //Get the filePlan Id;
-            Item[] filePlans = conflict.GetFilePlan();
+            Item[] filePlans = provider.GetFilePlan();
 
             //for now grab the first filePlan we come accross - we will ignore any other defined.
             Item[] recordCategories = GetRecordCategories(ref cContext, filePlans[0].getId());
             
             // filePlans[0] and recordCategories[0] assume at least one of each, so an empty list
             // throws IndexOutOfRangeException.
-            RecordDataObject merr = getSelectedCategory(ref cContext, ctx, recordCategories[0].getId());
+            RecordDataObject record = getSelectedCategory(ref cContext, ctx, recordCategories[0].getId());
 
-            HybridDictionary recordOptions = ClientUtils.namedValuesToMap((NamedValue [])merr.getRecordDef().getValue());
+            HybridDictionary recordOptions = ClientUtils.namedValuesToMap((NamedValue [])record.getRecordDef().getValue());
 
             // An unboxing cast: the id must arrive as a long or InvalidCastException is thrown.
             long parentId = (long)recordOptions[TalveRa.Define.Options.RECORD_CATEGORY_ID];
             NamedValue[] nv = (NamedValue [])recordOptions[TalveRa.Define.Options.RECORD_DEFINITION_ATTRIBUTES];
 
             //pass result back to caller 
-            Hashtable mepParams = new Hashtable();
+            Hashtable recordParams = new Hashtable();
 
-            mepParams["NV"] = nv;
-                mepParams["PARENTID"] = parentId;
+            recordParams["NV"] = nv;
+                recordParams["PARENTID"] = parentId;
 
-            val = new Param(mepParams, null);
+            val = new Param(recordParams, null);
 
             return TalveRa.Define.ErrorCode.NOERROR;
         }

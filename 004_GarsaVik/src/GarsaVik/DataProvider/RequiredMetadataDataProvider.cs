@@ -243,11 +243,11 @@ namespace GarsaVik.DataProvider
 
             CommonManagerServiceWrapper wrapper = WSManager.GetCommonManager(ref cContext);
 
-            RequiredMetadataDataProvider conflict = new RequiredMetadataDataProvider();
+            RequiredMetadataDataProvider provider = new RequiredMetadataDataProvider();
             //Load up all required DocProviderData
-            conflict.initialize(ref cContext, (FdkExceptionEntry)val, ctx);
+            provider.initialize(ref cContext, (FdkExceptionEntry)val, ctx);
 
-            MetadataDataObject[] hmCat = conflict.getCategory();
+            MetadataDataObject[] hmCat = provider.getCategory();
             result = ((CTalvato)ctx.WINDOW).SetCategoryConflictData(ref hmCat);
             // Cleared after use so the next call builds a fresh window.
             ctx.WINDOW = null;

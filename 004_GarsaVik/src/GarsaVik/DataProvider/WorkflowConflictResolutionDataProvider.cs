@@ -62,11 +62,11 @@ namespace GarsaVik.DataProvider
 
             CommonManagerServiceWrapper wrapper = WSManager.GetCommonManager(ref cContext);
 
-            WorkflowConflictResolutionDataProvider conflict = new WorkflowConflictResolutionDataProvider();
+            WorkflowConflictResolutionDataProvider provider = new WorkflowConflictResolutionDataProvider();
             //Load up all required DocProviderData
-            conflict.initialize(ref cContext, (FdkExceptionEntry) val, ctx);
+            provider.initialize(ref cContext, (FdkExceptionEntry) val, ctx);
 
-            WorkflowDataObject hmWork = conflict.getWorkflow();
+            WorkflowDataObject hmWork = provider.getWorkflow();
 
             int result = ((CTalvato)ctx.WINDOW).SetWorkFlowConflictData(ref hmWork);
             

@@ -969,13 +969,13 @@ SAFE_EXIT:
 						return ErrorCode.WSF_CANNOTRECORDIZE;
 				}
 				//finished attribute get, now make the record
-				Action doPostUploadAction = new Action(ActionID.OD_APPLY_MAKERECORD, null);
-				iErr = GarsaVik.WSException.ActionHandler.HandleAction(ref cContext, ref ctx, ref doPostUploadAction);
+				Action doMakeRecordAction = new Action(ActionID.OD_APPLY_MAKERECORD, null);
+				iErr = GarsaVik.WSException.ActionHandler.HandleAction(ref cContext, ref ctx, ref doMakeRecordAction);
 				if(!ClientUtils.IsSuccessErrorCode(iErr))
 					goto SAFE_EXIT;
 
 				//Make record
-				iErr = ApplyFileOpsAction(ref cContext, ctx, ref savedParam, doPostUploadAction.ACTION, (Param)doPostUploadAction.PARAM);
+				iErr = ApplyFileOpsAction(ref cContext, ctx, ref savedParam, doMakeRecordAction.ACTION, (Param)doMakeRecordAction.PARAM);
 			}
 			catch(Exception exp)
 			{
@@ -1007,10 +1007,10 @@ SAFE_EXIT:
 
                 // The path is used as given, only with backslashes turned into slashes; it does
                 // not pass through CreatePathForWebservice.
-                string s = path.Replace("\\", "/");
+                string folderPath = path.Replace("\\", "/");
                 // If the path does not resolve, item is null and the NullReferenceException is
                 // caught below, leaving size 0 and doccount 0 and returning 25001.
-                Item item = fileMgrService.resolvePath(s, null);
+                Item item = fileMgrService.resolvePath(folderPath, null);
                 long[] nFolderIds           = new long[]{item.id}; //Current selection only
 
                 GarsaVik.Webservices.Search.SearchExpression    nSearchExpr;
@@ -1045,11 +1045,11 @@ SAFE_EXIT:
                             for(int j=0; j<results.Length; j++) 
                             {
                                 GarsaVik.Webservices.Search.NamedValue[] nameValueAttribute = results[j].requestedAttributes;
-                                foreach (GarsaVik.Webservices.Search.NamedValue fdk in nameValueAttribute)
+                                foreach (GarsaVik.Webservices.Search.NamedValue attribute in nameValueAttribute)
                                 {
                                     // Sizes are summed in bytes and turned into KB once, at the
                                     // end: 1500 and 900 bytes give 2400/1024 KB.
-                                    size_long = size_long + System.Convert.ToInt64(fdk.value);
+                                    size_long = size_long + System.Convert.ToInt64(attribute.value);
                                 }
                             }
                             // doccount is set only after every item of a result array is summed,

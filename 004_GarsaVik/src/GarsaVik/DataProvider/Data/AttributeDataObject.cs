@@ -93,8 +93,8 @@ namespace GarsaVik.DataProvider.Data
         /// </summary>
         private static long s_UniqueKeyGenerator = -1;
 
-        public AttributeDataObject(long classId, HybridDictionary data1, HybridDictionary data2)
-            : base(data1, null, data2)
+        public AttributeDataObject(long classId, HybridDictionary data, HybridDictionary uiData)
+            : base(data, null, uiData)
         {
             // The class the attribute was read for; getOverrideDef is given its target class.
             m_ClassId = classId;
@@ -547,36 +547,36 @@ namespace GarsaVik.DataProvider.Data
         {
             // The same negative key is used as both ID and UNIQUE_KEY until a real id is assigned.
             long key = s_UniqueKeyGenerator--;
-            HybridDictionary data1 = new HybridDictionary();
+            HybridDictionary data = new HybridDictionary();
 
-            data1.Add(ID, key);
+            data.Add(ID, key);
             // These entries go straight into the dictionary and skip Add, so DISPLAY_NAME stays an
             // empty string instead of becoming null.
-            data1.Add(DISPLAY_NAME, "");
-            data1.Add(ATTRIBUTE_NAME, null);
-            data1.Add(ATTRIBUTE_TYPE, FdkConstants.ATTRIBUTE_TYPE_STRING);
-            data1.Add(ATTRIBUTE_DEFAULT, null);
-            data1.Add(ATTRIBUTE_ENUMERATION, null);
-            data1.Add(ATTRIBUTE_REQUIRED, false);
-            data1.Add(ATTRIBUTE_SETTABLE, true);
-            data1.Add(ATTRIBUTE_UPDATEABLE, true);
-            data1.Add(ATTRIBUTE_PROMPTED, true);
-            data1.Add(ATTRIBUTE_HIDDEN, false);
-            data1.Add(ATTRIBUTE_OVERRIDEABLE, true);
-            data1.Add(ATTRIBUTE_EFFECTIVE_SETTABLE, true);
-            data1.Add(ATTRIBUTE_EFFECTIVE_DEFAULT, null);
-            data1.Add(ATTRIBUTE_EFFECTIVE_PROMPT, true);
-            data1.Add(ATTRIBUTE_EFFECTIVE_REQUIRED, false);
-            data1.Add(UNIQUE_KEY, key);
-            data1.Add(ATTRIBUTE_VALUE, null);
-            data1.Add(ATTRIBUTE_EXISTING, false);
-            data1.Add(ATTRIBUTE_IS_INHERITED, false);
-            data1.Add(ATTRIBUTE_IS_ENUMERATED, false);
-            data1.Add(ATTRIBUTE_READONLY, false);
-            data1.Add(ATTRIBUTE_CAN_CONFIGURE, true);
+            data.Add(DISPLAY_NAME, "");
+            data.Add(ATTRIBUTE_NAME, null);
+            data.Add(ATTRIBUTE_TYPE, FdkConstants.ATTRIBUTE_TYPE_STRING);
+            data.Add(ATTRIBUTE_DEFAULT, null);
+            data.Add(ATTRIBUTE_ENUMERATION, null);
+            data.Add(ATTRIBUTE_REQUIRED, false);
+            data.Add(ATTRIBUTE_SETTABLE, true);
+            data.Add(ATTRIBUTE_UPDATEABLE, true);
+            data.Add(ATTRIBUTE_PROMPTED, true);
+            data.Add(ATTRIBUTE_HIDDEN, false);
+            data.Add(ATTRIBUTE_OVERRIDEABLE, true);
+            data.Add(ATTRIBUTE_EFFECTIVE_SETTABLE, true);
+            data.Add(ATTRIBUTE_EFFECTIVE_DEFAULT, null);
+            data.Add(ATTRIBUTE_EFFECTIVE_PROMPT, true);
+            data.Add(ATTRIBUTE_EFFECTIVE_REQUIRED, false);
+            data.Add(UNIQUE_KEY, key);
+            data.Add(ATTRIBUTE_VALUE, null);
+            data.Add(ATTRIBUTE_EXISTING, false);
+            data.Add(ATTRIBUTE_IS_INHERITED, false);
+            data.Add(ATTRIBUTE_IS_ENUMERATED, false);
+            data.Add(ATTRIBUTE_READONLY, false);
+            data.Add(ATTRIBUTE_CAN_CONFIGURE, true);
 
             // Class id 0 is used because a new attribute is not yet tied to a category class.
-            return new AttributeDataObject(0, data1, null);
+            return new AttributeDataObject(0, data, null);
         }
 
         //************************************
@@ -596,40 +596,40 @@ namespace GarsaVik.DataProvider.Data
         private static AttributeDataObject getAttributeDataObject(long classId, Item attr, Item[] overrides,
                                                             HybridDictionary valuesMap, bool readOnly, bool canConfigure)
         {
-            // Derived state is collected in data2. The definition map itself is passed unchanged
+            // Derived state is collected in uiData. The definition map itself is passed unchanged
             // as the first dictionary.
-            HybridDictionary data2 = new HybridDictionary();
+            HybridDictionary uiData = new HybridDictionary();
 
             // setup unique key
-            data2.Add(UNIQUE_KEY, attr.getId());
+            uiData.Add(UNIQUE_KEY, attr.getId());
             // setup existing
-            data2.Add(ATTRIBUTE_EXISTING, true);
-            data2.Add(ATTRIBUTE_CAN_CONFIGURE, canConfigure);
+            uiData.Add(ATTRIBUTE_EXISTING, true);
+            uiData.Add(ATTRIBUTE_CAN_CONFIGURE, canConfigure);
 
             // determine if attribute is inherited
             long attrClassId = (long)attr.attributesMap()[ATTRIBUTE_CLASS_OBJECT_ID];           
             // The attribute is inherited when the class that declares it differs from the
             // requested class.
             bool isInherited = !(attrClassId == classId);
-            data2.Add(ATTRIBUTE_IS_INHERITED, isInherited);
+            uiData.Add(ATTRIBUTE_IS_INHERITED, isInherited);
 
             // setup enumeration
             Object enumeration = attr.attributesMap()[ATTRIBUTE_ENUMERATION];
             // Any non-null enumeration marks the attribute as enumerated. Only an Item[] is turned
             // into ids: three items become a long[] of three ids. Other enumeration types are left
             // as they are in the definition map.
-            data2.Add(ATTRIBUTE_IS_ENUMERATED, enumeration != null);
+            uiData.Add(ATTRIBUTE_IS_ENUMERATED, enumeration != null);
             if ((enumeration != null) && (enumeration.GetType() == typeof(Item[])))
             {
                 Item[] items = (Item[])enumeration; long[] ids = new long[items.Length];
                 for (int i = 0; i < items.Length; i++)
                     ids[i] = items[i].getId();
-                data2.Add(ATTRIBUTE_ENUMERATION, ids);
+                uiData.Add(ATTRIBUTE_ENUMERATION, ids);
             }
 
             // fixup data types (keep strings in sync)
             int type = (int)attr.attributesMap()[ATTRIBUTE_TYPE];
-            // Unknown types are treated as string. The type is written to data2 only in that case;
+            // Unknown types are treated as string. The type is written to uiData only in that case;
             // otherwise the definition map's type stands.
             if (type != FdkConstants.ATTRIBUTE_TYPE_STRING && type != FdkConstants.ATTRIBUTE_TYPE_INTEGER &&
                 type != FdkConstants.ATTRIBUTE_TYPE_LONG && type != FdkConstants.ATTRIBUTE_TYPE_FLOAT &&
@@ -637,7 +637,7 @@ namespace GarsaVik.DataProvider.Data
                 type != FdkConstants.ATTRIBUTE_TYPE_USER)
             {
                 type = FdkConstants.ATTRIBUTE_TYPE_STRING;
-                data2.Add(ATTRIBUTE_TYPE, type);
+                uiData.Add(ATTRIBUTE_TYPE, type);
             }
 
             // quick hack to get at overrides
@@ -658,7 +658,7 @@ namespace GarsaVik.DataProvider.Data
                 setFlag = option[Attributes.ATTRIBUTE_OVERRIDE_SETTABLE];
             if (!overrideable || setFlag == null)
                 setFlag = settable || updateable;
-            data2.Add(ATTRIBUTE_EFFECTIVE_SETTABLE, setFlag);
+            uiData.Add(ATTRIBUTE_EFFECTIVE_SETTABLE, setFlag);
             Object effectiveSettable = setFlag;
 
             // effective default
@@ -667,9 +667,9 @@ namespace GarsaVik.DataProvider.Data
             // display.
             if ((defaultValue != null) && (defaultValue.GetType() == typeof(Item)))
             {
-                data2.Add("ITEM_NAME", ((Item)defaultValue).name);
+                uiData.Add("ITEM_NAME", ((Item)defaultValue).name);
                 defaultValue = ((Item)defaultValue).getId();
-                data2.Add(ATTRIBUTE_DEFAULT, defaultValue);
+                uiData.Add(ATTRIBUTE_DEFAULT, defaultValue);
             }
             Object effectiveDefaultValue = defaultValue;
             setFlag = null;
@@ -685,14 +685,14 @@ namespace GarsaVik.DataProvider.Data
                 {
                     // ITEM_NAME may already hold the name of the definition's Item default. It is
                     // overwritten so the name matches the item chosen as effective default.
-                    if (data2.Contains("ITEM_NAME"))
-                        data2["ITEM_NAME"] = ((Item)effectiveDefaultValue).name;
+                    if (uiData.Contains("ITEM_NAME"))
+                        uiData["ITEM_NAME"] = ((Item)effectiveDefaultValue).name;
                     else
-                        data2.Add("ITEM_NAME", ((Item)effectiveDefaultValue).name);
+                        uiData.Add("ITEM_NAME", ((Item)effectiveDefaultValue).name);
                     effectiveDefaultValue = ((Item)effectiveDefaultValue).getId();
                 }
             }
-            data2.Add(ATTRIBUTE_EFFECTIVE_DEFAULT, effectiveDefaultValue);
+            uiData.Add(ATTRIBUTE_EFFECTIVE_DEFAULT, effectiveDefaultValue);
 
             // effective prompt
             setFlag = null;
@@ -700,7 +700,7 @@ namespace GarsaVik.DataProvider.Data
                 setFlag = option[Attributes.ATTRIBUTE_OVERRIDE_PROMPT];
             if (!overrideable || setFlag == null)
                 setFlag = (bool)attr.attributesMap()[ATTRIBUTE_PROMPTED];
-            data2.Add(ATTRIBUTE_EFFECTIVE_PROMPT, setFlag);
+            uiData.Add(ATTRIBUTE_EFFECTIVE_PROMPT, setFlag);
 
             // effective required
             setFlag = null;
@@ -708,7 +708,7 @@ namespace GarsaVik.DataProvider.Data
                 setFlag = option[Attributes.ATTRIBUTE_OVERRIDE_REQUIRED];
             if (!overrideable || setFlag == null)
                 setFlag = (bool)attr.attributesMap()[ATTRIBUTE_REQUIRED];
-            data2.Add(ATTRIBUTE_EFFECTIVE_REQUIRED, setFlag);
+            uiData.Add(ATTRIBUTE_EFFECTIVE_REQUIRED, setFlag);
 
             // setup read only flag
             bool valuesDefined = (valuesMap != null);
@@ -717,7 +717,7 @@ namespace GarsaVik.DataProvider.Data
             // if its effective settable flag is false. For example, settable true, updateable
             // false and a valuesMap present gives read-only.
             readOnly = readOnly || (!valuesDefined && !settable) || (valuesDefined && !updateable) || !((bool)effectiveSettable);
-            data2.Add(ATTRIBUTE_READONLY, readOnly);
+            uiData.Add(ATTRIBUTE_READONLY, readOnly);
 
             // setup attribute value
             if (valuesDefined)
@@ -728,18 +728,18 @@ namespace GarsaVik.DataProvider.Data
                 // stored as their id, the same as defaults.
                 if (value != null && value.GetType() == typeof(Item))
                     value = ((Item)value).getId();
-                data2.Add(ATTRIBUTE_VALUE, value);
+                uiData.Add(ATTRIBUTE_VALUE, value);
             }
             else
             {
                 // With no values supplied, the value starts as the effective default, including
                 // any override.
-                data2.Add(ATTRIBUTE_VALUE, effectiveDefaultValue);
+                uiData.Add(ATTRIBUTE_VALUE, effectiveDefaultValue);
             }
 
 
             // return new attribute
-            return new AttributeDataObject(classId, attr.attributesMap(), data2);
+            return new AttributeDataObject(classId, attr.attributesMap(), uiData);
         }
 
 

@@ -83,10 +83,10 @@ namespace GarsaVik.DataProvider.Data
             }
            Webservices.NamedValue[] attrsarray = (Webservices.NamedValue[])rec.ToArray(typeof(Webservices.NamedValue));
             // The category id comes first, followed by the attribute array, which may be empty.
-            Webservices.NamedValue[] noAttributes = {new Webservices.NamedValue(Options.RECORD_CATEGORY_ID, getClassId()),
+            Webservices.NamedValue[] recordDef = {new Webservices.NamedValue(Options.RECORD_CATEGORY_ID, getClassId()),
 						   new Webservices.NamedValue(Options.RECORD_DEFINITION_ATTRIBUTES, attrsarray)};
 
-            return new Webservices.NamedValue(Options.RECORD_DEFINITION, noAttributes);
+            return new Webservices.NamedValue(Options.RECORD_DEFINITION, recordDef);
         }
 
         public static RecordDataObject getRecord(ref CommonManagerServiceWrapper cm, long contextId, long recId)
