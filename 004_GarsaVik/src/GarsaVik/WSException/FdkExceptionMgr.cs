@@ -165,9 +165,9 @@ namespace GarsaVik.WSException
 
 			int iRetValue;	///	error code in integer representation
 
-			object obj	=	FdkErrorCodes.GetValue(strExp);				
-			if(obj != null){
-				iRetValue = (int)obj;
+			object errCode	=	FdkErrorCodes.GetValue(strExp);				
+			if(errCode != null){
+				iRetValue = (int)errCode;
  				switch(iRetValue){
 					
 					case	FdkErrorCodes.ORACLE_FDK_METADATA_REQUIRED:

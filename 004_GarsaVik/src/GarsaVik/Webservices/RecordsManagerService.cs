@@ -98,8 +98,8 @@ namespace GarsaVik.Webservices {
         {
             // attrs and attributes are sent as two separate parts in this order. Both have
             // reference types, so either can be null and is still serialized as its own part.
-            object[] objArray = this.Invoke("createExternalRecordsAgency", new object[] { attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("createExternalRecordsAgency", new object[] { attrs, attributes });
+            return (Item)results[0];
         }
 
         /// <summary>
@@ -117,16 +117,16 @@ namespace GarsaVik.Webservices {
         /// </summary>
         public Item EndcreateExternalRecordsAgency(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("createFilePlanReturn")]
         public Item createFilePlan(NamedValue[] attrs, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("createFilePlan", new object[] { attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("createFilePlan", new object[] { attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BegincreateFilePlan(NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -136,8 +136,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndcreateFilePlan(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -145,8 +145,8 @@ namespace GarsaVik.Webservices {
         public Item getRequiredRecordCategory(long folderId, AttributeRequest[] requestedAttributes)
         {
             // The first parameter is named folderId, and that name is the part name on the wire.
-            object[] objArray = this.Invoke("getRequiredRecordCategory", new object[] { folderId, requestedAttributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("getRequiredRecordCategory", new object[] { folderId, requestedAttributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BegingetRequiredRecordCategory(long folderId, AttributeRequest[] requestedAttributes, AsyncCallback callback, object asyncState)
@@ -156,16 +156,16 @@ namespace GarsaVik.Webservices {
 
         public Item EndgetRequiredRecordCategory(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("createRecordSeriesReturn")]
         public Item createRecordSeries(long fileplanId, NamedValue[] attrs, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("createRecordSeries", new object[] { fileplanId, attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("createRecordSeries", new object[] { fileplanId, attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BegincreateRecordSeries(long fileplanId, NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -175,16 +175,16 @@ namespace GarsaVik.Webservices {
 
         public Item EndcreateRecordSeries(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("createRecordCategoryReturn")]
         public Item createRecordCategory(long parentId, NamedValue[] attrs, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("createRecordCategory", new object[] { parentId, attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("createRecordCategory", new object[] { parentId, attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BegincreateRecordCategory(long parentId, NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -194,8 +194,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndcreateRecordCategory(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -204,8 +204,8 @@ namespace GarsaVik.Webservices {
         {
             // rsname is a string, so a null is serialized in place of a name rather than rejected
             // here.
-            object[] objArray = this.Invoke("getRecordSeries", new object[] { fileplanId, rsname, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("getRecordSeries", new object[] { fileplanId, rsname, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BegingetRecordSeries(long fileplanId, string rsname, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -215,16 +215,16 @@ namespace GarsaVik.Webservices {
 
         public Item EndgetRecordSeries(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("getRecordCategoryReturn")]
         public Item getRecordCategory(long parentId, string rcname, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("getRecordCategory", new object[] { parentId, rcname, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("getRecordCategory", new object[] { parentId, rcname, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BegingetRecordCategory(long parentId, string rcname, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -234,16 +234,16 @@ namespace GarsaVik.Webservices {
 
         public Item EndgetRecordCategory(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("getRecordFolderReturn")]
         public Item getRecordFolder(long parentId, string rfname, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("getRecordFolder", new object[] { parentId, rfname, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("getRecordFolder", new object[] { parentId, rfname, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BegingetRecordFolder(long parentId, string rfname, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -253,8 +253,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndgetRecordFolder(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -262,8 +262,8 @@ namespace GarsaVik.Webservices {
         public Item getFilePlan(string fpname, AttributeRequest[] attributes)
         {
             // This lookup takes only a name and no parent id.
-            object[] objArray = this.Invoke("getFilePlan", new object[] { fpname, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("getFilePlan", new object[] { fpname, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BegingetFilePlan(string fpname, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -273,16 +273,16 @@ namespace GarsaVik.Webservices {
 
         public Item EndgetFilePlan(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("createRecordFolderReturn")]
         public Item createRecordFolder(long parentId, NamedValue[] attrs, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("createRecordFolder", new object[] { parentId, attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("createRecordFolder", new object[] { parentId, attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BegincreateRecordFolder(long parentId, NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -292,8 +292,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndcreateRecordFolder(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -303,8 +303,8 @@ namespace GarsaVik.Webservices {
             // parentId and docId are both long and sit next to each other, so swapping them still
             // compiles but sends the two ids in each other's place. Keep the array order the same
             // as the parameter order.
-            object[] objArray = this.Invoke("makeRecord", new object[] { parentId, docId, attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("makeRecord", new object[] { parentId, docId, attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BeginmakeRecord(long parentId, long docId, NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -314,8 +314,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndmakeRecord(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -344,8 +344,8 @@ namespace GarsaVik.Webservices {
         [return: System.Xml.Serialization.SoapElementAttribute("updateFilePlanReturn")]
         public Item updateFilePlan(long fpId, NamedValue[] attrs, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("updateFilePlan", new object[] { fpId, attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("updateFilePlan", new object[] { fpId, attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BeginupdateFilePlan(long fpId, NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -355,16 +355,16 @@ namespace GarsaVik.Webservices {
 
         public Item EndupdateFilePlan(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("updateExternalRecordsAgencyReturn")]
         public Item updateExternalRecordsAgency(long agencyId, NamedValue[] attrs, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("updateExternalRecordsAgency", new object[] { agencyId, attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("updateExternalRecordsAgency", new object[] { agencyId, attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BeginupdateExternalRecordsAgency(long agencyId, NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -374,8 +374,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndupdateExternalRecordsAgency(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -399,8 +399,8 @@ namespace GarsaVik.Webservices {
         [return: System.Xml.Serialization.SoapElementAttribute("updateRecordFolderReturn")]
         public Item updateRecordFolder(long folderId, NamedValue[] attrs, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("updateRecordFolder", new object[] { folderId, attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("updateRecordFolder", new object[] { folderId, attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BeginupdateRecordFolder(long folderId, NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -410,8 +410,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndupdateRecordFolder(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -435,8 +435,8 @@ namespace GarsaVik.Webservices {
         public Item[] listRecordFolders(long parentId, NamedValue[] def, AttributeRequest[] attributeRequests)
         {
             // As with getChildren, a nil response comes back as null rather than an empty array.
-            object[] objArray = this.Invoke("listRecordFolders", new object[] { parentId, def, attributeRequests });
-            return (Item[])objArray[0];
+            object[] results = this.Invoke("listRecordFolders", new object[] { parentId, def, attributeRequests });
+            return (Item[])results[0];
         }
 
         public IAsyncResult BeginlistRecordFolders(long parentId, NamedValue[] def, AttributeRequest[] attributeRequests, AsyncCallback callback, object asyncState)
@@ -446,16 +446,16 @@ namespace GarsaVik.Webservices {
 
         public Item[] EndlistRecordFolders(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item[])objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item[])results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("updateRecordSeriesReturn")]
         public Item updateRecordSeries(long rsId, NamedValue[] attrs, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("updateRecordSeries", new object[] { rsId, attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("updateRecordSeries", new object[] { rsId, attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BeginupdateRecordSeries(long rsId, NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -465,16 +465,16 @@ namespace GarsaVik.Webservices {
 
         public Item EndupdateRecordSeries(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("updateRecordCategoryReturn")]
         public Item updateRecordCategory(long rcId, NamedValue[] attrs, AttributeRequest[] attributes)
         {
-            object[] objArray = this.Invoke("updateRecordCategory", new object[] { rcId, attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("updateRecordCategory", new object[] { rcId, attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BeginupdateRecordCategory(long rcId, NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -484,8 +484,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndupdateRecordCategory(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -494,8 +494,8 @@ namespace GarsaVik.Webservices {
         {
             // The first part is named attr here, not def or attrs. It is sent under that name, so
             // it must stay as it is.
-            object[] objArray = this.Invoke("listExternalRecordsAgencies", new object[] { attr, attributeRequests });
-            return (Item[])objArray[0];
+            object[] results = this.Invoke("listExternalRecordsAgencies", new object[] { attr, attributeRequests });
+            return (Item[])results[0];
         }
 
         public IAsyncResult BeginlistExternalRecordsAgencies(NamedValue[] attr, AttributeRequest[] attributeRequests, AsyncCallback callback, object asyncState)
@@ -505,8 +505,8 @@ namespace GarsaVik.Webservices {
 
         public Item[] EndlistExternalRecordsAgencies(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item[])objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item[])results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -515,8 +515,8 @@ namespace GarsaVik.Webservices {
         {
             // The second part is named attreqs. It is sent under that name, which differs from the
             // attributeRequests and attributes parts used by other methods.
-            object[] objArray = this.Invoke("listFilePlans", new object[] { def, attreqs });
-            return (Item[])objArray[0];
+            object[] results = this.Invoke("listFilePlans", new object[] { def, attreqs });
+            return (Item[])results[0];
         }
 
         public IAsyncResult BeginlistFilePlans(NamedValue[] def, AttributeRequest[] attreqs, AsyncCallback callback, object asyncState)
@@ -526,16 +526,16 @@ namespace GarsaVik.Webservices {
 
         public Item[] EndlistFilePlans(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item[])objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item[])results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("listRecordSeriesReturn")]
         public Item[] listRecordSeries(long fileplanId, NamedValue[] def, AttributeRequest[] attreqs)
         {
-            object[] objArray = this.Invoke("listRecordSeries", new object[] { fileplanId, def, attreqs });
-            return (Item[])objArray[0];
+            object[] results = this.Invoke("listRecordSeries", new object[] { fileplanId, def, attreqs });
+            return (Item[])results[0];
         }
 
         public IAsyncResult BeginlistRecordSeries(long fileplanId, NamedValue[] def, AttributeRequest[] attreqs, AsyncCallback callback, object asyncState)
@@ -545,16 +545,16 @@ namespace GarsaVik.Webservices {
 
         public Item[] EndlistRecordSeries(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item[])objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item[])results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
         [return: System.Xml.Serialization.SoapElementAttribute("listRecordCategoriesReturn")]
         public Item[] listRecordCategories(long parentId, NamedValue[] def, AttributeRequest[] attreqs)
         {
-            object[] objArray = this.Invoke("listRecordCategories", new object[] { parentId, def, attreqs });
-            return (Item[])objArray[0];
+            object[] results = this.Invoke("listRecordCategories", new object[] { parentId, def, attreqs });
+            return (Item[])results[0];
         }
 
         public IAsyncResult BeginlistRecordCategories(long parentId, NamedValue[] def, AttributeRequest[] attreqs, AsyncCallback callback, object asyncState)
@@ -564,8 +564,8 @@ namespace GarsaVik.Webservices {
 
         public Item[] EndlistRecordCategories(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item[])objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item[])results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -640,8 +640,8 @@ namespace GarsaVik.Webservices {
         {
             // recordId is the only id sent. The returned Item is cast directly, so a nil response
             // comes back as null.
-            object[] objArray = this.Invoke("getRecordizedObject", new object[] { recordId, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("getRecordizedObject", new object[] { recordId, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BegingetRecordizedObject(long recordId, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -651,8 +651,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndgetRecordizedObject(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -661,8 +661,8 @@ namespace GarsaVik.Webservices {
         {
             // This method carries two adjacent long ids followed by the two arrays. A swapped id
             // still compiles, so the order here must follow the parameter list exactly.
-            object[] objArray = this.Invoke("updateRecord", new object[] { parentId, recordId, attrs, attributes });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("updateRecord", new object[] { parentId, recordId, attrs, attributes });
+            return (Item)results[0];
         }
 
         public IAsyncResult BeginupdateRecord(long parentId, long recordId, NamedValue[] attrs, AttributeRequest[] attributes, AsyncCallback callback, object asyncState)
@@ -672,8 +672,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndupdateRecord(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -719,8 +719,8 @@ namespace GarsaVik.Webservices {
             // attributedef is a single NamedValue rather than an array, unlike the attrs
             // parameters elsewhere. Changing it to an array would change the encoded request
             // shape.
-            object[] objArray = this.Invoke("addMetaDataAttribute", new object[] { categoryId, attributedef, attrrequest });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("addMetaDataAttribute", new object[] { categoryId, attributedef, attrrequest });
+            return (Item)results[0];
         }
 
         public IAsyncResult BeginaddMetaDataAttribute(long categoryId, NamedValue attributedef, AttributeRequest[] attrrequest, AsyncCallback callback, object asyncState)
@@ -730,8 +730,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndaddMetaDataAttribute(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]
@@ -740,8 +740,8 @@ namespace GarsaVik.Webservices {
         {
             // attributeId takes the place of categoryId here. The body is otherwise identical to
             // addMetaDataAttribute, so the two names in the Invoke strings must not be mixed up.
-            object[] objArray = this.Invoke("modifyMetaDataAttribute", new object[] { attributeId, attributedef, attrrequest });
-            return (Item)objArray[0];
+            object[] results = this.Invoke("modifyMetaDataAttribute", new object[] { attributeId, attributedef, attrrequest });
+            return (Item)results[0];
         }
 
         public IAsyncResult BeginmodifyMetaDataAttribute(long attributeId, NamedValue attributedef, AttributeRequest[] attrrequest, AsyncCallback callback, object asyncState)
@@ -751,8 +751,8 @@ namespace GarsaVik.Webservices {
 
         public Item EndmodifyMetaDataAttribute(IAsyncResult asyncResult)
         {
-            object[] objArray = this.EndInvoke(asyncResult);
-            return (Item)objArray[0];
+            object[] results = this.EndInvoke(asyncResult);
+            return (Item)results[0];
         }
 
         [System.Web.Services.Protocols.SoapRpcMethodAttribute("", RequestNamespace = "http://xmlns.oracle.com/content/ws", ResponseNamespace = "http://xmlns.oracle.com/content/ws")]

@@ -33,12 +33,12 @@ namespace GarsaVik.DataProvider.Data
         /// </summary>
         public Object getAttributeDefault() 
         {
-            Object obj = get(Define.WORKFLOW_PARAMETER_DEFAULT_VALUE);
-            if (obj != null) 
+            Object defaultValue = get(Define.WORKFLOW_PARAMETER_DEFAULT_VALUE);
+            if (defaultValue != null) 
             {
-                obj = ConvertValueToAttributeType(getAttributeType(),obj);
+                defaultValue = ConvertValueToAttributeType(getAttributeType(),defaultValue);
             }
-            return obj;
+            return defaultValue;
         }
 
         /// <summary>
