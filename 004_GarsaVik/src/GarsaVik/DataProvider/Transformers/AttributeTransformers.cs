@@ -111,8 +111,8 @@ namespace GarsaVik.DataProvider.Transformers
         /// <summary>
         /// The first argument is the server attribute and the third is the UI attribute name.
         /// </summary>
-        public ItemTypeCheckTransformer(string attribute, string itemType, string attributeName)
-            : base(attribute, attributeName)
+        public ItemTypeCheckTransformer(string attributeName, string itemType, string uiAttributeName)
+            : base(attributeName, uiAttributeName)
         {
             m_ItemType = itemType;
         }
