@@ -238,16 +238,16 @@ namespace GarsaVik.DataProvider
             if (ctx.WINDOW == null)
             {
                 // A window is created only when the context does not already carry one.
-                ctx.WINDOW = new CTalvato(null, 0, ref cContext, ref ctx);
+                ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_METADATA, ref cContext, ref ctx);
             }
 
             CommonManagerServiceWrapper wrapper = WSManager.GetCommonManager(ref cContext);
 
-            RequiredMetadataDataProvider conflict = new RequiredMetadataDataProvider();
+            RequiredMetadataDataProvider provider = new RequiredMetadataDataProvider();
             //Load up all required DocProviderData
-            conflict.initialize(ref cContext, (FdkExceptionEntry)val, ctx);
+            provider.initialize(ref cContext, (FdkExceptionEntry)val, ctx);
 
-            MetadataDataObject[] hmCat = conflict.getCategory();
+            MetadataDataObject[] hmCat = provider.getCategory();
             result = ((CTalvato)ctx.WINDOW).SetCategoryConflictData(ref hmCat);
             // Cleared after use so the next call builds a fresh window.
             ctx.WINDOW = null;

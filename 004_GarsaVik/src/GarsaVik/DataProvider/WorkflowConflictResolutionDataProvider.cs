@@ -57,16 +57,16 @@ namespace GarsaVik.DataProvider
             if (ctx.WINDOW == null)
             {
                 // A window is created only when the context does not already carry one.
-                ctx.WINDOW = new CTalvato(null, 1, ref cContext, ref ctx);
+                ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_WORKFLOW, ref cContext, ref ctx);
             }
 
             CommonManagerServiceWrapper wrapper = WSManager.GetCommonManager(ref cContext);
 
-            WorkflowConflictResolutionDataProvider conflict = new WorkflowConflictResolutionDataProvider();
+            WorkflowConflictResolutionDataProvider provider = new WorkflowConflictResolutionDataProvider();
             //Load up all required DocProviderData
-            conflict.initialize(ref cContext, (FdkExceptionEntry) val, ctx);
+            provider.initialize(ref cContext, (FdkExceptionEntry) val, ctx);
 
-            WorkflowDataObject hmWork = conflict.getWorkflow();
+            WorkflowDataObject hmWork = provider.getWorkflow();
 
             int result = ((CTalvato)ctx.WINDOW).SetWorkFlowConflictData(ref hmWork);
             

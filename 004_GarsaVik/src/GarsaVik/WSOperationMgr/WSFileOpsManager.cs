@@ -51,7 +51,7 @@ namespace GarsaVik.WSOperationMgr
 		/// <param name="param"></param>
 		private int ApplyMetaData(ref CContext cContext, SessionCtx ctx, ref NamedValue[] savedParam, Param param)
 		{
-			int			iErr = 25000;
+			int			iErr = ErrorCode.WSF_SUCCESS;
 			FileManagerServiceWrapper fileMgr = WSManager.GetFileManager(ref cContext);
 
 			// When nothing is saved yet, the handler's array itself becomes savedParam, without a
@@ -84,7 +84,7 @@ namespace GarsaVik.WSOperationMgr
 					// The update is still sent when no saved definition is set; the result is then
 					// 25008 instead of 25000.
 					if(ctx.DOCDEFID == 0)
-						iErr = 25008;
+						iErr = ErrorCode.WSF_UPLOADAGAIN;
 				}
 				else //since file does not exist create the file with metadata
 					fileMgr.createDocument(savedParam, null, null);
@@ -100,7 +100,7 @@ namespace GarsaVik.WSOperationMgr
 				fileMgr.copy(new long[]{ctx.APPLYID}, null, namedValueSetArray);
 			}
 			else
-				iErr = 25004;
+				iErr = ErrorCode.WSF_UNSUPPORTED;
 
 			ctx.LogStream += "**ApplyMetaData END<--\r\n";
 			return iErr;
@@ -117,7 +117,7 @@ namespace GarsaVik.WSOperationMgr
 		{
 			// Only an unknown operation changes the result, to 25004; every call that reaches the
 			// server returns 25007.
-			int			iErr = 25007;
+			int			iErr = ErrorCode.WSF_SUBMITTEDFORWRKFLW;
 			GarsaVik.WebserviceWrappers.FileManagerServiceWrapper fileMgr = GarsaVik.Helper.WSManager.GetFileManager(ref cContext);
 
 			ctx.LogStream += "\r\n-->ApplyWorkflowParam START**";
@@ -143,7 +143,7 @@ namespace GarsaVik.WSOperationMgr
 				fileMgr.delete(new long[]{ctx.APPLYID}, (NamedValue[])param.WPARAM, null);
 			}
 			else
-				iErr = 25004;
+				iErr = ErrorCode.WSF_UNSUPPORTED;
 			ctx.LogStream += "**ApplyWorkflowParam END<--\r\n";
 			return iErr;
 		}
@@ -156,20 +156,20 @@ namespace GarsaVik.WSOperationMgr
 		/// <param name="param"></param>
 		private int ApplyFileOpsAction(ref CContext cContext, SessionCtx ctx, ref NamedValue[] savedParam, int iAction, Param param)
 		{
-			int			iErr = 25000;
+			int			iErr = ErrorCode.WSF_SUCCESS;
 			// Action codes: 0 applies metadata, 1 applies workflow values, 2 makes a record; any
 			// other code throws 25003. Case 2 leaves the result at 25000.
 			switch(iAction)
 			{
-				case 0:
-					iErr = ApplyMetaData(ref cContext, ctx, ref savedParam, (Param)param);
+				case ActionID.OD_APPLY_METADATA:
+					iErr = ApplyMetaData(ref cContext, ctx, ref savedParam, param);
 					break;
 
-				case 1:
+				case ActionID.OD_APPLY_WRKFLWPARAM:
 					iErr = ApplyWorkflowParam(ref cContext, ctx, ref savedParam, param);
 					break;
 
-				case 2:
+				case ActionID.OD_APPLY_MAKERECORD:
 				{
 					RecordsManagerServiceWrapper recordsMgr = GarsaVik.Helper.WSManager.GetRecordsManager(ref cContext);
 					// For a record the handler must leave a Hashtable in WPARAM with a boxed long
@@ -181,7 +181,7 @@ namespace GarsaVik.WSOperationMgr
 				}
 
 				default:
-					throw new WSFrameworkException(25003, "");
+					throw new WSFrameworkException(ErrorCode.WSF_UNKNOWNERROR, "");
 			}
 			return iErr;
 		}
@@ -220,7 +220,7 @@ namespace GarsaVik.WSOperationMgr
 			ctx.LogStream = "****** Rename START *******";
 			ctx.LogStream += "\r\nRename " + strSrcPath + " to " + strDstPath;
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			NamedValue[] objMoveOptions = null;
 
 			try
@@ -234,7 +234,7 @@ namespace GarsaVik.WSOperationMgr
 				Item sourceFile = fileMgr.resolvePath(strSrcPath, null);
 				if(sourceFile == null)
 				{
-					iErr = 25014;
+					iErr = ErrorCode.WSF_DONOTEXIST;
 					goto SAFE_EXIT;
 				}
 
@@ -245,7 +245,7 @@ namespace GarsaVik.WSOperationMgr
 			}
 			catch(Exception exp)
 			{
-				iErr = 25001;
+				iErr = ErrorCode.WSF_FAILURE;
 				CatchException(ctx, exp, cContext.LOGFILE, ref ctx.LogStream, "Rename");
 			}
 SAFE_EXIT:
@@ -275,7 +275,7 @@ SAFE_EXIT:
 			ctx.LogStream = "****** Copy START *******";
 			ctx.LogStream += "\r\nCopy " + strSrcPath + " to " + strDstPath;
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			Action doAction = null;
 			NamedValue[] savedParam = null;
 
@@ -302,7 +302,7 @@ SAFE_EXIT:
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
 
-					iErr = 25014;
+					iErr = ErrorCode.WSF_DONOTEXIST;
 					goto SAFE_EXIT;
 				}
 				ctx.APPLYID = sourceFile.id;
@@ -313,7 +313,7 @@ SAFE_EXIT:
 				{
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 				}
 				ctx.SELECTIONID = destFolder.id; 
 
@@ -414,7 +414,7 @@ SAFE_EXIT:
 			ctx.LogStream = "****** Move START *******";
 			ctx.LogStream += "\r\nMove " + strSrcPath + " to " + strDstPath;
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			Action doAction = null;
 			NamedValue[] savedParam = null;
 
@@ -438,18 +438,18 @@ SAFE_EXIT:
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
 
-					iErr = 25014;
+					iErr = ErrorCode.WSF_DONOTEXIST;
 					goto SAFE_EXIT;
 				}
 				ctx.APPLYID = sourceFile.id;
-				ctx.TYPE	= sourceFile.type;; 
+				ctx.TYPE	= sourceFile.type; 
 
 				Item destFolder = fileMgr.resolvePath(strDest, null);
 				if(destFolder == null)
 				{
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 				}
 				ctx.SELECTIONID = destFolder.id; 
 				savedParam = WsUtil.newNamedValueArray(new object[,]	{{Attributes.NAME, strFile},
@@ -539,7 +539,7 @@ SAFE_EXIT:
 			ctx.OPERATION   = OPERATIONS.DELETE.ToString();	//save opr
 			ctx.SRCPATH     = strFilePath;					//save source path
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			Action doAction = null;
 			NamedValue[] savedParam = null;
 			string strPath;
@@ -570,7 +570,7 @@ SAFE_EXIT:
 					ctx.TYPE = fileToDelete.type;
 				}
 				else
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 
 				//check the return capabilities fields to see if this user can actually delete
 				HybridDictionary nReturnAttr = fileToDelete.attributesMap();
@@ -586,7 +586,7 @@ SAFE_EXIT:
 						if(nReturnAttr != null)
 						{
 							int iReason = GarsaVik.Helper.ClientUtils.FailureReason(ref nReturnAttr);
-							if(iReason != 25499)
+							if(iReason != ErrorCode.WSF_UNKNOWN)
 							{
 								iErr = iReason;
 								goto SAFE_EXIT;
@@ -600,7 +600,7 @@ SAFE_EXIT:
 				if(bShowWaitUI)
 				{
 					if(ctx.WINDOW == null)
-						ctx.WINDOW = new CTalvato(null, 1, ref cContext, ref ctx);
+						ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_WORKFLOW, ref cContext, ref ctx);
 				}
 				fileMgr.delete(new long[]{fileToDelete.id}, null, null);
 			}
@@ -666,7 +666,7 @@ SAFE_EXIT:
 			ctx.LogStream = "****** ResolveMetadataConflictOnUpload START *******";
 			ctx.LogStream += "\r\nResolveMetadataConflictOnUpload " + strRemoteFilePath;
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			Action doAction = null;
 			Item destFolder = null;
 			NamedValue[] savedParam = null;
@@ -682,7 +682,7 @@ SAFE_EXIT:
 			strFile = strRemoteFilePath.Substring(strRemoteFilePath.LastIndexOf("/")+1);
 			// The wait form is opened before any server call. The early return below and
 			// CatchException close it.
-			ctx.WINDOW = new CTalvato(null, 0, ref cContext, ref ctx);
+			ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_METADATA, ref cContext, ref ctx);
 
 			try
 			{
@@ -690,7 +690,7 @@ SAFE_EXIT:
 
 				// Action 0 is fixed. The handler runs first, and only on a success code is the
 				// metadata applied.
-				Action doPostUploadAction = new Action(0, null);
+				Action doPostUploadAction = new Action(ActionID.OD_APPLY_METADATA, null);
 				Item remoteFile = fileMgr.resolvePath(strRemoteFilePath, null);
 				if(remoteFile != null)
 					ctx.FILEID = remoteFile.id;
@@ -702,7 +702,7 @@ SAFE_EXIT:
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
 
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 				}
 				ctx.SELECTIONID = destFolder.id; 
 
@@ -793,7 +793,7 @@ SAFE_EXIT:
 			ctx.OPERATION   = OPERATIONS.MOVE.ToString();	
 			// ctx is handed to Move by ref, so the form opened here is closed by Move's early
 			// returns and by CatchException.
-			ctx.WINDOW = new CTalvato(null, 0, ref cContext, ref ctx);
+			ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_METADATA, ref cContext, ref ctx);
 
 			return Move(ref cContext, strDestPath, strSrcPath, ref ctx);
 		}
@@ -813,7 +813,7 @@ SAFE_EXIT:
 			ctx.OPERATION   = OPERATIONS.MOVE.ToString();	
 			// This is the same hand-over as the metadata resolver, with the form created with 1
 			// instead of 0.
-			ctx.WINDOW = new CTalvato(null, 1, ref cContext, ref ctx);
+			ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_WORKFLOW, ref cContext, ref ctx);
 
 			return Move(ref cContext, strDestPath, strSrcPath, ref ctx);
 		}
@@ -834,7 +834,7 @@ SAFE_EXIT:
 			ctx.LogStream = "****** ResolveWorkflowConflictOnUpload START *******";
 			ctx.LogStream += "\r\nResolveWorkflowConflictOnUpload " + strRemoteFilePath;
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			Item destFolder = null;
 			NamedValue[] savedParam = null;
 
@@ -847,7 +847,7 @@ SAFE_EXIT:
 			string strPath, strFile;
 			strPath = strRemoteFilePath.Substring(0, strRemoteFilePath.LastIndexOf("/", strRemoteFilePath.Length - 1));
 			strFile = strRemoteFilePath.Substring(strRemoteFilePath.LastIndexOf("/")+1);
-			ctx.WINDOW = new CTalvato(null, 1, ref cContext, ref ctx);
+			ctx.WINDOW = new CTalvato(null, (int)ConflictType.CONFLICT_WORKFLOW, ref cContext, ref ctx);
 		
 			try
 			{
@@ -857,7 +857,7 @@ SAFE_EXIT:
 				// metadata and the handler's values as workflow, so a saved definition is
 				// required. Without one, the 25004 thrown below is rethrown by CatchException to
 				// the caller.
-				Action doPostUploadAction = new Action(1, null);
+				Action doPostUploadAction = new Action(ActionID.OD_APPLY_WRKFLWPARAM, null);
 
 				//dest folder
 				destFolder = fileMgr.resolvePath(strPath, null);
@@ -866,7 +866,7 @@ SAFE_EXIT:
 					if(ctx.WINDOW != null)
 						((CTalvato)ctx.WINDOW).CloseUserForm();
 
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 				}
 				ctx.SELECTIONID = destFolder.id; 
 
@@ -880,7 +880,7 @@ SAFE_EXIT:
 				}
 				else
 				{
-					throw new WSFrameworkException(25004, "Docdefid is null");
+					throw new WSFrameworkException(ErrorCode.WSF_UNSUPPORTED, "Docdefid is null");
 				}
 
 				iErr = GarsaVik.WSException.ActionHandler.HandleAction(ref cContext, ref ctx, ref doPostUploadAction);
@@ -936,7 +936,7 @@ SAFE_EXIT:
 					new AttributeRequest(Attributes.CAN_RECORDIZE)
 				};
 
-			int iErr = 25000;
+			int iErr = ErrorCode.WSF_SUCCESS;
 			bool bCanRecordize = false;
 			NamedValue[] savedParam = null;
 
@@ -952,10 +952,10 @@ SAFE_EXIT:
 				{
 					// The file id is stored as both FILEID and SELECTIONID; makeRecord reads
 					// FILEID.
-					ctx.FILEID = ctx.SELECTIONID = remoteFile.id;;
+					ctx.FILEID = ctx.SELECTIONID = remoteFile.id;
 				}
 				else
-					return 25014;
+					return ErrorCode.WSF_DONOTEXIST;
 
 				//then do getAttribute
 				HybridDictionary nAttrCollection = remoteFile.attributesMap();
@@ -966,16 +966,16 @@ SAFE_EXIT:
 					// record is attempted anyway.
 					bCanRecordize = (bool)nAttrCollection[Attributes.CAN_RECORDIZE];
 					if(bCanRecordize == false)
-						return 25009;
+						return ErrorCode.WSF_CANNOTRECORDIZE;
 				}
 				//finished attribute get, now make the record
-				Action doPostUploadAction = new Action(2, null);
-				iErr = GarsaVik.WSException.ActionHandler.HandleAction(ref cContext, ref ctx, ref doPostUploadAction);
+				Action doMakeRecordAction = new Action(ActionID.OD_APPLY_MAKERECORD, null);
+				iErr = GarsaVik.WSException.ActionHandler.HandleAction(ref cContext, ref ctx, ref doMakeRecordAction);
 				if(!ClientUtils.IsSuccessErrorCode(iErr))
 					goto SAFE_EXIT;
 
 				//Make record
-				iErr = ApplyFileOpsAction(ref cContext, ctx, ref savedParam, doPostUploadAction.ACTION, (Param)doPostUploadAction.PARAM);
+				iErr = ApplyFileOpsAction(ref cContext, ctx, ref savedParam, doMakeRecordAction.ACTION, (Param)doMakeRecordAction.PARAM);
 			}
 			catch(Exception exp)
 			{
@@ -1007,10 +1007,10 @@ SAFE_EXIT:
 
                 // The path is used as given, only with backslashes turned into slashes; it does
                 // not pass through CreatePathForWebservice.
-                string s = path.Replace("\\", "/");
+                string folderPath = path.Replace("\\", "/");
                 // If the path does not resolve, item is null and the NullReferenceException is
                 // caught below, leaving size 0 and doccount 0 and returning 25001.
-                Item item = fileMgrService.resolvePath(s, null);
+                Item item = fileMgrService.resolvePath(folderPath, null);
                 long[] nFolderIds           = new long[]{item.id}; //Current selection only
 
                 GarsaVik.Webservices.Search.SearchExpression    nSearchExpr;
@@ -1045,12 +1045,11 @@ SAFE_EXIT:
                             for(int j=0; j<results.Length; j++) 
                             {
                                 GarsaVik.Webservices.Search.NamedValue[] nameValueAttribute = results[j].requestedAttributes;
-                                foreach (GarsaVik.Webservices.Search.NamedValue fdk in nameValueAttribute)
+                                foreach (GarsaVik.Webservices.Search.NamedValue attribute in nameValueAttribute)
                                 {
                                     // Sizes are summed in bytes and turned into KB once, at the
                                     // end: 1500 and 900 bytes give 2400/1024 KB.
-                                    long tmp = System.Convert.ToInt64(fdk.value);
-                                    size_long = size_long + tmp;
+                                    size_long = size_long + System.Convert.ToInt64(attribute.value);
                                 }
                             }
                             // doccount is set only after every item of a result array is summed,
@@ -1063,12 +1062,12 @@ SAFE_EXIT:
 			catch(SoapException e)
 			{
 				e.ToString();
-				return 25001;
+				return ErrorCode.WSF_FAILURE;
 			}
 			catch(Exception exp)
 			{
 				exp.ToString();
-				return 25001;
+				return ErrorCode.WSF_FAILURE;
 			}
 			finally
 			{
@@ -1076,7 +1075,7 @@ SAFE_EXIT:
 				// returns 25001 so the caller can tell a partial total from a full one.
 				size = size_long / 1024f;
 			}
-			return 25000;
+			return ErrorCode.WSF_SUCCESS;
 		}
 		//--------------------------------------------------------------------
 		//** End of Local Method Section ***********************************************
@@ -1130,7 +1129,7 @@ SAFE_EXIT:
 				else
 				{
 					//generic error
-					throw new WSFrameworkException(25510, fdkException.detailedErrorCode);
+					throw new WSFrameworkException(FdkErrorCodes.ORACLE_FDK_UNEXPECTED_ERROR, fdkException.detailedErrorCode);
 				}
 			}
 			else if(exp.GetType() == typeof(TalveRa.WSException.WSFrameworkException))
@@ -1153,7 +1152,7 @@ SAFE_EXIT:
 					WSFrameworkLogger.Write(logfilePath, log);
 				}
 				//General exceptions
-				throw new WSFrameworkException(25510, (string)exp.Message);
+				throw new WSFrameworkException(FdkErrorCodes.ORACLE_FDK_UNEXPECTED_ERROR, exp.Message);
 			}
 		}
 	}//of class

@@ -14,12 +14,12 @@ namespace GarsaVik.DataProvider.Data
     /// One workflow parameter. The class id is the workflow id and is sent along when the server
     /// validates a value.
     /// </summary>
-    public class WorkflowAtrributeDataObject : DataObject 
+    public class WorkflowAttributeDataObject : DataObject 
     {
         long m_classID = -1L;       
         private static String WORKFLOW_PARAMETER_VALUE ="WORKFLOW_PARAMETER_VALUE";
        
-        public WorkflowAtrributeDataObject(HybridDictionary data, long classID) : base(data, null, null) 
+        public WorkflowAttributeDataObject(HybridDictionary data, long classID) : base(data, null, null) 
         {
             m_classID = classID;
         }
@@ -33,12 +33,12 @@ namespace GarsaVik.DataProvider.Data
         /// </summary>
         public Object getAttributeDefault() 
         {
-            Object obj = get(Define.WORKFLOW_PARAMETER_DEFAULT_VALUE);
-            if (obj != null) 
+            Object defaultValue = get(Define.WORKFLOW_PARAMETER_DEFAULT_VALUE);
+            if (defaultValue != null) 
             {
-                obj = ConvertValueToAttributeType(getAttributeType(),obj);
+                defaultValue = ConvertValueToAttributeType(getAttributeType(),defaultValue);
             }
-            return obj;
+            return defaultValue;
         }
 
         /// <summary>
@@ -69,9 +69,8 @@ namespace GarsaVik.DataProvider.Data
             {
                 WSManager.GetWorkflowManager(ref ctx).validateWorkflowParameterValue(m_classID, getAttributeName(), value.ToString());
             }
-            catch (Exception exception)
+            catch (Exception)
             {
-                String msg = exception.Message;
                 retVal = false;
             }
             return retVal;
