@@ -68,19 +68,19 @@ namespace TalveRa.DataStructures
         /// Selection ID of the current selected file for delete copy or move operations
         /// this is nothing but the handle to the item selected in the tree
         /// </summary>
-		private long lSelectionID;
+		private long lApplyID;
 		/// <summary>
-		/// APPLYID reads and writes lSelectionID, and SELECTIONID below reads and writes lApplyID;
+		/// APPLYID and SELECTIONID below each have their own field;
 		/// the constructor sets both to -1.
 		/// </summary>
-		public long APPLYID { get { return lSelectionID; } set { lSelectionID = value; } }
+		public long APPLYID { get { return lApplyID; } set { lApplyID = value; } }
 
         /// <summary>
         /// Selection ID of the current selected file for delete copy or move operations
         /// this is nothing but the handle to the item selected in the tree
         /// </summary>
-        private long lApplyID;
-        public long SELECTIONID { get { return lApplyID; } set { lApplyID = value; } }
+        private long lSelectionID;
+        public long SELECTIONID { get { return lSelectionID; } set { lSelectionID = value; } }
 
         /// <summary>
         /// File ID
