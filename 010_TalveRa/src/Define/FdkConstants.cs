@@ -134,15 +134,10 @@ namespace TalveRa.Define
         public static int REQUEST_STATUS_ABORTED = ExternalConstants.REQUEST_STATUS_ABORTED;
         public static int REQUEST_STATUS_EXPIRED = ExternalConstants.REQUEST_STATUS_EXPIRED;
         public static int REQUEST_STATUS_FAILED = ExternalConstants.REQUEST_STATUS_FAILED;
-        /// <summary>
-        /// LOCKTYPE_MANUAL, LOCKTYPE_WORKFLOW and LOCKTYPE_DAV are literals fixed here, while the
-        /// other lock types come from ExternalConstants. These three do not follow any change made
-        /// there.
-        /// </summary>
-        public static int LOCKTYPE_MANUAL = 1;
+        public static int LOCKTYPE_MANUAL = ExternalConstants.LOCKTYPE_MANUAL;
         public static int LOCKTYPE_CHECKOUT = ExternalConstants.LOCKTYPE_CHECKOUT;
         public static int LOCKTYPE_FINALIZED = ExternalConstants.LOCKTYPE_FINALIZED;
-        public static int LOCKTYPE_WORKFLOW = 4;
+        public static int LOCKTYPE_WORKFLOW = ExternalConstants.LOCKTYPE_WORKFLOW;
         public static int LOCKTYPE_RECORD = ExternalConstants.LOCKTYPE_RECORD;
         /// <summary>
         /// LOCKTYPE_FAMILYHASRECORD and LOCKTYPE_HASRECORD are both taken from
@@ -151,7 +146,7 @@ namespace TalveRa.Define
         /// </summary>
         public static int LOCKTYPE_FAMILYHASRECORD = ExternalConstants.LOCKTYPE_HAS_RECORD;
         public static int LOCKTYPE_HASRECORD = ExternalConstants.LOCKTYPE_HAS_RECORD;
-        public static int LOCKTYPE_DAV = 7;
+        public static int LOCKTYPE_DAV = ExternalConstants.LOCKTYPE_DAV;
         /// <summary>
         /// Capabilities are Int64, unlike the int lock types and statuses. Variables and parameters
         /// that hold them must be long, because assigning one to an int needs an explicit cast.
