@@ -45,22 +45,22 @@ namespace SnapshotViewerControl
         /// The amount is passed to the handler unchanged; this wrapper does not check its range.
         /// </summary>
         public void Progress(
-                    int a)
+                    int amount)
         {
             if ((m_ProgressDelegate != null))
             {
-                m_ProgressDelegate(a);
+                m_ProgressDelegate(amount);
             }
         }
         /// <summary>
         /// The ready-state value is forwarded as a raw int, and its meaning is left to the handler.
         /// </summary>
         public void ReadyStateChange(
-                    int a)
+                    int readyState)
         {
             if ((m_ReadyStateChangeDelegate != null))
             {
-                m_ReadyStateChangeDelegate(a);
+                m_ReadyStateChangeDelegate(readyState);
             }
         }
         /// <summary>
@@ -138,7 +138,7 @@ namespace SnapshotViewerControl
             // A failed lookup throws, which leaves both fields null. The next add_ call then
             // retries Init from scratch.
             this.m_ConnectionPointContainer.FindConnectionPoint(ref g, out pCP);
-            this.m_ConnectionPoint = ((global::System.Runtime.InteropServices.ComTypes.IConnectionPoint)(pCP));
+            this.m_ConnectionPoint = pCP;
             // The list is created only after the connection point was obtained. The remove_
             // methods rely on this when they treat a null list as "nothing advised".
             this.m_aEventSinkHelpers = new global::System.Collections.ArrayList();
