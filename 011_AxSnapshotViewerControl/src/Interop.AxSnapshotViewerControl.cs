@@ -28,7 +28,7 @@ namespace AxSnapshotViewerControl
 			{
 				if(ocx == null)
 					throw new  AxHost.InvalidActiveXStateException("SnapshotPath", AxHost.ActiveXInvokeKind.PropertySet);
-				ocx.SnapshotPath = ((System.String)(value));
+				ocx.SnapshotPath = value;
 			}
 		}
 		
@@ -49,7 +49,7 @@ namespace AxSnapshotViewerControl
 			{
 				if(ocx == null)
 					throw new  AxHost.InvalidActiveXStateException("CompressedPath", AxHost.ActiveXInvokeKind.PropertySet);
-				ocx.CompressedPath = ((System.String)(value));
+				ocx.CompressedPath = value;
 			}
 		}
 		
