@@ -243,13 +243,11 @@ namespace AxSnapshotViewerControl {
                 // changed the field in between, it retries with the newer value.
                 do {
                     prev = eventHandler;
-                    EventHandler o;
                     // If prev is null, Combine returns value itself. The first handler added
                     // becomes the whole invocation list.
-                    o = ((EventHandler)(System.Delegate.Combine(prev, value)));
                     // CompareExchange returns the value that was actually in the field. The loop
                     // ends only when that equals prev, which means the swap took effect.
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onFirstPageEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onFirstPageEvent, (EventHandler)System.Delegate.Combine(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -259,12 +257,10 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onFirstPageEvent;
                 do {
                     prev = eventHandler;
-                    EventHandler o;
                     // Remove returns null when the last handler is taken out. That is why the
                     // Raise methods must check for null. Removing a handler that was never added
                     // leaves the list unchanged.
-                    o = ((EventHandler)(System.Delegate.Remove(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onFirstPageEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onFirstPageEvent, (EventHandler)System.Delegate.Remove(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -281,9 +277,7 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onPrevPageEvent;
                 do {
                     prev = eventHandler;
-                    EventHandler o;
-                    o = ((EventHandler)(System.Delegate.Combine(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onPrevPageEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onPrevPageEvent, (EventHandler)System.Delegate.Combine(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -293,9 +287,7 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onPrevPageEvent;
                 do {
                     prev = eventHandler;
-                    EventHandler o;
-                    o = ((EventHandler)(System.Delegate.Remove(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onPrevPageEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onPrevPageEvent, (EventHandler)System.Delegate.Remove(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -308,9 +300,7 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onNextPageEvent;
                 do {
                     prev = eventHandler;
-                    EventHandler o;
-                    o = ((EventHandler)(System.Delegate.Combine(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onNextPageEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onNextPageEvent, (EventHandler)System.Delegate.Combine(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -320,9 +310,7 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onNextPageEvent;
                 do {
                     prev = eventHandler;
-                    EventHandler o;
-                    o = ((EventHandler)(System.Delegate.Remove(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onNextPageEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onNextPageEvent, (EventHandler)System.Delegate.Remove(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -335,9 +323,7 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onLastPageEvent;
                 do {
                     prev = eventHandler;
-                    EventHandler o;
-                    o = ((EventHandler)(System.Delegate.Combine(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onLastPageEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onLastPageEvent, (EventHandler)System.Delegate.Combine(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -347,9 +333,7 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onLastPageEvent;
                 do {
                     prev = eventHandler;
-                    EventHandler o;
-                    o = ((EventHandler)(System.Delegate.Remove(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onLastPageEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onLastPageEvent, (EventHandler)System.Delegate.Remove(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -362,9 +346,7 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onProgressEvent;
                 do {
                     prev = eventHandler;
-                    DSnapshotViewerEvents_ProgressEventHandler o;
-                    o = ((DSnapshotViewerEvents_ProgressEventHandler)(System.Delegate.Combine(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onProgressEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onProgressEvent, (DSnapshotViewerEvents_ProgressEventHandler)System.Delegate.Combine(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -374,9 +356,7 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onProgressEvent;
                 do {
                     prev = eventHandler;
-                    DSnapshotViewerEvents_ProgressEventHandler o;
-                    o = ((DSnapshotViewerEvents_ProgressEventHandler)(System.Delegate.Remove(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onProgressEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onProgressEvent, (DSnapshotViewerEvents_ProgressEventHandler)System.Delegate.Remove(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -389,9 +369,7 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onReadyStateChangeEvent;
                 do {
                     prev = eventHandler;
-                    DSnapshotViewerEvents_ReadyStateChangeEventHandler o;
-                    o = ((DSnapshotViewerEvents_ReadyStateChangeEventHandler)(System.Delegate.Combine(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onReadyStateChangeEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onReadyStateChangeEvent, (DSnapshotViewerEvents_ReadyStateChangeEventHandler)System.Delegate.Combine(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
@@ -401,9 +379,7 @@ namespace AxSnapshotViewerControl {
                 eventHandler = this.onReadyStateChangeEvent;
                 do {
                     prev = eventHandler;
-                    DSnapshotViewerEvents_ReadyStateChangeEventHandler o;
-                    o = ((DSnapshotViewerEvents_ReadyStateChangeEventHandler)(System.Delegate.Remove(prev, value)));
-                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onReadyStateChangeEvent, o, prev);
+                    eventHandler = System.Threading.Interlocked.CompareExchange(ref this.onReadyStateChangeEvent, (DSnapshotViewerEvents_ReadyStateChangeEventHandler)System.Delegate.Remove(prev, value), prev);
                 }
                 while ((eventHandler != prev));
             }
