@@ -86,7 +86,7 @@ Module PrinterUtils
     ''' <summary>
     ''' Sets the default printer's paper to the document's paper size (the Office paper size code).
     ''' </summary>
-    Public Sub setPrinterMargin(ByVal paperSize As Integer)
+    Public Sub setPrinterPaperSize(ByVal paperSize As Integer)
         Dim printer As ManagementObject = findDefaultPrinter()
         If printer Is Nothing Then
             Console.WriteLine("No default printer to set the paper size on")

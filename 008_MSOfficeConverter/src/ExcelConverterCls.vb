@@ -332,7 +332,7 @@ Public Class ExcelConverterCls
         ' This applies only when ExcelAdjustPrinterPageSize is set, and the sheet's paper size
         ' drives the printer margin.
         If m_adjustPrinterPageSize Then
-            setPrinterMargin(sheet.PageSetup.PaperSize)
+            setPrinterPaperSize(sheet.PageSetup.PaperSize)
         End If
     End Sub
 

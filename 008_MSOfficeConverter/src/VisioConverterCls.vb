@@ -129,7 +129,7 @@ Public Class VisioConverterCls
                     objDoc.PrintFitOnPages = 1
                 End If
                 If m_adjustPrinterPaperSize Then
-                    PrinterUtils.setPrinterMargin(objDoc.PaperSize)
+                    PrinterUtils.setPrinterPaperSize(objDoc.PaperSize)
                 End If
 
                 'Get the properties of the document if needed

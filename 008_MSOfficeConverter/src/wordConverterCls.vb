@@ -233,7 +233,7 @@ Public Class WordConverterCls
         intPageSize = converterObj.Selection.PageSetup.paperSize
 
         Console.WriteLine("Changing printer paper size to doc page size: " & intPageSize)
-        PrinterUtils.setPrinterMargin(intPageSize)
+        PrinterUtils.setPrinterPaperSize(intPageSize)
 
         Dim i As Integer
         ' The wait is in whole seconds. Zero or a negative setting means no wait.
