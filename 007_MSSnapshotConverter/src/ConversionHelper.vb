@@ -23,19 +23,18 @@ Public Class ConversionHelper
     End Sub
 
     Public Function initEngine() As Boolean
-        Dim mArgsType() As String
+        Dim cmdArgs() As String
         ' If running with VB560, to set the command line use the command line to the left of the "-cp" option in VB IDE:Project -> Properties -> Debug
-        mArgsType = System.Environment.GetCommandLineArgs()
+        cmdArgs = System.Environment.GetCommandLineArgs()
         ' Argument 0 is the executable; argument 1 is the parameter file. Without it the
         ' process shows a message box and ends at once.
-        If mArgsType.Length < 2 Then
+        If cmdArgs.Length < 2 Then
 
             MsgBox("Fatal Error; No data passed to the conversion engine")
             End
         End If
-        Dim inPath As String = mArgsType(1)
-        Dim execAssembly As Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-        System.Console.WriteLine("Started: " & execAssembly.ToString() & " -- with parameter: " & inPath)
+        Dim inPath As String = cmdArgs(1)
+        System.Console.WriteLine("Started: " & System.Reflection.Assembly.GetExecutingAssembly().ToString() & " -- with parameter: " & inPath)
         Dim isLoaded As Boolean = DataBinderSerializer.loadBinder(m_binder, inPath)
         If isLoaded Then
             ' This setting can only switch native encoding on; it never clears a choice
@@ -48,9 +47,9 @@ Public Class ConversionHelper
             ''read the parameters from drStepParameters and put the name value
             ''pairs into the local data portion of m_binder
             Dim dataStr As String = CType(m_binder.getLocalData()("drStepParameters"), String)
-            Dim iTmpHead As Integer
-            Dim iTmpComma1 As Integer
-            Dim iTmpComma2 As Integer
+            Dim dashPos As Integer
+            Dim quotePos1 As Integer
+            Dim quotePos2 As Integer
             Dim strName As String
             Dim strValue As String
             ' Expects entries of the form -Name"Value": the name runs from the first "-" to
@@ -61,12 +60,12 @@ Public Class ConversionHelper
             ' Len is 0, so nothing is added.
             While Len(dataStr) > 1
                 'assumed the first chracter is a "-", the parameter name  are in the first ""
-                iTmpHead = dataStr.IndexOf("-")
-                iTmpComma1 = dataStr.IndexOf("""", iTmpHead + 1)
-                iTmpComma2 = dataStr.IndexOf("""", iTmpComma1 + 1)
-                strName = dataStr.Substring(iTmpHead + 1, iTmpComma1 - iTmpHead - 1).Trim
-                strValue = dataStr.Substring(iTmpComma1 + 1, iTmpComma2 - iTmpComma1 - 1).Trim
-                dataStr = dataStr.Substring(iTmpComma2).Trim
+                dashPos = dataStr.IndexOf("-")
+                quotePos1 = dataStr.IndexOf("""", dashPos + 1)
+                quotePos2 = dataStr.IndexOf("""", quotePos1 + 1)
+                strName = dataStr.Substring(dashPos + 1, quotePos1 - dashPos - 1).Trim
+                strValue = dataStr.Substring(quotePos1 + 1, quotePos2 - quotePos1 - 1).Trim
+                dataStr = dataStr.Substring(quotePos2).Trim
                 ' Step parameters replace any key of the same name already loaded from the
                 ' file.
                 m_binder.putLocal(strName, strValue)
@@ -135,11 +134,11 @@ Public Class ConversionHelper
     End Sub
 
     Public Sub doDebugTimeoutPopup()
-        Dim tt As Object = m_binder.getBoolSetting("DEBUGTestNativeTimeout", False)
+        Dim debugTimeout As Boolean = m_binder.getBoolSetting("DEBUGTestNativeTimeout", False)
         ' A missing or false setting skips this. Otherwise the modal box blocks the process
         ' until it is dismissed.
-        If CType(tt, Boolean) Then ' this is for testing timeouts in CI process
-            Dim toLog As String = "***Doing Debug Timeout because the environment has DEBUGTestNativeTimeout = " & tt.ToString()
+        If debugTimeout Then ' this is for testing timeouts in CI process
+            Dim toLog As String = "***Doing Debug Timeout because the environment has DEBUGTestNativeTimeout = " & debugTimeout.ToString()
             Console.WriteLine(toLog)
             MsgBox(toLog, vbExclamation, "Native Debug")
         End If
