@@ -57,11 +57,11 @@ Friend Module DataBinderSerializer
     End Function
 
     Private Sub parseVersion(ByVal line As String)
-        ' cT points just past version=" and cT2 at the next quote, so version="10" yields
+        ' valueStart points just past version=" and valueEnd at the next quote, so version="10" yields
         ' "10".
-        Dim cT As Integer = InStr(line, "version=""") + "version=""".Length
-        Dim cT2 As Integer = InStr(cT + 1, line, """")
-        Dim vsn As String = Mid(line, cT, cT2 - cT)
+        Dim valueStart As Integer = InStr(line, "version=""") + "version=""".Length
+        Dim valueEnd As Integer = InStr(valueStart + 1, line, """")
+        Dim vsn As String = Mid(line, valueStart, valueEnd - valueStart)
         Console.WriteLine("read hda version as: " + vsn)
         ' The flag is never cleared, so every later serializeDataBinder call in this process
         ' uses the native branch.

@@ -17,17 +17,17 @@ Friend Module FileUtils
         start = InStr(path, "/\@")
         Do While start > 1
 
-            Dim start1 As String = Mid(path, 1, start)
-            Dim start2 As String = Mid(path, start + 2)
-            path = start1 & start2
+            Dim head As String = Mid(path, 1, start)
+            Dim tail As String = Mid(path, start + 2)
+            path = head & tail
             start = InStr(path, "/\@")
         Loop
 
         start = InStr(path, "\@")
         Do While start > 1
-            Dim start1 As String = Mid(path, 1, start - 1)
-            Dim start2 As String = Mid(path, start + 1)
-            path = start1 & start2
+            Dim head As String = Mid(path, 1, start - 1)
+            Dim tail As String = Mid(path, start + 1)
+            path = head & tail
             start = InStr(path, "\@")
         Loop
 
