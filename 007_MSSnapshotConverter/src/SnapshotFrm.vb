@@ -25,9 +25,7 @@ Friend Class SnapshotFrm
     Private Sub Form1_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Try
             m_helper = New ConversionHelper()
-            Dim initSucceeded As Boolean = m_helper.initEngine()
-
-            If initSucceeded Then
+            If m_helper.initEngine() Then
                 loadPrivateSettings()
                 convert()
             End If
@@ -53,8 +51,7 @@ Friend Class SnapshotFrm
 
         ' Printing must go to the refine printer. If switching fails, the method returns without
         ' recording a result.
-        Dim refineSet As Boolean = PrinterUtils.setSystemPrinterToRefine(m_helper)
-        If Not refineSet Then
+        If Not PrinterUtils.setSystemPrinterToRefine(m_helper) Then
             Exit Sub
         End If
 
@@ -75,8 +72,7 @@ Friend Class SnapshotFrm
 
             ' An empty or missing output file counts as failure even when printing raised no
             ' error.
-            Dim bytesWrote As Integer = FileUtils.checkPath(psFilePath)
-            If bytesWrote = 0 Then
+            If FileUtils.checkPath(psFilePath) = FileUtils.PATH_NOT_EXIST Then
                 m_helper.m_results.setFailure("!csNativeNoOutputError,MSSnapshot")
             Else
                 m_helper.m_results.setSuccessfulResults("application/postscript", psFilePath)
