@@ -27,7 +27,7 @@ Module RegistryUtils
 
 
     Public Function registryKeyExists(ByVal regRoot As RegistryHive, ByVal subKey As String) As Boolean
-        Dim ourValue As RegistryKey = Nothing
+        Dim ourKey As RegistryKey = Nothing
         Dim currRegKey As RegistryKey = Nothing
         Select Case regRoot
             Case RegistryHive.ClassesRoot : currRegKey = Registry.ClassesRoot : Exit Select
@@ -44,9 +44,9 @@ Module RegistryUtils
 
         ' OpenSubKey never creates the key, so a missing subkey comes back as Nothing and is
         ' reported as not existing.
-        ourValue = currRegKey.OpenSubKey(subKey)
-        If Not IsNothing(ourValue) Then ourValue.Close()
-        Return Not IsNothing(ourValue)
+        ourKey = currRegKey.OpenSubKey(subKey)
+        If Not IsNothing(ourKey) Then ourKey.Close()
+        Return Not IsNothing(ourKey)
     End Function
 
     ''' <summary>
