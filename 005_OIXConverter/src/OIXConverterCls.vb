@@ -20,7 +20,7 @@ Public Class OIXConverterCls
     Private m_leftMargin As Single
     Private m_rightMargin As Single
     Private m_useFI As Boolean
-    Private m_fallBackFormat As Single
+    Private m_fallBackFormat As Short
     Private m_textReorderMethod As Short
     Private m_maintainImageAspectRatio As Boolean
     Private m_timeZoneOffset As Integer
@@ -58,8 +58,7 @@ Public Class OIXConverterCls
                 m_oix.ErrorShowMsg = 0
                 ' CInt on a Boolean gives -1 for True and 0 for False.
                 m_oix.FIFlags = CInt(m_useFI)
-                ' The values are whole numbers, so 4002.0 becomes 4002.
-                m_oix.FallbackFormat = CShort(m_fallBackFormat)
+                m_oix.FallbackFormat = m_fallBackFormat
                 m_oix.ReorderMethod = m_textReorderMethod
                 m_oix.TimeZoneOffset = m_timeZoneOffset
 
@@ -110,8 +109,8 @@ Public Class OIXConverterCls
                 CommunicationUtils.writeLogEntry("!csNativeWritingToPrinter")
                 ' The same path is the print target, the file checked afterwards and the reported
                 ' output.
-                Dim postscriptOutputPath As Object = m_helper.m_binder.getLocal("PrinterPortPath")
-                m_oix.PrinterPort = CStr(postscriptOutputPath)
+                Dim postscriptOutputPath As String = m_helper.m_binder.getLocal("PrinterPortPath")
+                m_oix.PrinterPort = postscriptOutputPath
 
                 'set the postscript printer's name and its postscript driver
                 m_oix.PrinterName = m_helper.m_binder.getLocal("PostscriptPrinterName")
@@ -129,16 +128,16 @@ Public Class OIXConverterCls
                 m_oix.Clear()
 
                 'make sure the output file was created and has contents
-                If Not FileUtils.isFileAccessible(CStr(postscriptOutputPath)) Then
+                If Not FileUtils.isFileAccessible(postscriptOutputPath) Then
                     m_helper.m_results.setFailure("!csPrinterFailedPostscript")
                 Else
                     'determine if the file is 0 length
-                    If (FileUtils.checkPath(CStr(postscriptOutputPath)) = 0) Then
+                    If (FileUtils.checkPath(postscriptOutputPath) = FileUtils.PATH_NOT_EXIST) Then
                         m_helper.m_results.setFailure("!csNativeNoOutputError,MSWord")
                         Exit Sub
                     End If
                     'set the success path
-                    m_helper.m_results.setSuccessfulResults("application/postscript", CStr(postscriptOutputPath))
+                    m_helper.m_results.setSuccessfulResults("application/postscript", postscriptOutputPath)
                 End If
 
             Catch e As Exception
@@ -164,9 +163,9 @@ Public Class OIXConverterCls
     ''' </summary>
     Private Sub loadPrivateSettings()
         ' unit of measure for the margin parameters
-        Dim defaultUnit As Object = m_helper.m_binder.getBoolSetting("OIXMarginUnitInch", True)
+        Dim marginUnitInch As Boolean = m_helper.m_binder.getBoolSetting("OIXMarginUnitInch", True)
         ' Stores -1 for inches and 0 otherwise, which convert compares against.
-        m_oix.IntlFlag = CInt(defaultUnit)
+        m_oix.IntlFlag = CInt(marginUnitInch)
 
         m_topMargin = CSng(m_helper.m_binder.getLocal("OIXTopMargin", "1"))
         m_bottomMargin = CSng(m_helper.m_binder.getLocal("OIXBottomMargin", "1"))
@@ -238,7 +237,7 @@ Public Class OIXConverterCls
             Case Else
                 m_textReorderMethod = 0
         End Select
-        Console.WriteLine("OIReorderText set to : " & strValue & " (" & CInt(m_textReorderMethod) & ")")
+        Console.WriteLine("OIReorderText set to : " & strValue & " (" & m_textReorderMethod & ")")
 
         ' allow images to not maintain their aspect ratio
         m_maintainImageAspectRatio = m_helper.m_binder.getBoolSetting("OIXMaintainImageAspectRatio", True)
