@@ -190,10 +190,10 @@ Public Class ExcelConverterCls
             Dim outputMimeType As String = Nothing
             outputFile = Nothing
 
-            If (outputType = 2) Then
+            If (outputType = MsOutputKind.msHtml) Then
                 outputMimeType = "text/htm"
                 outputFile = convertExcelToHtml(steleDocObj)
-            ElseIf (outputType = 3) Then  'output is PDF
+            ElseIf (outputType = MsOutputKind.msPdf) Then  'output is PDF
                 ' Staging runs before the version check. Its SaveAs repoints the open workbook to
                 ' the staged file, so the PDF below is exported from that copy.
                 stagedOOXMLPath = modernizeExcelWorkbookForPdf(steleDocObj)

@@ -76,12 +76,12 @@ Public Class PowerPointConverterCls
             output_filename = Nothing
             staged_file_path = Nothing
 
-            If outputType = 2 Then
+            If outputType = MsOutputKind.msHtml Then
                 output_type = "text/htm"
                 output_filename = OfficeHyperlinkUtils.computeWebSaveAsName("htm")
                 Console.WriteLine("Doing HTML save to " & output_filename)
                 mso_ppt_app.ActivePresentation.SaveAs(output_filename, PowerPoint.PpSaveAsFileType.ppSaveAsHTMLDual, Microsoft.Office.Core.MsoTriState.msoFalse)
-            ElseIf outputType = 3 Then
+            ElseIf outputType = MsOutputKind.msPdf Then
                 ' For PDF output, legacy .ppt/.pot/.pps files are saved to a staging file first.
                 ' SaveAs rebinds the open presentation to the new file, so the PDF export below
                 ' runs from the staged copy. Staging happens even when the version check then

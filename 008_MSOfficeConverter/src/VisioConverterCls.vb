@@ -83,7 +83,7 @@ Public Class VisioConverterCls
             CommunicationUtils.writeLogEntry("!csOpenDocument" & ",Visio")
             objDoc = objDocumentCol.OpenEx(m_helper.m_inFile, 128)
 
-            If outputType = 2 Then
+            If outputType = MsOutputKind.msHtml Then
                 contentType = "text/htm"
                 ext = "htm"
                 strOutFile = OfficeHyperlinkUtils.computeWebSaveAsName(ext)
@@ -103,7 +103,7 @@ Public Class VisioConverterCls
                 End With
 
                 vSAW.CreatePages()
-            ElseIf outputType = 3 Then
+            ElseIf outputType = MsOutputKind.msPdf Then
                 Dim stagingFormatPath As String = modernizeVisioDocumentForPdf(objDoc)
 
                 If Not String.IsNullOrEmpty(stagingFormatPath) Then

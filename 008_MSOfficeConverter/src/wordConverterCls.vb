@@ -138,7 +138,7 @@ Public Class WordConverterCls
             Dim outFileType As String = Nothing
             Dim outFileName As String = Nothing
             Dim WordSaveAsMhtml As Boolean
-            If outputType = 2 Then
+            If outputType = MsOutputKind.msHtml Then
                 WordSaveAsMhtml = m_helper.m_binder.getBoolSetting("WordSaveAsMhtml", False)
                 outFileType = "text/htm"
                 ' A single-file web archive is reported as message/rfc822 instead of text/htm.
@@ -146,7 +146,7 @@ Public Class WordConverterCls
                     outFileType = "message/rfc822"
                 End If
                 outFileName = convertWordToHtml(wordObj, worddoc, WordSaveAsMhtml)
-            ElseIf outputType = 3 Then
+            ElseIf outputType = MsOutputKind.msPdf Then
                 modernizationTemp = modernizeWordDocumentForPdf(worddoc)
                 If Not String.IsNullOrEmpty(modernizationTemp) Then
                     Console.WriteLine("Using OOXML staging file for MIP-compatible PDF export: " & modernizationTemp)
