@@ -369,7 +369,7 @@ Public Class ExcelConverterCls
             ReDim m_rowColLinks(1000)
             m_pageCount = 0
 
-            ReDim m_excelLinks(1000)
+            ReDim m_excelLinks(LINK_ARRAY_SIZE)
 
             Dim linkPageIndex As Integer = 1
 
@@ -1100,7 +1100,7 @@ Public Class ExcelConverterCls
         Thread.Sleep(m_helper.m_binder.getIntSetting("ExcelExportPDFWaitForRenderInMS", 500))
         ' Type 0 is PDF. Quality 0 is standard and 1 is minimum, chosen by
         ' ExcelExportPDFStandardQuality. The pause just before the export defaults to 500 ms.
-        objDoc.ExportAsFixedFormat(Type:=0, Filename:=outputFile, Quality:=quality, IncludeDocProperties:=includeDocProperties, IgnorePrintAreas:=ignorePrintArea, OpenAfterPublish:=False)
+        objDoc.ExportAsFixedFormat(Type:=Excel.XlFixedFormatType.xlTypePDF, Filename:=outputFile, Quality:=quality, IncludeDocProperties:=includeDocProperties, IgnorePrintAreas:=ignorePrintArea, OpenAfterPublish:=False)
         Return outputFile
 
     End Function

@@ -218,8 +218,7 @@ Public Class PowerPointConverterCls
 
         ' Wait for presentation to render before exporting, to prevent blank pages
         System.Threading.Thread.Sleep(m_helper.m_binder.getIntSetting("PowerPointExportPDFWaitForRenderInMS", 500))
-        ' 32 = ppSaveAsPDF
-        objPres.SaveAs(output_filename, CType(32, PowerPoint.PpSaveAsFileType),
+        objPres.SaveAs(output_filename, PowerPoint.PpSaveAsFileType.ppSaveAsPDF,
                        Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
         convertPowerPointToPdf = output_filename
     End Function
@@ -234,13 +233,13 @@ Public Class PowerPointConverterCls
             ' because the macro-free formats cannot hold one. The format code is chosen alongside
             ' it on the next line.
             staged_file_path = OfficeFormatStagingUtils.CreateModernFormatStagingPath(m_helper, If(has_vba_project, ".pptm", ".pptx"))
-            ms_office_format = If(has_vba_project, 25, 24)
+            ms_office_format = If(has_vba_project, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLPresentationMacroEnabled, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLPresentation)
         ElseIf OfficeFormatStagingUtils.ShouldModernizeLegacyFormatForPdf(m_helper, m_helper.m_inFile, ".pot") Then
             staged_file_path = OfficeFormatStagingUtils.CreateModernFormatStagingPath(m_helper, If(has_vba_project, ".potm", ".potx"))
-            ms_office_format = If(has_vba_project, 27, 26)
+            ms_office_format = If(has_vba_project, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLTemplateMacroEnabled, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLTemplate)
         ElseIf OfficeFormatStagingUtils.ShouldModernizeLegacyFormatForPdf(m_helper, m_helper.m_inFile, ".pps") Then
             staged_file_path = OfficeFormatStagingUtils.CreateModernFormatStagingPath(m_helper, If(has_vba_project, ".ppsm", ".ppsx"))
-            ms_office_format = If(has_vba_project, 29, 28)
+            ms_office_format = If(has_vba_project, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLShowMacroEnabled, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLShow)
         Else
             ' A file that is not a legacy format is not staged. Nothing is returned, and the PDF
             ' is exported from the file as opened.

@@ -331,7 +331,7 @@ Public Class VisioLinks
                             Next
 
 
-                            If m_links(m_linkCount).linkType = 2 Then
+                            If m_links(m_linkCount).linkType = OfficeHyperlinkUtils.INTERNAL_LINK Then
                                 target = getInternalLinkDest(target)
                                 m_links(m_linkCount).DocTargetPg = CType(target, Integer)
                                 If printOnOnePage Then
