@@ -30,7 +30,7 @@ Module OfficeHyperlinkUtils
     'Config options
     Private m_showHyperlinkBox As Boolean
     Private m_displayPSOrigin As Boolean
-    Private m_allowSkipedLinkToCauseIncomplete As Boolean
+    Private m_allowSkippedLinkToCauseIncomplete As Boolean
     Private m_encodePartOfUrlParameters As Boolean
     Private m_secondsToWaitForPsLock As Integer
 
@@ -44,7 +44,7 @@ Module OfficeHyperlinkUtils
         m_helper = helper
         m_showHyperlinkBox = m_helper.m_binder.getBoolSetting("ShowHyperlinkBox", False)
         m_displayPSOrigin = m_helper.m_binder.getBoolSetting("DisplayPSOrigin", False)
-        m_allowSkipedLinkToCauseIncomplete = m_helper.m_binder.getBoolSetting("AllowSkippedHyperlinkToCauseIncomplete", True)
+        m_allowSkippedLinkToCauseIncomplete = m_helper.m_binder.getBoolSetting("AllowSkippedHyperlinkToCauseIncomplete", True)
         m_encodePartOfUrlParameters = m_helper.m_binder.getBoolSetting("EncodePartOfUrlParameters", False)
         m_secondsToWaitForPsLock = m_helper.m_binder.getIntSetting("MaxSecondsToWaitToWritePDFMarks", 30)
         ' The `/` yields a Double that is rounded back into an Integer, so the default of 30
@@ -148,7 +148,7 @@ Module OfficeHyperlinkUtils
         tempChar = Mid(url, 1, 1)
         If tempChar = "(" Then
             validateURL = False
-            setConvertionResultsForBadHyperlink("!csWordLinkCharacterError,(," & tempChar)
+            setConversionResultsForBadHyperlink("!csWordLinkCharacterError,(," & tempChar)
             Exit Function
             'else check for other special characters in the string.
         Else
@@ -157,7 +157,7 @@ Module OfficeHyperlinkUtils
                 tempChar = Mid(hasBadChar, i, 1)
                 If InStr(url, tempChar) > 0 Then
                     validateURL = False
-                    setConvertionResultsForBadHyperlink("!csWordLinkCharacterError," & selText & "," & tempChar)
+                    setConversionResultsForBadHyperlink("!csWordLinkCharacterError," & selText & "," & tempChar)
                     Exit Function
                 End If
             Next i
@@ -214,7 +214,7 @@ Module OfficeHyperlinkUtils
                     sw.Flush()
                 Catch ex As Exception
                     Console.WriteLine(ex.ToString)
-                    setConvertionResultsForBadHyperlink("!csCannotWritePDFMarks")
+                    setConversionResultsForBadHyperlink("!csCannotWritePDFMarks")
                 Finally
                     If ((IsNothing(currentFS) = False) AndAlso currentFS.CanWrite) Then
                         sw.Close()
@@ -227,10 +227,10 @@ Module OfficeHyperlinkUtils
         End If
     End Sub
 
-    Public Sub setConvertionResultsForBadHyperlink(errorMsg As String)
+    Public Sub setConversionResultsForBadHyperlink(errorMsg As String)
         Console.WriteLine(errorMsg)
 
-        If (m_allowSkipedLinkToCauseIncomplete) Then
+        If (m_allowSkippedLinkToCauseIncomplete) Then
             m_helper.m_results.setIncomplete(errorMsg)
         End If
     End Sub
@@ -374,7 +374,7 @@ Module OfficeHyperlinkUtils
             ' On failure the type is NOTSET_LINK, so shouldProcessLink skips the link. addr may
             ' already hold the raw Address.
             getHyperlinkLinkType = NOTSET_LINK
-            setConvertionResultsForBadHyperlink("!csWordLinkErrorUnableToAccessHyperlinkObject")
+            setConversionResultsForBadHyperlink("!csWordLinkErrorUnableToAccessHyperlinkObject")
         End Try
     End Function
 
