@@ -136,12 +136,12 @@ Module OfficeHyperlinkUtils
         '  The "(" and ")" characters will be handled with our borderline solution.
         Dim tempChar As String
         Dim i As Integer
-        Dim hasBadChar As String = vbTab & """>^{}<[]`|'"
+        Dim badChars As String = vbTab & """>^{}<[]`|'"
         ' Backslashes are allowed only in UNC and email addresses.
-        If Not linkType = UNC_LINK And Not linkType = EMAIL_LINK Then hasBadChar = hasBadChar & "\"
+        If Not linkType = UNC_LINK And Not linkType = EMAIL_LINK Then badChars = badChars & "\"
         ' These two characters are rejected in every link type except internal links.
         ' removeCharacters maps the same two characters to quote marks.
-        If linkType <> INTERNAL_LINK Then hasBadChar = hasBadChar & Chr(&H94) & Chr(&H92)
+        If linkType <> INTERNAL_LINK Then badChars = badChars & Chr(&H94) & Chr(&H92)
         validateURL = True 'default value returned.
         ' A leading "(" is rejected on its own, and its message carries "(" in place of selText.
         ' Parentheses elsewhere are kept and escaped below.
@@ -153,8 +153,8 @@ Module OfficeHyperlinkUtils
             'else check for other special characters in the string.
         Else
             ' Checking stops at the first bad character found, so only that one is reported.
-            For i = 1 To Len(hasBadChar) 'this might not be the most efficient method but it does the job.
-                tempChar = Mid(hasBadChar, i, 1)
+            For i = 1 To Len(badChars) 'this might not be the most efficient method but it does the job.
+                tempChar = Mid(badChars, i, 1)
                 If InStr(url, tempChar) > 0 Then
                     validateURL = False
                     setConversionResultsForBadHyperlink("!csWordLinkCharacterError," & selText & "," & tempChar)
@@ -173,18 +173,18 @@ Module OfficeHyperlinkUtils
     End Function
 
     Public Sub createHyperlinkPDFMarks(ByRef links() As CoordinatesType, ByVal count As Integer, ByVal psFile As String)
-        Dim startPgSuccessfully As Boolean
-        Dim startTryingToOpenPgAt As Integer = 0
+        Dim psFileAccessible As Boolean
+        Dim accessChecks As Integer = 0
         Dim i As Integer
 
-        While Not startPgSuccessfully = True And startTryingToOpenPgAt < m_secondsToWaitForPsLock
-            startPgSuccessfully = FileUtils.isFileAccessible(psFile)
-            startTryingToOpenPgAt += 1
+        While Not psFileAccessible = True And accessChecks < m_secondsToWaitForPsLock
+            psFileAccessible = FileUtils.isFileAccessible(psFile)
+            accessChecks += 1
         End While
 
         ' Writing goes ahead only when access was gained, also on the last allowed check. With a
         ' limit of 0 the loop never runs, and the failure is logged.
-        If startPgSuccessfully Then
+        If psFileAccessible Then
             If (count > 0) Then
                 Dim currentFS As FileStream = Nothing
                 Dim sw As StreamWriter = Nothing
