@@ -203,7 +203,7 @@ Module OfficeHyperlinkUtils
                     If m_displayPSOrigin Then
                         ' This is a 25 by 25 marker at the origin of page 1, so the placement of
                         ' the coordinates can be checked.
-                        createPDFMark(sw, "0", "0", CStr(25), CStr(25), CStr(1), "http://www.vendor.example", URL_LINK, CStr(1), CStr(1), "")
+                        createPDFMark(sw, "0", "0", "25", "25", "1", "http://www.vendor.example", URL_LINK, "1", "1", "")
                     End If
                     '  Loop through all hyperlinks found and write to PDFMark file.
                     For i = 0 To count - 1
@@ -439,8 +439,7 @@ Module OfficeHyperlinkUtils
     End Sub
 
     Public Function escapeCharacters(ByVal escapeChar As String, ByVal ch As String, ByRef str As String) As String
-        Dim escapedStr As String = str.Replace(ch, escapeChar & ch)
-        Return escapedStr
+        Return str.Replace(ch, escapeChar & ch)
     End Function
 
     '  remove characters that cause problems in forming hyperlinks
@@ -560,8 +559,7 @@ Module OfficeHyperlinkUtils
             ' lets 12.0 be tried.
             If (RegistryUtils.registryKeyExists(CurrentUser, keyPath) AndAlso RegistryUtils.getRegistryValue(CurrentUser, valPath, "UseOnlineContent") <> "0") Then
                 Console.WriteLine("Detected MS Office " & officeVersion & " online features enabled; setting to disabled")
-                Dim userOnlineContentZero As Object = 0
-                RegistryUtils.setRegistryValue(CurrentUser, valPath, "UseOnlineContent", userOnlineContentZero, RegistryValueKind.DWord)
+                RegistryUtils.setRegistryValue(CurrentUser, valPath, "UseOnlineContent", 0, RegistryValueKind.DWord)
             End If
         Catch ex As Exception
             Console.WriteLine("There was an error accessing the registry to disable Office " & officeVersion & " Online Content " & ex.StackTrace)
@@ -577,7 +575,6 @@ Module OfficeHyperlinkUtils
 
     Public Function computeWebSaveAsName(ByRef ext As String) As String
         ' For an ext of "htm", the name is the output directory followed by "htm_output.htm".
-        Dim saveAsName As String = FileUtils.getDirectory(m_helper.m_outFile) & ext & "_output." & ext
-        Return saveAsName
+        Return FileUtils.getDirectory(m_helper.m_outFile) & ext & "_output." & ext
     End Function
 End Module
