@@ -9,7 +9,7 @@ Public Class WordConverterCls
     Protected m_helper As ConversionHelper
     Private m_printerName As String
     Private m_printerPortPath As String
-    Private m_dbgWrdIsVisable As Boolean
+    Private m_dbgWrdIsVisible As Boolean
     Private m_processWordHyperlinks As Boolean
     Private m_doTOCLinks As Boolean
     Private m_doBookmarkLinks As Boolean
@@ -59,7 +59,7 @@ Public Class WordConverterCls
 
         'load setting specific to this format dont read the registry more than once
         'Do we want to see the word window during debugging
-        m_dbgWrdIsVisable = m_helper.m_binder.getBoolSetting("DebugWordVisible", True)
+        m_dbgWrdIsVisible = m_helper.m_binder.getBoolSetting("DebugWordVisible", True)
 
         'Print Word document with markup
         m_printWordDocWithMarkup = m_helper.m_binder.getBoolSetting("PrintWordDocWithMarkup", False)
@@ -117,7 +117,7 @@ Public Class WordConverterCls
             m_helper.sendPIDsToConsole()
 
             'Modify some defaults
-            wordObj.Visible = m_dbgWrdIsVisable
+            wordObj.Visible = m_dbgWrdIsVisible
 
             Dim appver As Decimal = Nothing
             Dim bIsSupported As Boolean = OfficeHyperlinkUtils.reportOfficeAppVersion(wordObj.Version, appver)
@@ -275,7 +275,7 @@ Public Class WordConverterCls
 
                 ' Copy document app and document objects
                 w_links.m_wrdobj = converterObj
-                w_links.m_wrdVisible = m_dbgWrdIsVisable ' So we can look at the native windows environment
+                w_links.m_wrdVisible = m_dbgWrdIsVisible ' So we can look at the native windows environment
                 w_links.m_doHeadingLinks = m_doHeadingLinks
                 w_links.m_doTOCLinks = m_doTOCLinks
                 w_links.m_doFootEndNoteLinks = m_doFootEndNoteLinks
