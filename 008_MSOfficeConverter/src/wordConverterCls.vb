@@ -296,8 +296,6 @@ Public Class WordConverterCls
     End Sub
     Private Function convertWordToHtml(ByRef objApp As Object, ByRef objDoc As Object, ByVal saveAsMhtml As Boolean) As String
         Dim WordUpdateInLineShapeLinks As Boolean = m_helper.m_binder.getBoolSetting("WordUpdateInLineShapeLinks", True)
-        Dim dbgWrdIsVisable As Boolean = m_helper.m_binder.getBoolSetting("DebugWordVisible", True)
-        Dim m_dbgWrdDoNativeDialogManipulation As Object = m_helper.m_binder.getBoolSetting("WordHTMLAttemptClearDialog", False)
 
         'PR 14524 turned off inline file links for office
         If WordUpdateInLineShapeLinks Then
@@ -352,8 +350,7 @@ Public Class WordConverterCls
     End Sub
     Private Function convertWordToPdf(ByVal objApp As Object, ByVal objDoc As Microsoft.Office.Interop.Word.Document) As String
 
-        Dim pdfExt As String = "pdf"
-        Dim m_PdfOutputFileName As String = OfficeHyperlinkUtils.computeWebSaveAsName(pdfExt)
+        Dim pdfOutputFileName As String = OfficeHyperlinkUtils.computeWebSaveAsName("pdf")
 
         Dim bOptimizePDFforScreen As Boolean = m_helper.m_binder.getBoolSetting("WordExportPDFOptimizeForScreen", True) 'Appx B PLTS-14
         Dim exportOptimizeFor As Integer = Microsoft.Office.Interop.Word.WdExportOptimizeFor.wdExportOptimizeForOnScreen
@@ -395,7 +392,7 @@ Public Class WordConverterCls
         ' Their meaning in order: open after export off, optimize target, whole-document range,
         ' From/To of 1, item, properties, IRM off, bookmarks, structure tags on, bitmap missing
         ' fonts, PDF/A. From/To has no effect because the whole document is exported.
-        Dim _exportAction As Action = Sub() objDoc.ExportAsFixedFormat(m_PdfOutputFileName,
+        Dim exportAction As Action = Sub() objDoc.ExportAsFixedFormat(pdfOutputFileName,
                                         Microsoft.Office.Interop.Word.WdExportFormat.wdExportFormatPDF,
                                         False,
                                         exportOptimizeFor,
@@ -412,14 +409,14 @@ Public Class WordConverterCls
         'JIRA PLTS-126: When option: 1)"Bitmap missing fonts" is set, it is taking some time to render each page.
         'In case of lengthy complex doc (like 317 documents) or slower PC, it can goes to timeout and  under timeout returns partial render.
         'With this update, the word to bitmap conversion with missing font conversion can take few min, plus provides option to set wait time in MS.
-        Dim ncount As Integer = m_helper.m_binder.getIntSetting("WordExportPDFWaitForRenderInMS", 500)
+        Dim waitForRenderMs As Integer = m_helper.m_binder.getIntSetting("WordExportPDFWaitForRenderInMS", 500)
         ' This pause happens once, before the export starts; the default is 500 ms. The export
         ' call itself is what the retry wrapper covers.
-        Thread.Sleep(ncount)
+        Thread.Sleep(waitForRenderMs)
 
-        executeWordComCallWithRetry("Document.ExportAsFixedFormat", _exportAction)
+        executeWordComCallWithRetry("Document.ExportAsFixedFormat", exportAction)
 
-        Return m_PdfOutputFileName
+        Return pdfOutputFileName
     End Function
 
     Private Function modernizeWordDocumentForPdf(ByRef objDoc As Object) As String
