@@ -51,8 +51,8 @@ Public Class PowerPointConverterCls
             m_helper.sendPIDsToConsole()
 
             ' get the application version
-            Dim r As Decimal = 0.0
-            Dim workaround_word_unreadable_errors_available As Boolean = OfficeHyperlinkUtils.reportOfficeAppVersion(mso_ppt_app.Version, r)
+            Dim app_version As Decimal = 0.0
+            Dim version_parsed As Boolean = OfficeHyperlinkUtils.reportOfficeAppVersion(mso_ppt_app.Version, app_version)
 
             mso_ppt_app.Visible = Microsoft.Office.Core.MsoTriState.msoTrue
 
@@ -94,7 +94,7 @@ Public Class PowerPointConverterCls
                 ' PDF is produced only when reportOfficeAppVersion returns True and the version is
                 ' 12.0 or later. Otherwise a failure is recorded and output_filename stays
                 ' Nothing.
-                If workaround_word_unreadable_errors_available AndAlso r >= 12.0 Then
+                If version_parsed AndAlso app_version >= 12.0 Then
                     output_type = "application/pdf"
                     output_filename = convertPowerPointToPdf(mso_ppt_ppt)
                 Else
@@ -213,8 +213,7 @@ Public Class PowerPointConverterCls
     ''' <returns> file_path
     ''' </returns>
     Private Function convertPowerPointToPdf(ByRef objPres As PowerPoint.Presentation) As System.String
-        Dim h As String = "pdf"
-        Dim output_filename = OfficeHyperlinkUtils.computeWebSaveAsName(h)
+        Dim output_filename = OfficeHyperlinkUtils.computeWebSaveAsName("pdf")
 
         ' Wait for presentation to render before exporting, to prevent blank pages
         System.Threading.Thread.Sleep(m_helper.m_binder.getIntSetting("PowerPointExportPDFWaitForRenderInMS", 500))
