@@ -69,7 +69,7 @@ Public Class VisioConverterCls
             m_helper.sendPIDsToConsole()
 
             Dim appVersion As String = objApp.Version
-            Dim contentType, ext As String
+            Dim contentType As String
 
             OfficeHyperlinkUtils.reportOfficeAppVersion(appVersion)
 
@@ -85,8 +85,7 @@ Public Class VisioConverterCls
 
             If outputType = MsOutputKind.msHtml Then
                 contentType = "text/htm"
-                ext = "htm"
-                strOutFile = OfficeHyperlinkUtils.computeWebSaveAsName(ext)
+                strOutFile = OfficeHyperlinkUtils.computeWebSaveAsName("htm")
                 Console.WriteLine("Doing HTML save to " + strOutFile)
                 Dim vSAW As VisSaveAsWeb = objApp.SaveAsWebObject
                 With CType(vSAW.WebPageSettings, IVisWebPageSettings)
@@ -199,9 +198,7 @@ Public Class VisioConverterCls
     End Function
 
     Private Function convertVisioToPdf(ByRef objDoc As Microsoft.Office.Interop.Visio.Document) As String
-        Dim strOutFile, ext As String
-        ext = "pdf"
-        strOutFile = OfficeHyperlinkUtils.computeWebSaveAsName(ext)
+        Dim strOutFile As String = OfficeHyperlinkUtils.computeWebSaveAsName("pdf")
         Dim optimizeForScreen As Boolean = m_helper.m_binder.GetBoolSetting("VisioExportPDFOptimizeForScreen", True)
         Dim docExInt = VisDocExIntent.visDocExIntentScreen
         If optimizeForScreen = False Then
@@ -275,8 +272,6 @@ Public Class VisioLinks
         Try
             Dim target As String = ""
             Dim linkType As Integer
-            Dim printOnOnePage As Boolean = m_printOnOnePage
-            Dim thisLink As Object
 
             ' This gives 1001 slots that never grow. A further link throws, the catch resets
             ' m_linkCount to 0, and no link marks are written.
@@ -295,8 +290,7 @@ Public Class VisioLinks
                 Dim vShapes As Object = vPage.Shapes
                 For Each vShp As Object In vShapes
                     For Each vLink As Object In vShp.Hyperlinks
-                        thisLink = vLink
-                        If OfficeHyperlinkUtils.shouldProcessLink(thisLink, target, linkType) = True Then
+                        If OfficeHyperlinkUtils.shouldProcessLink(vLink, target, linkType) = True Then
                             m_links(m_linkCount).linkType = linkType
                             m_links(m_linkCount).Valid = True
                             Dim linkArray(1) As Double
@@ -309,7 +303,7 @@ Public Class VisioLinks
                             ' keeps the smallest odd value and y2 the largest. Starting at 9999
                             ' and 0 means a minimum is replaced by any smaller value, and a
                             ' maximum never goes below 0.
-                            For Each apath In thisLink.Shape.Paths
+                            For Each apath In vLink.Shape.Paths
                                 apath.Points(1.0, linkArray)
                                 For i As Integer = LBound(linkArray) To UBound(linkArray)
                                     If i Mod 2 = 0 Then
@@ -334,7 +328,7 @@ Public Class VisioLinks
                             If m_links(m_linkCount).linkType = OfficeHyperlinkUtils.INTERNAL_LINK Then
                                 target = getInternalLinkDest(target)
                                 m_links(m_linkCount).DocTargetPg = CType(target, Integer)
-                                If printOnOnePage Then
+                                If m_printOnOnePage Then
                                     m_links(m_linkCount).DocTargetPos = 72
                                 Else ' 6 inches to get on page 2
                                     m_links(m_linkCount).DocTargetPos = 650
