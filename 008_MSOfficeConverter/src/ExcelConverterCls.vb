@@ -1,6 +1,4 @@
 Imports MSOfficeConverter.PrinterUtils
-Imports MSOfficeConverter.Shape
-Imports MSOfficeConverter.FileSystemHandler
 Imports System.Threading
 Imports System.IO
 
