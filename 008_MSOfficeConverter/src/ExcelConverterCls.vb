@@ -119,18 +119,18 @@ Public Class ExcelConverterCls
     'Converts Excel file to the output type
     'output type of 2 is HTML, 3 is PDF, any other type is printed as Postscript
     Public Sub convert(ByRef outputType As Integer)
-        ' processHandle critical to make sure processes are terminated when the cTimer kills an Office process
+        ' excelRunning critical to make sure processes are terminated when the cTimer kills an Office process
         ' Make sure the value is false if the processes should not be terminated
         ' created during procces boot, killed when fatal error or entire job has been processed
-        Dim processHandle As Boolean
+        Dim excelRunning As Boolean
         Dim app As Excel.Application = Nothing
-        Dim steleDocObj As Excel.Workbook = Nothing
+        Dim workbook As Excel.Workbook = Nothing
         Dim childPID As String = Nothing
         Dim stagedOOXMLPath As String = Nothing
         Dim outputFile As String
 
         Try
-            processHandle = False
+            excelRunning = False
 
             ' The two loadPIDList calls bracket CreateObject. The first records this process, and
             ' the second picks up the Excel child that CreateObject starts, so neither call can
@@ -140,7 +140,7 @@ Public Class ExcelConverterCls
             app = CreateObject("excel.application")
             ' From here any fatal error must kill Excel. The flag goes back to False only after
             ' terminateProcByPID, so the process is not killed twice.
-            processHandle = True ' OK need to kill of this process if we exit anywhere below due to fatal error
+            excelRunning = True ' OK need to kill of this process if we exit anywhere below due to fatal error
 
             m_helper.loadPIDList(False)  'fetches pid of child
             m_helper.sendPIDsToConsole()
@@ -150,14 +150,14 @@ Public Class ExcelConverterCls
             ' If locking not desired the lock will return immediately
             childPID = m_helper.getChildPid()
 
-            processHandle = True ' OK need to kill of this process if we exit anywhere below due to fatal error
+            excelRunning = True ' OK need to kill of this process if we exit anywhere below due to fatal error
 
             ' No prompt can block the unattended run, including on the SaveAs calls below.
             app.DisplayAlerts = False  ' no pop up windows
             app.Visible = True
             ' Workbook event handlers stay off unless ExcelEnableEvents is set.
             app.EnableEvents = m_enableXLEvents
-            processHandle = True ' OK need to kill of this process if we exit anywhere below due to fatal error
+            excelRunning = True ' OK need to kill of this process if we exit anywhere below due to fatal error
 
             Dim versionNumber As Decimal = 0
 
@@ -175,35 +175,35 @@ Public Class ExcelConverterCls
             ' about how to treat these dialogs and let the office app do what it was told to do.
             ' In this case open read only so there is no risk for saving but pass the settings so the macro dialog flow can
             ' be controlled by the user
-            steleDocObj = app.Workbooks.Open(m_helper.m_inFile,
+            workbook = app.Workbooks.Open(m_helper.m_inFile,
                                               2, True, Type.Missing, Type.Missing, Type.Missing,
                                               True, Type.Missing, Type.Missing, False, False,
                                               Type.Missing, False, False, Excel.XlCorruptLoad.xlNormalLoad)
 
-            Dim resultMethodCode As Integer = 1 ' To close out the logic
+            Dim closeWorkbook As Integer = 1 ' To close out the logic
 
-            OfficeHyperlinkUtils.getOfficeNativeDocInfo(steleDocObj, False)
-            prepWorkbookForPrinting(steleDocObj)
+            OfficeHyperlinkUtils.getOfficeNativeDocInfo(workbook, False)
+            prepWorkbookForPrinting(workbook)
 
             Dim outputMimeType As String = Nothing
             outputFile = Nothing
 
             If (outputType = MsOutputKind.msHtml) Then
                 outputMimeType = "text/htm"
-                outputFile = convertExcelToHtml(steleDocObj)
+                outputFile = convertExcelToHtml(workbook)
             ElseIf (outputType = MsOutputKind.msPdf) Then  'output is PDF
                 ' Staging runs before the version check. Its SaveAs repoints the open workbook to
                 ' the staged file, so the PDF below is exported from that copy.
-                stagedOOXMLPath = modernizeExcelWorkbookForPdf(steleDocObj)
+                stagedOOXMLPath = modernizeExcelWorkbookForPdf(workbook)
                 If Not String.IsNullOrEmpty(stagedOOXMLPath) Then
                     Console.WriteLine("Using OOXML staging file for MIP-compatible PDF export: " & stagedOOXMLPath)
                 End If
 
                 'verify version numbers are OK
-                If (versionOk AndAlso (System.Convert.ToDouble(versionNumber) >= 12)) Then
+                If (versionOk AndAlso (versionNumber >= 12)) Then
                     ' PDF export is supported
                     outputMimeType = "application/pdf"
-                    outputFile = convertExcelToPdf(steleDocObj)
+                    outputFile = convertExcelToPdf(workbook)
                 Else
                     ' PDF conversion is not supported
                     m_helper.m_results.setFailure("!csMsHtmlOutputNotSupported")
@@ -211,25 +211,25 @@ Public Class ExcelConverterCls
             Else
                 ' The output is the file printed to m_printerPortPath rather than one produced by
                 ' a save.
-                printExcelWorkbook(steleDocObj)
+                printExcelWorkbook(workbook)
                 outputMimeType = "application/postscript"
                 outputFile = m_printerPortPath
 
             End If
 
-            If resultMethodCode Then
+            If closeWorkbook Then
                 ' The workbook is closed without saving. It was opened read-only, and any staged
                 ' copy was already written.
-                steleDocObj.Close(False)
-                steleDocObj = Nothing
+                workbook.Close(False)
+                workbook = Nothing
             End If
 
             'Clean up
-            If (processHandle) Then
+            If (excelRunning) Then
                 ' Excel is ended by killing its process rather than by Quit. The output check runs
                 ' only after that.
                 ProcessManager.terminateProcByPID(childPID)
-                processHandle = False   'set the flag so Destruct wont try to kill this process
+                excelRunning = False   'set the flag so Destruct wont try to kill this process
             End If
 
             'result is good file exists
@@ -244,7 +244,7 @@ Public Class ExcelConverterCls
 
         Catch ex As Exception
             'Recover, close the loose ends
-            steleDocObj = Nothing
+            workbook = Nothing
             m_helper.terminateChildProcessAfterFatalError(ex)
         End Try
     End Sub
