@@ -282,7 +282,7 @@ Public Class ExcelConverterCls
         'Print the workbook, then go through worksheets and charts to list hyperlinks
 
         Dim worksheet As Object = workbook.ActiveSheet
-        Dim sheetObj2 As Object
+        Dim sheet As Object
 
         ' Print out Active sheet or chart
         If worksheet Is Nothing Then
@@ -296,10 +296,10 @@ Public Class ExcelConverterCls
 
         If m_processHyperlinks Then
             ' Go through worksheets and charts to list hyperlinks
-            For Each sheetObj2 In workbook.Worksheets
+            For Each sheet In workbook.Worksheets
                 ' Links are located only after PrintOut, and their marks are made against the same
                 ' port path the workbook was printed to.
-                locateLinks(sheetObj2)
+                locateLinks(sheet)
                 ' A sheet with no page table counts as one page in the workbook total.
                 If m_pageCount > 0 Then
                     m_pagesInWorkbook = m_pageCount + m_pagesInWorkbook
@@ -308,8 +308,8 @@ Public Class ExcelConverterCls
                 End If
             Next
 
-            For Each sheetObj2 In workbook.Charts
-                locateLinks(sheetObj2)
+            For Each sheet In workbook.Charts
+                locateLinks(sheet)
                 If m_pageCount > 0 Then
                     m_pagesInWorkbook = m_pageCount + m_pagesInWorkbook
                 Else
@@ -347,7 +347,7 @@ Public Class ExcelConverterCls
         Dim left As Object
         Dim top As Object
         Dim excHeight As Object
-        Dim excWDith As Object
+        Dim excWidth As Object
         Dim mgnLeft As Object
         Dim mgnTop As Object
         Dim mgnRight As Object
@@ -438,7 +438,7 @@ Public Class ExcelConverterCls
                                 excHeight = m_linkRange.Height + top
 
                                 left = m_linkRange.Left + m_rowColLinks(m_excelLinks(m_excelLinkCount).linkpg).addColWidth
-                                excWDith = left + m_linkRange.Width
+                                excWidth = left + m_linkRange.Width
 
 
                                 mgnLeft = workSheet.PageSetup.LeftMargin
@@ -446,9 +446,9 @@ Public Class ExcelConverterCls
                                 mgnRight = workSheet.PageSetup.RightMargin
 
                                 ' break down heigth and width into page size increments
-                                Do While left > pgwd Or excWDith > pgwd
+                                Do While left > pgwd Or excWidth > pgwd
                                     left = left - pgwd
-                                    excWDith = excWDith - pgwd
+                                    excWidth = excWidth - pgwd
                                 Loop
 
                                 Do While top > pght Or excHeight > pght
@@ -462,17 +462,17 @@ Public Class ExcelConverterCls
                                 left = left + (left / 20)
                                 ' The right edge is rebuilt from the scaled left plus the unscaled
                                 ' width, so the box keeps the cell's width.
-                                excWDith = left + m_linkRange.Width
+                                excWidth = left + m_linkRange.Width
 
                                 ' handle zoom
                                 top = top * (zoomfactor / 100)
                                 excHeight = excHeight * (zoomfactor / 100)
                                 left = left * (zoomfactor / 100)
-                                excWDith = excWDith * (zoomfactor / 100)
+                                excWidth = excWidth * (zoomfactor / 100)
 
                                 x1R = left + mgnLeft
 
-                                x2R = excWDith + mgnLeft
+                                x2R = excWidth + mgnLeft
 
                                 ' On a landscape page the output is rotated, so the sheet's
                                 ' vertical offsets become x values and its horizontal offsets
@@ -492,13 +492,13 @@ Public Class ExcelConverterCls
                                         findPageHeightWidth(workSheet, pght, pgwd)
 
 
-                                        Dim newy1 As Object
-                                        newy1 = System.Math.Abs(mgnLeft - mgnRight)
+                                        Dim marginDifference As Object
+                                        marginDifference = System.Math.Abs(mgnLeft - mgnRight)
 
                                         m_excelLinks(m_excelLinkCount).x1 = pght - y2R
-                                        m_excelLinks(m_excelLinkCount).y1 = pgwd - (x1R + newy1)
+                                        m_excelLinks(m_excelLinkCount).y1 = pgwd - (x1R + marginDifference)
                                         m_excelLinks(m_excelLinkCount).x2 = pght - y1R
-                                        m_excelLinks(m_excelLinkCount).y2 = pgwd - (x2R + newy1)
+                                        m_excelLinks(m_excelLinkCount).y2 = pgwd - (x2R + marginDifference)
                                         pgwd = pgwd / (zoomfactor / 100)
                                         pght = pght / (zoomfactor / 100)
                                     Else
@@ -708,17 +708,17 @@ Public Class ExcelConverterCls
     Private Sub debugCellLinkLocation(ByRef linkAddress As String)
         Dim rowNumber As Long = m_linkRange.Cells.Row
         Dim row As String
-        Dim collumn As Long = m_linkRange.Cells.Column
-        Dim asciCode As String
+        Dim column As Long = m_linkRange.Cells.Column
+        Dim columnLabel As String
 
         row = CStr(rowNumber)
-        If collumn <= 26 Then
-            asciCode = CStr(Chr(64 + collumn))
+        If column <= 26 Then
+            columnLabel = CStr(Chr(64 + column))
         Else
-            asciCode = CStr(collumn)
+            columnLabel = CStr(column)
         End If
 
-        Console.WriteLine("link '" & linkAddress & "' at " & asciCode & ":" & row)
+        Console.WriteLine("link '" & linkAddress & "' at " & columnLabel & ":" & row)
 
 
     End Sub
@@ -1069,8 +1069,7 @@ Public Class ExcelConverterCls
     End Sub
 
     Private Function convertExcelToHtml(ByRef objDoc As Object) As String
-        Dim htmlExtension As String = "htm"
-        Dim outputFile As String = OfficeHyperlinkUtils.computeWebSaveAsName(htmlExtension)
+        Dim outputFile As String = OfficeHyperlinkUtils.computeWebSaveAsName("htm")
         Console.WriteLine("Doing HTML save to " & outputFile)
 
         ChDir(FileUtils.getDirectory(outputFile))
@@ -1085,8 +1084,7 @@ Public Class ExcelConverterCls
     ' users are not happy when docs are rasterized and small    
     Private Function convertExcelToPdf(ByRef objDoc As Object) As String
 
-        Dim pdfExtension As String = "pdf"
-        Dim outputFile As String = OfficeHyperlinkUtils.computeWebSaveAsName(pdfExtension)
+        Dim outputFile As String = OfficeHyperlinkUtils.computeWebSaveAsName("pdf")
         Dim standardQuality As Boolean = m_helper.m_binder.getBoolSetting("ExcelExportPDFStandardQuality", True)
         Dim quality As Integer = 0
         If Not standardQuality Then quality = 1
