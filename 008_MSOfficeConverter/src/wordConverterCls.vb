@@ -207,13 +207,13 @@ Public Class WordConverterCls
             Me.m_helper.terminateChildProcessAfterFatalError(ex)
         End Try
     End Sub
-    Private Sub printWordToPS(ByRef converterObj As Object, ByRef fileObj As Object)
+    Private Sub printWordToPS(ByRef wordObj As Object, ByRef fileObj As Object)
         CommunicationUtils.writeLogEntry("!csNativeWritingToPrinter")
         Dim printWithMarkupScheme As Object = 0
         Dim officeVersion As String
         Dim intPageSize As Integer
         If m_printWordDocWithMarkup Then
-            officeVersion = converterObj.Version
+            officeVersion = wordObj.Version
             ' The major version is the text before the first dot. For example, "16.0" gives 16,
             ' which is 10 or more, so markup printing is used.
             If CInt(Mid(officeVersion, 1, (InStr(officeVersion, ".") - 1))) >= 10 Then
@@ -227,10 +227,10 @@ Public Class WordConverterCls
         End If
 
         'go to first page
-        Dim myRange As Microsoft.Office.Interop.Word.Range = converterObj.Selection.Goto(1, 1, 1)
+        Dim myRange As Microsoft.Office.Interop.Word.Range = wordObj.Selection.Goto(1, 1, 1)
 
         ' Set page size in printer based on the paper size of first page in document
-        intPageSize = converterObj.Selection.PageSetup.paperSize
+        intPageSize = wordObj.Selection.PageSetup.paperSize
 
         Console.WriteLine("Changing printer paper size to doc page size: " & intPageSize)
         PrinterUtils.setPrinterMargin(intPageSize)
@@ -242,7 +242,7 @@ Public Class WordConverterCls
         Next i
 
         ' The active printer is named as "<printer> on <port>".
-        converterObj.ActivePrinter = m_printerName & " on " & m_printerPortPath
+        wordObj.ActivePrinter = m_printerName & " on " & m_printerPortPath
 
         '   PLTS_77021: As of 06/03/2020, part of MseWord this case hangs if first page is an addin: Hide AddIn using reg entry msoAddInDirectory
         'write to ps using in synchronous print
@@ -274,7 +274,7 @@ Public Class WordConverterCls
                 Dim w_links As New WordLinks(m_helper)
 
                 ' Copy document app and document objects
-                w_links.m_wrdobj = converterObj
+                w_links.m_wrdobj = wordObj
                 w_links.m_wrdVisible = m_dbgWrdIsVisible ' So we can look at the native windows environment
                 w_links.m_doHeadingLinks = m_doHeadingLinks
                 w_links.m_doTOCLinks = m_doTOCLinks
