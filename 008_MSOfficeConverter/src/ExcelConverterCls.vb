@@ -1,6 +1,4 @@
 Imports MSOfficeConverter.PrinterUtils
-Imports MSOfficeConverter.Shape
-Imports MSOfficeConverter.FileSystemHandler
 Imports System.Threading
 Imports System.IO
 
@@ -121,18 +119,18 @@ Public Class ExcelConverterCls
     'Converts Excel file to the output type
     'output type of 2 is HTML, 3 is PDF, any other type is printed as Postscript
     Public Sub convert(ByRef outputType As Integer)
-        ' processHandle critical to make sure processes are terminated when the cTimer kills an Office process
+        ' excelRunning critical to make sure processes are terminated when the cTimer kills an Office process
         ' Make sure the value is false if the processes should not be terminated
         ' created during procces boot, killed when fatal error or entire job has been processed
-        Dim processHandle As Boolean
+        Dim excelRunning As Boolean
         Dim app As Excel.Application = Nothing
-        Dim steleDocObj As Excel.Workbook = Nothing
+        Dim workbook As Excel.Workbook = Nothing
         Dim childPID As String = Nothing
         Dim stagedOOXMLPath As String = Nothing
         Dim outputFile As String
 
         Try
-            processHandle = False
+            excelRunning = False
 
             ' The two loadPIDList calls bracket CreateObject. The first records this process, and
             ' the second picks up the Excel child that CreateObject starts, so neither call can
@@ -142,7 +140,7 @@ Public Class ExcelConverterCls
             app = CreateObject("excel.application")
             ' From here any fatal error must kill Excel. The flag goes back to False only after
             ' terminateProcByPID, so the process is not killed twice.
-            processHandle = True ' OK need to kill of this process if we exit anywhere below due to fatal error
+            excelRunning = True ' OK need to kill of this process if we exit anywhere below due to fatal error
 
             m_helper.loadPIDList(False)  'fetches pid of child
             m_helper.sendPIDsToConsole()
@@ -152,14 +150,14 @@ Public Class ExcelConverterCls
             ' If locking not desired the lock will return immediately
             childPID = m_helper.getChildPid()
 
-            processHandle = True ' OK need to kill of this process if we exit anywhere below due to fatal error
+            excelRunning = True ' OK need to kill of this process if we exit anywhere below due to fatal error
 
             ' No prompt can block the unattended run, including on the SaveAs calls below.
             app.DisplayAlerts = False  ' no pop up windows
             app.Visible = True
             ' Workbook event handlers stay off unless ExcelEnableEvents is set.
             app.EnableEvents = m_enableXLEvents
-            processHandle = True ' OK need to kill of this process if we exit anywhere below due to fatal error
+            excelRunning = True ' OK need to kill of this process if we exit anywhere below due to fatal error
 
             Dim versionNumber As Decimal = 0
 
@@ -177,35 +175,35 @@ Public Class ExcelConverterCls
             ' about how to treat these dialogs and let the office app do what it was told to do.
             ' In this case open read only so there is no risk for saving but pass the settings so the macro dialog flow can
             ' be controlled by the user
-            steleDocObj = app.Workbooks.Open(m_helper.m_inFile,
+            workbook = app.Workbooks.Open(m_helper.m_inFile,
                                               2, True, Type.Missing, Type.Missing, Type.Missing,
                                               True, Type.Missing, Type.Missing, False, False,
                                               Type.Missing, False, False, Excel.XlCorruptLoad.xlNormalLoad)
 
-            Dim resultMethodCode As Integer = 1 ' To close out the logic
+            Dim closeWorkbook As Integer = 1 ' To close out the logic
 
-            OfficeHyperlinkUtils.getOfficeNativeDocInfo(steleDocObj, False)
-            prepWorkbookForPrinting(steleDocObj)
+            OfficeHyperlinkUtils.getOfficeNativeDocInfo(workbook, False)
+            prepWorkbookForPrinting(workbook)
 
             Dim outputMimeType As String = Nothing
             outputFile = Nothing
 
-            If (outputType = 2) Then
+            If (outputType = MsOutputKind.msHtml) Then
                 outputMimeType = "text/htm"
-                outputFile = convertExcelToHtml(steleDocObj)
-            ElseIf (outputType = 3) Then  'output is PDF
+                outputFile = convertExcelToHtml(workbook)
+            ElseIf (outputType = MsOutputKind.msPdf) Then  'output is PDF
                 ' Staging runs before the version check. Its SaveAs repoints the open workbook to
                 ' the staged file, so the PDF below is exported from that copy.
-                stagedOOXMLPath = modernizeExcelWorkbookForPdf(steleDocObj)
+                stagedOOXMLPath = modernizeExcelWorkbookForPdf(workbook)
                 If Not String.IsNullOrEmpty(stagedOOXMLPath) Then
                     Console.WriteLine("Using OOXML staging file for MIP-compatible PDF export: " & stagedOOXMLPath)
                 End If
 
                 'verify version numbers are OK
-                If (versionOk AndAlso (System.Convert.ToDouble(versionNumber) >= 12)) Then
+                If (versionOk AndAlso (versionNumber >= 12)) Then
                     ' PDF export is supported
                     outputMimeType = "application/pdf"
-                    outputFile = convertExcelToPdf(steleDocObj)
+                    outputFile = convertExcelToPdf(workbook)
                 Else
                     ' PDF conversion is not supported
                     m_helper.m_results.setFailure("!csMsHtmlOutputNotSupported")
@@ -213,25 +211,25 @@ Public Class ExcelConverterCls
             Else
                 ' The output is the file printed to m_printerPortPath rather than one produced by
                 ' a save.
-                printExcelWorkbook(steleDocObj)
+                printExcelWorkbook(workbook)
                 outputMimeType = "application/postscript"
                 outputFile = m_printerPortPath
 
             End If
 
-            If resultMethodCode Then
+            If closeWorkbook Then
                 ' The workbook is closed without saving. It was opened read-only, and any staged
                 ' copy was already written.
-                steleDocObj.Close(False)
-                steleDocObj = Nothing
+                workbook.Close(False)
+                workbook = Nothing
             End If
 
             'Clean up
-            If (processHandle) Then
+            If (excelRunning) Then
                 ' Excel is ended by killing its process rather than by Quit. The output check runs
                 ' only after that.
                 ProcessManager.terminateProcByPID(childPID)
-                processHandle = False   'set the flag so Destruct wont try to kill this process
+                excelRunning = False   'set the flag so Destruct wont try to kill this process
             End If
 
             'result is good file exists
@@ -246,7 +244,7 @@ Public Class ExcelConverterCls
 
         Catch ex As Exception
             'Recover, close the loose ends
-            steleDocObj = Nothing
+            workbook = Nothing
             m_helper.terminateChildProcessAfterFatalError(ex)
         End Try
     End Sub
@@ -284,7 +282,7 @@ Public Class ExcelConverterCls
         'Print the workbook, then go through worksheets and charts to list hyperlinks
 
         Dim worksheet As Object = workbook.ActiveSheet
-        Dim sheetObj2 As Object
+        Dim sheet As Object
 
         ' Print out Active sheet or chart
         If worksheet Is Nothing Then
@@ -298,10 +296,10 @@ Public Class ExcelConverterCls
 
         If m_processHyperlinks Then
             ' Go through worksheets and charts to list hyperlinks
-            For Each sheetObj2 In workbook.Worksheets
+            For Each sheet In workbook.Worksheets
                 ' Links are located only after PrintOut, and their marks are made against the same
                 ' port path the workbook was printed to.
-                locateLinks(sheetObj2)
+                locateLinks(sheet)
                 ' A sheet with no page table counts as one page in the workbook total.
                 If m_pageCount > 0 Then
                     m_pagesInWorkbook = m_pageCount + m_pagesInWorkbook
@@ -310,8 +308,8 @@ Public Class ExcelConverterCls
                 End If
             Next
 
-            For Each sheetObj2 In workbook.Charts
-                locateLinks(sheetObj2)
+            For Each sheet In workbook.Charts
+                locateLinks(sheet)
                 If m_pageCount > 0 Then
                     m_pagesInWorkbook = m_pageCount + m_pagesInWorkbook
                 Else
@@ -349,7 +347,7 @@ Public Class ExcelConverterCls
         Dim left As Object
         Dim top As Object
         Dim excHeight As Object
-        Dim excWDith As Object
+        Dim excWidth As Object
         Dim mgnLeft As Object
         Dim mgnTop As Object
         Dim mgnRight As Object
@@ -369,7 +367,7 @@ Public Class ExcelConverterCls
             ReDim m_rowColLinks(1000)
             m_pageCount = 0
 
-            ReDim m_excelLinks(1000)
+            ReDim m_excelLinks(LINK_ARRAY_SIZE)
 
             Dim linkPageIndex As Integer = 1
 
@@ -440,7 +438,7 @@ Public Class ExcelConverterCls
                                 excHeight = m_linkRange.Height + top
 
                                 left = m_linkRange.Left + m_rowColLinks(m_excelLinks(m_excelLinkCount).linkpg).addColWidth
-                                excWDith = left + m_linkRange.Width
+                                excWidth = left + m_linkRange.Width
 
 
                                 mgnLeft = workSheet.PageSetup.LeftMargin
@@ -448,9 +446,9 @@ Public Class ExcelConverterCls
                                 mgnRight = workSheet.PageSetup.RightMargin
 
                                 ' break down heigth and width into page size increments
-                                Do While left > pgwd Or excWDith > pgwd
+                                Do While left > pgwd Or excWidth > pgwd
                                     left = left - pgwd
-                                    excWDith = excWDith - pgwd
+                                    excWidth = excWidth - pgwd
                                 Loop
 
                                 Do While top > pght Or excHeight > pght
@@ -464,17 +462,17 @@ Public Class ExcelConverterCls
                                 left = left + (left / 20)
                                 ' The right edge is rebuilt from the scaled left plus the unscaled
                                 ' width, so the box keeps the cell's width.
-                                excWDith = left + m_linkRange.Width
+                                excWidth = left + m_linkRange.Width
 
                                 ' handle zoom
                                 top = top * (zoomfactor / 100)
                                 excHeight = excHeight * (zoomfactor / 100)
                                 left = left * (zoomfactor / 100)
-                                excWDith = excWDith * (zoomfactor / 100)
+                                excWidth = excWidth * (zoomfactor / 100)
 
                                 x1R = left + mgnLeft
 
-                                x2R = excWDith + mgnLeft
+                                x2R = excWidth + mgnLeft
 
                                 ' On a landscape page the output is rotated, so the sheet's
                                 ' vertical offsets become x values and its horizontal offsets
@@ -494,13 +492,13 @@ Public Class ExcelConverterCls
                                         findPageHeightWidth(workSheet, pght, pgwd)
 
 
-                                        Dim newy1 As Object
-                                        newy1 = System.Math.Abs(mgnLeft - mgnRight)
+                                        Dim marginDifference As Object
+                                        marginDifference = System.Math.Abs(mgnLeft - mgnRight)
 
                                         m_excelLinks(m_excelLinkCount).x1 = pght - y2R
-                                        m_excelLinks(m_excelLinkCount).y1 = pgwd - (x1R + newy1)
+                                        m_excelLinks(m_excelLinkCount).y1 = pgwd - (x1R + marginDifference)
                                         m_excelLinks(m_excelLinkCount).x2 = pght - y1R
-                                        m_excelLinks(m_excelLinkCount).y2 = pgwd - (x2R + newy1)
+                                        m_excelLinks(m_excelLinkCount).y2 = pgwd - (x2R + marginDifference)
                                         pgwd = pgwd / (zoomfactor / 100)
                                         pght = pght / (zoomfactor / 100)
                                     Else
@@ -710,17 +708,17 @@ Public Class ExcelConverterCls
     Private Sub debugCellLinkLocation(ByRef linkAddress As String)
         Dim rowNumber As Long = m_linkRange.Cells.Row
         Dim row As String
-        Dim collumn As Long = m_linkRange.Cells.Column
-        Dim asciCode As String
+        Dim column As Long = m_linkRange.Cells.Column
+        Dim columnLabel As String
 
         row = CStr(rowNumber)
-        If collumn <= 26 Then
-            asciCode = CStr(Chr(64 + collumn))
+        If column <= 26 Then
+            columnLabel = CStr(Chr(64 + column))
         Else
-            asciCode = CStr(collumn)
+            columnLabel = CStr(column)
         End If
 
-        Console.WriteLine("link '" & linkAddress & "' at " & asciCode & ":" & row)
+        Console.WriteLine("link '" & linkAddress & "' at " & columnLabel & ":" & row)
 
 
     End Sub
@@ -1071,8 +1069,7 @@ Public Class ExcelConverterCls
     End Sub
 
     Private Function convertExcelToHtml(ByRef objDoc As Object) As String
-        Dim htmlExtension As String = "htm"
-        Dim outputFile As String = OfficeHyperlinkUtils.computeWebSaveAsName(htmlExtension)
+        Dim outputFile As String = OfficeHyperlinkUtils.computeWebSaveAsName("htm")
         Console.WriteLine("Doing HTML save to " & outputFile)
 
         ChDir(FileUtils.getDirectory(outputFile))
@@ -1087,8 +1084,7 @@ Public Class ExcelConverterCls
     ' users are not happy when docs are rasterized and small    
     Private Function convertExcelToPdf(ByRef objDoc As Object) As String
 
-        Dim pdfExtension As String = "pdf"
-        Dim outputFile As String = OfficeHyperlinkUtils.computeWebSaveAsName(pdfExtension)
+        Dim outputFile As String = OfficeHyperlinkUtils.computeWebSaveAsName("pdf")
         Dim standardQuality As Boolean = m_helper.m_binder.getBoolSetting("ExcelExportPDFStandardQuality", True)
         Dim quality As Integer = 0
         If Not standardQuality Then quality = 1
@@ -1100,7 +1096,7 @@ Public Class ExcelConverterCls
         Thread.Sleep(m_helper.m_binder.getIntSetting("ExcelExportPDFWaitForRenderInMS", 500))
         ' Type 0 is PDF. Quality 0 is standard and 1 is minimum, chosen by
         ' ExcelExportPDFStandardQuality. The pause just before the export defaults to 500 ms.
-        objDoc.ExportAsFixedFormat(Type:=0, Filename:=outputFile, Quality:=quality, IncludeDocProperties:=includeDocProperties, IgnorePrintAreas:=ignorePrintArea, OpenAfterPublish:=False)
+        objDoc.ExportAsFixedFormat(Type:=Excel.XlFixedFormatType.xlTypePDF, Filename:=outputFile, Quality:=quality, IncludeDocProperties:=includeDocProperties, IgnorePrintAreas:=ignorePrintArea, OpenAfterPublish:=False)
         Return outputFile
 
     End Function

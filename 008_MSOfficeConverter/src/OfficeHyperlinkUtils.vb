@@ -30,7 +30,7 @@ Module OfficeHyperlinkUtils
     'Config options
     Private m_showHyperlinkBox As Boolean
     Private m_displayPSOrigin As Boolean
-    Private m_allowSkipedLinkToCauseIncomplete As Boolean
+    Private m_allowSkippedLinkToCauseIncomplete As Boolean
     Private m_encodePartOfUrlParameters As Boolean
     Private m_secondsToWaitForPsLock As Integer
 
@@ -44,7 +44,7 @@ Module OfficeHyperlinkUtils
         m_helper = helper
         m_showHyperlinkBox = m_helper.m_binder.getBoolSetting("ShowHyperlinkBox", False)
         m_displayPSOrigin = m_helper.m_binder.getBoolSetting("DisplayPSOrigin", False)
-        m_allowSkipedLinkToCauseIncomplete = m_helper.m_binder.getBoolSetting("AllowSkippedHyperlinkToCauseIncomplete", True)
+        m_allowSkippedLinkToCauseIncomplete = m_helper.m_binder.getBoolSetting("AllowSkippedHyperlinkToCauseIncomplete", True)
         m_encodePartOfUrlParameters = m_helper.m_binder.getBoolSetting("EncodePartOfUrlParameters", False)
         m_secondsToWaitForPsLock = m_helper.m_binder.getIntSetting("MaxSecondsToWaitToWritePDFMarks", 30)
         ' The `/` yields a Double that is rounded back into an Integer, so the default of 30
@@ -136,28 +136,28 @@ Module OfficeHyperlinkUtils
         '  The "(" and ")" characters will be handled with our borderline solution.
         Dim tempChar As String
         Dim i As Integer
-        Dim hasBadChar As String = vbTab & """>^{}<[]`|'"
+        Dim badChars As String = vbTab & """>^{}<[]`|'"
         ' Backslashes are allowed only in UNC and email addresses.
-        If Not linkType = UNC_LINK And Not linkType = EMAIL_LINK Then hasBadChar = hasBadChar & "\"
+        If Not linkType = UNC_LINK And Not linkType = EMAIL_LINK Then badChars = badChars & "\"
         ' These two characters are rejected in every link type except internal links.
         ' removeCharacters maps the same two characters to quote marks.
-        If linkType <> INTERNAL_LINK Then hasBadChar = hasBadChar & Chr(&H94) & Chr(&H92)
+        If linkType <> INTERNAL_LINK Then badChars = badChars & Chr(&H94) & Chr(&H92)
         validateURL = True 'default value returned.
         ' A leading "(" is rejected on its own, and its message carries "(" in place of selText.
         ' Parentheses elsewhere are kept and escaped below.
         tempChar = Mid(url, 1, 1)
         If tempChar = "(" Then
             validateURL = False
-            setConvertionResultsForBadHyperlink("!csWordLinkCharacterError,(," & tempChar)
+            setConversionResultsForBadHyperlink("!csWordLinkCharacterError,(," & tempChar)
             Exit Function
             'else check for other special characters in the string.
         Else
             ' Checking stops at the first bad character found, so only that one is reported.
-            For i = 1 To Len(hasBadChar) 'this might not be the most efficient method but it does the job.
-                tempChar = Mid(hasBadChar, i, 1)
+            For i = 1 To Len(badChars) 'this might not be the most efficient method but it does the job.
+                tempChar = Mid(badChars, i, 1)
                 If InStr(url, tempChar) > 0 Then
                     validateURL = False
-                    setConvertionResultsForBadHyperlink("!csWordLinkCharacterError," & selText & "," & tempChar)
+                    setConversionResultsForBadHyperlink("!csWordLinkCharacterError," & selText & "," & tempChar)
                     Exit Function
                 End If
             Next i
@@ -173,18 +173,18 @@ Module OfficeHyperlinkUtils
     End Function
 
     Public Sub createHyperlinkPDFMarks(ByRef links() As CoordinatesType, ByVal count As Integer, ByVal psFile As String)
-        Dim startPgSuccessfully As Boolean
-        Dim startTryingToOpenPgAt As Integer = 0
+        Dim psFileAccessible As Boolean
+        Dim accessChecks As Integer = 0
         Dim i As Integer
 
-        While Not startPgSuccessfully = True And startTryingToOpenPgAt < m_secondsToWaitForPsLock
-            startPgSuccessfully = FileUtils.isFileAccessible(psFile)
-            startTryingToOpenPgAt += 1
+        While Not psFileAccessible = True And accessChecks < m_secondsToWaitForPsLock
+            psFileAccessible = FileUtils.isFileAccessible(psFile)
+            accessChecks += 1
         End While
 
         ' Writing goes ahead only when access was gained, also on the last allowed check. With a
         ' limit of 0 the loop never runs, and the failure is logged.
-        If startPgSuccessfully Then
+        If psFileAccessible Then
             If (count > 0) Then
                 Dim currentFS As FileStream = Nothing
                 Dim sw As StreamWriter = Nothing
@@ -203,7 +203,7 @@ Module OfficeHyperlinkUtils
                     If m_displayPSOrigin Then
                         ' This is a 25 by 25 marker at the origin of page 1, so the placement of
                         ' the coordinates can be checked.
-                        createPDFMark(sw, "0", "0", CStr(25), CStr(25), CStr(1), "http://www.vendor.example", URL_LINK, CStr(1), CStr(1), "")
+                        createPDFMark(sw, "0", "0", "25", "25", "1", "http://www.vendor.example", URL_LINK, "1", "1", "")
                     End If
                     '  Loop through all hyperlinks found and write to PDFMark file.
                     For i = 0 To count - 1
@@ -214,7 +214,7 @@ Module OfficeHyperlinkUtils
                     sw.Flush()
                 Catch ex As Exception
                     Console.WriteLine(ex.ToString)
-                    setConvertionResultsForBadHyperlink("!csCannotWritePDFMarks")
+                    setConversionResultsForBadHyperlink("!csCannotWritePDFMarks")
                 Finally
                     If ((IsNothing(currentFS) = False) AndAlso currentFS.CanWrite) Then
                         sw.Close()
@@ -227,10 +227,10 @@ Module OfficeHyperlinkUtils
         End If
     End Sub
 
-    Public Sub setConvertionResultsForBadHyperlink(errorMsg As String)
+    Public Sub setConversionResultsForBadHyperlink(errorMsg As String)
         Console.WriteLine(errorMsg)
 
-        If (m_allowSkipedLinkToCauseIncomplete) Then
+        If (m_allowSkippedLinkToCauseIncomplete) Then
             m_helper.m_results.setIncomplete(errorMsg)
         End If
     End Sub
@@ -374,7 +374,7 @@ Module OfficeHyperlinkUtils
             ' On failure the type is NOTSET_LINK, so shouldProcessLink skips the link. addr may
             ' already hold the raw Address.
             getHyperlinkLinkType = NOTSET_LINK
-            setConvertionResultsForBadHyperlink("!csWordLinkErrorUnableToAccessHyperlinkObject")
+            setConversionResultsForBadHyperlink("!csWordLinkErrorUnableToAccessHyperlinkObject")
         End Try
     End Function
 
@@ -439,8 +439,7 @@ Module OfficeHyperlinkUtils
     End Sub
 
     Public Function escapeCharacters(ByVal escapeChar As String, ByVal ch As String, ByRef str As String) As String
-        Dim escapedStr As String = str.Replace(ch, escapeChar & ch)
-        Return escapedStr
+        Return str.Replace(ch, escapeChar & ch)
     End Function
 
     '  remove characters that cause problems in forming hyperlinks
@@ -560,8 +559,7 @@ Module OfficeHyperlinkUtils
             ' lets 12.0 be tried.
             If (RegistryUtils.registryKeyExists(CurrentUser, keyPath) AndAlso RegistryUtils.getRegistryValue(CurrentUser, valPath, "UseOnlineContent") <> "0") Then
                 Console.WriteLine("Detected MS Office " & officeVersion & " online features enabled; setting to disabled")
-                Dim userOnlineContentZero As Object = 0
-                RegistryUtils.setRegistryValue(CurrentUser, valPath, "UseOnlineContent", userOnlineContentZero, RegistryValueKind.DWord)
+                RegistryUtils.setRegistryValue(CurrentUser, valPath, "UseOnlineContent", 0, RegistryValueKind.DWord)
             End If
         Catch ex As Exception
             Console.WriteLine("There was an error accessing the registry to disable Office " & officeVersion & " Online Content " & ex.StackTrace)
@@ -577,7 +575,6 @@ Module OfficeHyperlinkUtils
 
     Public Function computeWebSaveAsName(ByRef ext As String) As String
         ' For an ext of "htm", the name is the output directory followed by "htm_output.htm".
-        Dim saveAsName As String = FileUtils.getDirectory(m_helper.m_outFile) & ext & "_output." & ext
-        Return saveAsName
+        Return FileUtils.getDirectory(m_helper.m_outFile) & ext & "_output." & ext
     End Function
 End Module

@@ -51,8 +51,8 @@ Public Class PowerPointConverterCls
             m_helper.sendPIDsToConsole()
 
             ' get the application version
-            Dim r As Decimal = 0.0
-            Dim workaround_word_unreadable_errors_available As Boolean = OfficeHyperlinkUtils.reportOfficeAppVersion(mso_ppt_app.Version, r)
+            Dim app_version As Decimal = 0.0
+            Dim version_parsed As Boolean = OfficeHyperlinkUtils.reportOfficeAppVersion(mso_ppt_app.Version, app_version)
 
             mso_ppt_app.Visible = Microsoft.Office.Core.MsoTriState.msoTrue
 
@@ -76,12 +76,12 @@ Public Class PowerPointConverterCls
             output_filename = Nothing
             staged_file_path = Nothing
 
-            If outputType = 2 Then
+            If outputType = MsOutputKind.msHtml Then
                 output_type = "text/htm"
                 output_filename = OfficeHyperlinkUtils.computeWebSaveAsName("htm")
                 Console.WriteLine("Doing HTML save to " & output_filename)
                 mso_ppt_app.ActivePresentation.SaveAs(output_filename, PowerPoint.PpSaveAsFileType.ppSaveAsHTMLDual, Microsoft.Office.Core.MsoTriState.msoFalse)
-            ElseIf outputType = 3 Then
+            ElseIf outputType = MsOutputKind.msPdf Then
                 ' For PDF output, legacy .ppt/.pot/.pps files are saved to a staging file first.
                 ' SaveAs rebinds the open presentation to the new file, so the PDF export below
                 ' runs from the staged copy. Staging happens even when the version check then
@@ -94,7 +94,7 @@ Public Class PowerPointConverterCls
                 ' PDF is produced only when reportOfficeAppVersion returns True and the version is
                 ' 12.0 or later. Otherwise a failure is recorded and output_filename stays
                 ' Nothing.
-                If workaround_word_unreadable_errors_available AndAlso r >= 12.0 Then
+                If version_parsed AndAlso app_version >= 12.0 Then
                     output_type = "application/pdf"
                     output_filename = convertPowerPointToPdf(mso_ppt_ppt)
                 Else
@@ -213,13 +213,11 @@ Public Class PowerPointConverterCls
     ''' <returns> file_path
     ''' </returns>
     Private Function convertPowerPointToPdf(ByRef objPres As PowerPoint.Presentation) As System.String
-        Dim h As String = "pdf"
-        Dim output_filename = OfficeHyperlinkUtils.computeWebSaveAsName(h)
+        Dim output_filename = OfficeHyperlinkUtils.computeWebSaveAsName("pdf")
 
         ' Wait for presentation to render before exporting, to prevent blank pages
         System.Threading.Thread.Sleep(m_helper.m_binder.getIntSetting("PowerPointExportPDFWaitForRenderInMS", 500))
-        ' 32 = ppSaveAsPDF
-        objPres.SaveAs(output_filename, CType(32, PowerPoint.PpSaveAsFileType),
+        objPres.SaveAs(output_filename, PowerPoint.PpSaveAsFileType.ppSaveAsPDF,
                        Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
         convertPowerPointToPdf = output_filename
     End Function
@@ -234,13 +232,13 @@ Public Class PowerPointConverterCls
             ' because the macro-free formats cannot hold one. The format code is chosen alongside
             ' it on the next line.
             staged_file_path = OfficeFormatStagingUtils.CreateModernFormatStagingPath(m_helper, If(has_vba_project, ".pptm", ".pptx"))
-            ms_office_format = If(has_vba_project, 25, 24)
+            ms_office_format = If(has_vba_project, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLPresentationMacroEnabled, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLPresentation)
         ElseIf OfficeFormatStagingUtils.ShouldModernizeLegacyFormatForPdf(m_helper, m_helper.m_inFile, ".pot") Then
             staged_file_path = OfficeFormatStagingUtils.CreateModernFormatStagingPath(m_helper, If(has_vba_project, ".potm", ".potx"))
-            ms_office_format = If(has_vba_project, 27, 26)
+            ms_office_format = If(has_vba_project, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLTemplateMacroEnabled, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLTemplate)
         ElseIf OfficeFormatStagingUtils.ShouldModernizeLegacyFormatForPdf(m_helper, m_helper.m_inFile, ".pps") Then
             staged_file_path = OfficeFormatStagingUtils.CreateModernFormatStagingPath(m_helper, If(has_vba_project, ".ppsm", ".ppsx"))
-            ms_office_format = If(has_vba_project, 29, 28)
+            ms_office_format = If(has_vba_project, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLShowMacroEnabled, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLShow)
         Else
             ' A file that is not a legacy format is not staged. Nothing is returned, and the PDF
             ' is exported from the file as opened.

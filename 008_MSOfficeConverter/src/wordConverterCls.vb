@@ -9,7 +9,7 @@ Public Class WordConverterCls
     Protected m_helper As ConversionHelper
     Private m_printerName As String
     Private m_printerPortPath As String
-    Private m_dbgWrdIsVisable As Boolean
+    Private m_dbgWrdIsVisible As Boolean
     Private m_processWordHyperlinks As Boolean
     Private m_doTOCLinks As Boolean
     Private m_doBookmarkLinks As Boolean
@@ -59,7 +59,7 @@ Public Class WordConverterCls
 
         'load setting specific to this format dont read the registry more than once
         'Do we want to see the word window during debugging
-        m_dbgWrdIsVisable = m_helper.m_binder.getBoolSetting("DebugWordVisible", True)
+        m_dbgWrdIsVisible = m_helper.m_binder.getBoolSetting("DebugWordVisible", True)
 
         'Print Word document with markup
         m_printWordDocWithMarkup = m_helper.m_binder.getBoolSetting("PrintWordDocWithMarkup", False)
@@ -117,7 +117,7 @@ Public Class WordConverterCls
             m_helper.sendPIDsToConsole()
 
             'Modify some defaults
-            wordObj.Visible = m_dbgWrdIsVisable
+            wordObj.Visible = m_dbgWrdIsVisible
 
             Dim appver As Decimal = Nothing
             Dim bIsSupported As Boolean = OfficeHyperlinkUtils.reportOfficeAppVersion(wordObj.Version, appver)
@@ -138,7 +138,7 @@ Public Class WordConverterCls
             Dim outFileType As String = Nothing
             Dim outFileName As String = Nothing
             Dim WordSaveAsMhtml As Boolean
-            If outputType = 2 Then
+            If outputType = MsOutputKind.msHtml Then
                 WordSaveAsMhtml = m_helper.m_binder.getBoolSetting("WordSaveAsMhtml", False)
                 outFileType = "text/htm"
                 ' A single-file web archive is reported as message/rfc822 instead of text/htm.
@@ -146,7 +146,7 @@ Public Class WordConverterCls
                     outFileType = "message/rfc822"
                 End If
                 outFileName = convertWordToHtml(wordObj, worddoc, WordSaveAsMhtml)
-            ElseIf outputType = 3 Then
+            ElseIf outputType = MsOutputKind.msPdf Then
                 modernizationTemp = modernizeWordDocumentForPdf(worddoc)
                 If Not String.IsNullOrEmpty(modernizationTemp) Then
                     Console.WriteLine("Using OOXML staging file for MIP-compatible PDF export: " & modernizationTemp)
@@ -207,13 +207,13 @@ Public Class WordConverterCls
             Me.m_helper.terminateChildProcessAfterFatalError(ex)
         End Try
     End Sub
-    Private Sub printWordToPS(ByRef converterObj As Object, ByRef fileObj As Object)
+    Private Sub printWordToPS(ByRef wordObj As Object, ByRef fileObj As Object)
         CommunicationUtils.writeLogEntry("!csNativeWritingToPrinter")
         Dim printWithMarkupScheme As Object = 0
         Dim officeVersion As String
         Dim intPageSize As Integer
         If m_printWordDocWithMarkup Then
-            officeVersion = converterObj.Version
+            officeVersion = wordObj.Version
             ' The major version is the text before the first dot. For example, "16.0" gives 16,
             ' which is 10 or more, so markup printing is used.
             If CInt(Mid(officeVersion, 1, (InStr(officeVersion, ".") - 1))) >= 10 Then
@@ -227,10 +227,10 @@ Public Class WordConverterCls
         End If
 
         'go to first page
-        Dim myRange As Microsoft.Office.Interop.Word.Range = converterObj.Selection.Goto(1, 1, 1)
+        Dim myRange As Microsoft.Office.Interop.Word.Range = wordObj.Selection.Goto(1, 1, 1)
 
         ' Set page size in printer based on the paper size of first page in document
-        intPageSize = converterObj.Selection.PageSetup.paperSize
+        intPageSize = wordObj.Selection.PageSetup.paperSize
 
         Console.WriteLine("Changing printer paper size to doc page size: " & intPageSize)
         PrinterUtils.setPrinterPaperSize(intPageSize)
@@ -242,7 +242,7 @@ Public Class WordConverterCls
         Next i
 
         ' The active printer is named as "<printer> on <port>".
-        converterObj.ActivePrinter = m_printerName & " on " & m_printerPortPath
+        wordObj.ActivePrinter = m_printerName & " on " & m_printerPortPath
 
         '   PLTS_77021: As of 06/03/2020, part of MseWord this case hangs if first page is an addin: Hide AddIn using reg entry msoAddInDirectory
         'write to ps using in synchronous print
@@ -274,8 +274,8 @@ Public Class WordConverterCls
                 Dim w_links As New WordLinks(m_helper)
 
                 ' Copy document app and document objects
-                w_links.m_wrdobj = converterObj
-                w_links.m_wrdVisible = m_dbgWrdIsVisable ' So we can look at the native windows environment
+                w_links.m_wrdobj = wordObj
+                w_links.m_wrdVisible = m_dbgWrdIsVisible ' So we can look at the native windows environment
                 w_links.m_doHeadingLinks = m_doHeadingLinks
                 w_links.m_doTOCLinks = m_doTOCLinks
                 w_links.m_doFootEndNoteLinks = m_doFootEndNoteLinks
@@ -296,8 +296,6 @@ Public Class WordConverterCls
     End Sub
     Private Function convertWordToHtml(ByRef objApp As Object, ByRef objDoc As Object, ByVal saveAsMhtml As Boolean) As String
         Dim WordUpdateInLineShapeLinks As Boolean = m_helper.m_binder.getBoolSetting("WordUpdateInLineShapeLinks", True)
-        Dim dbgWrdIsVisable As Boolean = m_helper.m_binder.getBoolSetting("DebugWordVisible", True)
-        Dim m_dbgWrdDoNativeDialogManipulation As Object = m_helper.m_binder.getBoolSetting("WordHTMLAttemptClearDialog", False)
 
         'PR 14524 turned off inline file links for office
         If WordUpdateInLineShapeLinks Then
@@ -352,8 +350,7 @@ Public Class WordConverterCls
     End Sub
     Private Function convertWordToPdf(ByVal objApp As Object, ByVal objDoc As Microsoft.Office.Interop.Word.Document) As String
 
-        Dim pdfExt As String = "pdf"
-        Dim m_PdfOutputFileName As String = OfficeHyperlinkUtils.computeWebSaveAsName(pdfExt)
+        Dim pdfOutputFileName As String = OfficeHyperlinkUtils.computeWebSaveAsName("pdf")
 
         Dim bOptimizePDFforScreen As Boolean = m_helper.m_binder.getBoolSetting("WordExportPDFOptimizeForScreen", True) 'Appx B PLTS-14
         Dim exportOptimizeFor As Integer = Microsoft.Office.Interop.Word.WdExportOptimizeFor.wdExportOptimizeForOnScreen
@@ -395,7 +392,7 @@ Public Class WordConverterCls
         ' Their meaning in order: open after export off, optimize target, whole-document range,
         ' From/To of 1, item, properties, IRM off, bookmarks, structure tags on, bitmap missing
         ' fonts, PDF/A. From/To has no effect because the whole document is exported.
-        Dim _exportAction As Action = Sub() objDoc.ExportAsFixedFormat(m_PdfOutputFileName,
+        Dim exportAction As Action = Sub() objDoc.ExportAsFixedFormat(pdfOutputFileName,
                                         Microsoft.Office.Interop.Word.WdExportFormat.wdExportFormatPDF,
                                         False,
                                         exportOptimizeFor,
@@ -412,14 +409,14 @@ Public Class WordConverterCls
         'JIRA PLTS-126: When option: 1)"Bitmap missing fonts" is set, it is taking some time to render each page.
         'In case of lengthy complex doc (like 317 documents) or slower PC, it can goes to timeout and  under timeout returns partial render.
         'With this update, the word to bitmap conversion with missing font conversion can take few min, plus provides option to set wait time in MS.
-        Dim ncount As Integer = m_helper.m_binder.getIntSetting("WordExportPDFWaitForRenderInMS", 500)
+        Dim waitForRenderMs As Integer = m_helper.m_binder.getIntSetting("WordExportPDFWaitForRenderInMS", 500)
         ' This pause happens once, before the export starts; the default is 500 ms. The export
         ' call itself is what the retry wrapper covers.
-        Thread.Sleep(ncount)
+        Thread.Sleep(waitForRenderMs)
 
-        executeWordComCallWithRetry("Document.ExportAsFixedFormat", _exportAction)
+        executeWordComCallWithRetry("Document.ExportAsFixedFormat", exportAction)
 
-        Return m_PdfOutputFileName
+        Return pdfOutputFileName
     End Function
 
     Private Function modernizeWordDocumentForPdf(ByRef objDoc As Object) As String
