@@ -4,9 +4,9 @@ Module ToggleMain
 		Dim helper As New ConversionHelper
 		' finish runs only after a successful initEngine.
 		If (helper.initEngine()) Then
-			Dim systemTogglee As New SystemToggleCls(helper)
-			systemTogglee.convert()
-			systemTogglee.finish()
+			Dim systemToggle As New SystemToggleCls(helper)
+			systemToggle.convert()
+			systemToggle.finish()
 		End If
 	End Sub
 End Module
