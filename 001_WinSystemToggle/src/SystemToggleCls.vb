@@ -52,9 +52,8 @@ Public Class SystemToggleCls
 		' False.
 		If (FileUtils.checkPath(m_frameINIFile) = 3) Then
 			Dim sBuff As New System.Text.StringBuilder(255)
-			Dim ok As Integer
 			m_isFrameMaker7 = False
-			ok = GetPrivateProfileString("Frame", "Version", "", sBuff, sBuff.Capacity, m_frameINIFile)
+			GetPrivateProfileString("Frame", "Version", "", sBuff, sBuff.Capacity, m_frameINIFile)
 			Dim versString As String
 			versString = sBuff.ToString()
 			Dim firstDot As Integer
