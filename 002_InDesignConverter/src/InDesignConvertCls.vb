@@ -42,9 +42,9 @@ Public Class InDesignConvertCls
     Private Sub convertInDesignToPDF()
         Dim inDesignApp As InDesign.Application,
             indesignDoc As InDesign.Document
-        Dim retryDockAudits As Boolean = False,
+        Dim appOpen As Boolean = False,
                 docOpen As Boolean = False
-        Dim outPath As String, pdfPath As String
+        Dim inPath As String, pdfPath As String
 
         Try
             ' Load the PRE PID list before we start InDesign
@@ -52,7 +52,7 @@ Public Class InDesignConvertCls
 
             inDesignApp = CType(CreateObject("InDesign.Application"), InDesign.Application)
             ' Records that the application exists, so it gets quit after export.
-            retryDockAudits = True
+            appOpen = True
 
             ' Load the POST PID List now InDesign has run
             m_helper.loadPIDList(False)
@@ -60,19 +60,19 @@ Public Class InDesignConvertCls
             ' Send our PID information to the console
             m_helper.sendPIDsToConsole()
 
-            retryDockAudits = True
+            appOpen = True
 
             ' Disable Asset Missing, Cross Reference changed, Unsaved graphics, auto-update
             ' Story, etc. Dialogs.
             inDesignApp.ScriptPreferences.UserInteractionLevel = InDesign.idUserInteractionLevels.idNeverInteract
 
-            outPath = m_helper.m_inFile
+            inPath = m_helper.m_inFile
             ' The PDF goes next to m_outFile, with its extension replaced by "pdf".
             pdfPath = FileUtils.changeFileExtension(m_helper.m_outFile, "pdf")
 
             ' Open the InDesign file
-            CommunicationUtils.writeLogEntry("!csOpenNativeFile," & outPath)
-            inDesignApp.Open(outPath, True)
+            CommunicationUtils.writeLogEntry("!csOpenNativeFile," & inPath)
+            inDesignApp.Open(inPath, True)
             indesignDoc = inDesignApp.ActiveDocument
             docOpen = True
 
@@ -127,8 +127,8 @@ Public Class InDesignConvertCls
                 indesignDoc = Nothing
 
             End If
-            If retryDockAudits Then
-                retryDockAudits = False
+            If appOpen Then
+                appOpen = False
                 inDesignApp.Quit(InDesign.idSaveOptions.idNo)
                 inDesignApp = Nothing
             End If
