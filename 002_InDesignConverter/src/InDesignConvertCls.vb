@@ -106,7 +106,7 @@ Public Class InDesignConvertCls
 
             Dim pdfPreset As InDesign.PDFExportPreset
             ' Gives Nothing whenever the lookup throws, for example when no preset has that name.
-            pdfPreset = getPDFPresetsByName(inDesignApp)
+            pdfPreset = getPDFPresetByName(inDesignApp)
 
             If Not pdfPreset Is Nothing Then
                 CommunicationUtils.writeLogEntry("!csInDesignExportPDFWithPreset," & m_inDesignPDFExportName)
@@ -151,11 +151,9 @@ Public Class InDesignConvertCls
         End Try
     End Sub
 
-    Private Function getPDFPresetsByName(ByRef converterObj As Object) As Object
-        Dim preset As Object
+    Private Function getPDFPresetByName(ByRef inDesignApp As Object) As Object
         Try
-            preset = converterObj.PDFExportPresets.Item(m_inDesignPDFExportName)
-            Return preset
+            Return inDesignApp.PDFExportPresets.Item(m_inDesignPDFExportName)
 
         Catch ex As Exception
             [Console].WriteLine("The PDF Export preset '" & m_inDesignPDFExportName & "' doess not exist")
