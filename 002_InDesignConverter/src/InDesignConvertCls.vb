@@ -179,22 +179,22 @@ Public Class InDesignConvertCls
     Public Sub outputPDFPresets()
         Dim inDesignApp As InDesign.Application
         Dim preset As InDesign.PDFExportPreset
-        Dim searchableStr As String = ""
+        Dim presetList As String = ""
         Dim iter As Integer
         Try
             inDesignApp = CType(CreateObject("InDesign.Application"), InDesign.Application)
 
             For iter = 1 To inDesignApp.PDFExportPresets.Count()
                 preset = inDesignApp.PDFExportPresets.Item(iter)
-                searchableStr = searchableStr + preset.Name + ","
+                presetList = presetList + preset.Name + ","
             Next
 
             inDesignApp.Quit(InDesign.idSaveOptions.idNo)
             inDesignApp = Nothing
 
             ' With no presets, the length is -1 and Mid throws, which lands in the Catch.
-            searchableStr = Mid(searchableStr, 1, Len(searchableStr) - 1)
-            [Console].WriteLine("InDesignCSPdfPresetList=" & searchableStr & vbCr)
+            presetList = Mid(presetList, 1, Len(presetList) - 1)
+            [Console].WriteLine("InDesignCSPdfPresetList=" & presetList & vbCr)
         Catch ex As Exception
             [Console].WriteLine(ex.StackTrace())
             inDesignApp = Nothing
