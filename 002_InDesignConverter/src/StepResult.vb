@@ -49,8 +49,7 @@ Public Class StepResult
     End Sub
 
     Public Sub setSuccessfulResults(ByVal resultFormat As String, ByVal resultFile As String)
-        ' 1 is the same value as CONVERSION_GEN_SUCCESS.
-        setResults(Nothing, resultFormat, resultFile, 1)
+        setResults(Nothing, resultFormat, resultFile, CONVERSION_GEN_SUCCESS)
     End Sub
 
     Public Sub setIncomplete(ByVal msg As String)
