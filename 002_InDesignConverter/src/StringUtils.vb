@@ -8,9 +8,7 @@ Module StringUtils
     ''' </summary>
     Public Function convertToBool(ByVal val As String, ByVal defaultVal As Boolean) As Boolean
 
-        Dim len As Integer = Microsoft.VisualBasic.Len(val)
-
-        If (len = 0) Then
+        If (Len(val) = 0) Then
             Return defaultVal
         Else
 
