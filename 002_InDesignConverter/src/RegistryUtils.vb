@@ -49,14 +49,10 @@ Module RegistryUtils
     ''' missing one is not created.
     ''' </summary>
     Public Function getRegistryValue(ByVal regRoot As Microsoft.Win32.RegistryHive, ByVal subKey As String, ByVal keyName As String) As Object
-        Dim result As Object
-
         Dim isGet As Boolean = True
         Dim keyValue As Object = Nothing
         Dim keyType As Microsoft.Win32.RegistryValueKind = RegistryValueKind.Unknown
-        result = getOrSetRegistryValue(isGet, regRoot, subKey, keyName, keyValue, keyType)
-
-        Return result
+        Return getOrSetRegistryValue(isGet, regRoot, subKey, keyName, keyValue, keyType)
     End Function
 
     ''' <summary>
@@ -64,12 +60,8 @@ Module RegistryUtils
     ''' ArgumentException.
     ''' </summary>
     Public Function setRegistryValue(ByVal regRoot As Microsoft.Win32.RegistryHive, ByVal subKey As String, ByVal keyName As String, ByVal keyValue As Object, ByVal keyType As Microsoft.Win32.RegistryValueKind) As Object
-        Dim result As Object
-
         Dim isGet As Boolean = False
-        result = getOrSetRegistryValue(isGet, regRoot, subKey, keyName, keyValue, keyType)
-
-        Return result
+        Return getOrSetRegistryValue(isGet, regRoot, subKey, keyName, keyValue, keyType)
     End Function
 
     ' Unified registry access function used both to read and to write a value.
