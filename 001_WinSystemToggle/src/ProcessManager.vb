@@ -148,8 +148,7 @@ Public Class ProcessManager
 		proc = OpenProcess(PROCESS_ACCESS.PROCESS_ALL_ACCESS, False, pid)
 		' The process ends with exit code 99.
 		TerminateProcess(proc, 99)
-		Dim i_retval As Long
-		i_retval = CloseHandle(proc) ' Close handle
+		CloseHandle(proc) ' Close handle
 
 	End Sub
 

@@ -141,7 +141,7 @@ Public Class ProcessManager
     End Sub
     Public Sub test()
 
-        Dim pidLst As Collection = pidList()
+        pidList()
     End Sub
     ''' <summary>
     ''' Win32_Process Caption is the image name, for example "InDesign.exe". PIDs are kept as
@@ -219,13 +219,12 @@ Public Class ProcessManager
     ''' </summary>
     Public Shared Function EnumThreadCallback(hWnd As IntPtr, lParam As IntPtr) As Boolean
         Dim screenText As [String]
-        Dim stringLength As Integer
         Dim builder As New System.Text.StringBuilder(256)
         Dim classBuilder As New System.Text.StringBuilder(256)
         Dim windowClass As [String]
 
-        stringLength = GetWindowText(hWnd, builder, 256)
-        stringLength = RealGetWindowClass(hWnd, classBuilder, 256)
+        GetWindowText(hWnd, builder, 256)
+        RealGetWindowClass(hWnd, classBuilder, 256)
         windowClass = classBuilder.ToString()
 
         screenText = builder.ToString()

@@ -185,8 +185,8 @@ Public Class ProcessManager
         ' TerminateProcess
         Dim pid As Long = CLng(pidStr)
         Dim hProcess As IntPtr = OpenProcess(PROCESS_ACCESS.PROCESS_ALL_ACCESS, False, pid)
-        Dim i As Boolean = TerminateProcess(hProcess, 99)
-        Dim j As Long = CloseHandle(hProcess)
+        TerminateProcess(hProcess, 99)
+        CloseHandle(hProcess)
     End Sub
 
     Public Shared Sub startclearDialogThread()
