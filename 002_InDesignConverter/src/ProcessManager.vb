@@ -109,28 +109,28 @@ Public Class ProcessManager
     ''' value.
     ''' </summary>
     Protected Sub findRunningPID()
-        Dim newApplication As Boolean, alreadyInList As Boolean
+        Dim inPreList As Boolean, alreadyInList As Boolean
 
         For postIndex As Integer = 1 To m_postPid.Count
             Dim postPid As [String] = CStr(m_postPid.Item(postIndex))
             'search for a pid in the post pid list that is not in the
             'pre pid list
-            newApplication = False
+            inPreList = False
             alreadyInList = False
             For preIndex As Integer = 1 To m_prePid.Count
                 Dim prePid As [String] = CStr(m_prePid.Item(preIndex))
-                ' Once a match is found, later pre entries can no longer reset newApplication to
+                ' Once a match is found, later pre entries can no longer reset inPreList to
                 ' False.
                 If (alreadyInList = False) Then
                     If (postPid = prePid) Then
-                        newApplication = True
+                        inPreList = True
                         alreadyInList = True
                     Else
-                        newApplication = False
+                        inPreList = False
                     End If
                 End If
             Next
-            If (newApplication = False) Then
+            If (inPreList = False) Then
                 m_pid = CInt(postPid)
                 Exit For
             Else
