@@ -168,11 +168,11 @@ Public Class ProcessManager
 		Try
 			' Throws if m_pid is -1 or no longer names a running process.
 			Dim process As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessById(m_pid)
-			Dim proccessThread As System.Diagnostics.ProcessThread
+			Dim processThread As System.Diagnostics.ProcessThread
 			Dim enumCBDelegate As EnumThreadDelegate
 			enumCBDelegate = AddressOf EnumThreadCallback
-			For Each proccessThread In process.Threads
-				EnumThreadWindows(proccessThread.Id, enumCBDelegate, IntPtr.Zero)
+			For Each processThread In process.Threads
+				EnumThreadWindows(processThread.Id, enumCBDelegate, IntPtr.Zero)
 			Next
 		Catch ex As Exception
 			' No such process, or it has ended: there are no dialogs to clear, and an exception

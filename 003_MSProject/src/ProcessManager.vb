@@ -209,16 +209,16 @@ Public Class ProcessManager
         If m_pid = 0 Then Return
         Dim winThreads As IEnumerator
         Try
-            Dim p As Process = Process.GetProcessById(m_pid)
+            Dim appProcess As Process = Process.GetProcessById(m_pid)
 
             ' Dialogs may belong to any thread of the process, so the windows of each thread are
             ' enumerated.
-            winThreads = p.Threads.GetEnumerator()
+            winThreads = appProcess.Threads.GetEnumerator()
             While winThreads.MoveNext()
-                Dim pt As ProcessThread = winThreads.Current
+                Dim appThread As ProcessThread = winThreads.Current
                 'Now all we have to do is to enumerate the thread
                 'windows that DON'T have a parent and that are visible.
-                EnumThreadWindows(CType(pt.Id, UInt32), _
+                EnumThreadWindows(CType(appThread.Id, UInt32), _
                        New EnumThreadDelegate(AddressOf EnumThreadCallback), _
                        IntPtr.Zero)
 

@@ -100,21 +100,21 @@ Public Class ProcessManager
         Dim pid As String
         Dim found As Boolean
         Dim matched As Boolean
-        Dim post As Integer = m_postPid.Count
-        Dim loop1 As Integer
+        Dim postCount As Integer = m_postPid.Count
+        Dim postIndex As Integer
 
-        For loop1 = 1 To post
-            pid = CStr(m_postPid.Item(loop1))
+        For postIndex = 1 To postCount
+            pid = CStr(m_postPid.Item(postIndex))
 
             'Reset the counters.
             found = False
             matched = False
 
-            Dim pre As Integer = m_prePid.Count
-            Dim loop2 As Integer
+            Dim preCount As Integer = m_prePid.Count
+            Dim preIndex As Integer
 
-            For loop2 = 1 To pre
-                Dim prePidStr As String = CStr(m_prePid.Item(loop2))
+            For preIndex = 1 To preCount
+                Dim prePidStr As String = CStr(m_prePid.Item(preIndex))
                 'See if the processID was in the first array.
                 If Not matched Then
                     If (pid = prePidStr) Then
@@ -124,7 +124,7 @@ Public Class ProcessManager
                         found = False
                     End If
                 End If
-            Next loop2
+            Next preIndex
 
             If (Not found) Then
                 m_pid = CInt(pid)
@@ -132,17 +132,17 @@ Public Class ProcessManager
             Else
                 m_pid = -1
             End If
-        Next loop1
+        Next postIndex
     End Sub
     Public Sub test()
         pidList()
     End Sub
     Private Function pidList() As Collection
         Dim col As New Collection
-        Dim twin32Process As New ManagementClass("Win32_process")
-        For Each proc As ManagementObject In twin32Process.GetInstances()
-            Dim myProc As String = proc.GetPropertyValue("Caption").ToString()
-            If (m_exeName = myProc) Then
+        Dim processClass As New ManagementClass("Win32_process")
+        For Each proc As ManagementObject In processClass.GetInstances()
+            Dim caption As String = proc.GetPropertyValue("Caption").ToString()
+            If (m_exeName = caption) Then
                 Dim pid As String = proc.GetPropertyValue("ProcessId").ToString()
                 col.Add(pid)
             End If
@@ -180,8 +180,8 @@ Public Class ProcessManager
         ' ArgumentException when no process has that PID, including -1.
         Threading.Thread.Sleep(500)
         Try
-            Dim dt As Process = Process.GetProcessById(m_pid)
-            For Each thd As ProcessThread In dt.Threads
+            Dim appProcess As Process = Process.GetProcessById(m_pid)
+            For Each thd As ProcessThread In appProcess.Threads
                 EnumThreadWindows(CUInt(thd.Id), AddressOf EnumThreadCallback, IntPtr.Zero)
             Next
         Catch ex As Exception
