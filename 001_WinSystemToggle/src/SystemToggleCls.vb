@@ -50,7 +50,7 @@ Public Class SystemToggleCls
 
 		' The version is read only when checkPath returns 3; otherwise m_isFrameMaker7 stays
 		' False.
-		If (FileUtils.checkPath(m_frameINIFile) = 3) Then
+		If (FileUtils.checkPath(m_frameINIFile) = FileUtils.PATH_IS_WRITABLE_FILE) Then
 			Dim sBuff As New System.Text.StringBuilder(255)
 			m_isFrameMaker7 = False
 			GetPrivateProfileString("Frame", "Version", "", sBuff, sBuff.Capacity, m_frameINIFile)
@@ -128,7 +128,7 @@ Public Class SystemToggleCls
 		Dim tempDir As String = m_helper.m_binder.getLocal("dataExchangePath") & "\fmtemp"
 		Dim connectionDir As String = m_helper.m_binder.getLocal("BaseConnectionDir")
 		' verify and create temp dir
-		If (FileUtils.checkPath(tempDir) = 0) Then
+		If (FileUtils.checkPath(tempDir) = FileUtils.PATH_NOT_EXIST) Then
 			MkDir(tempDir)
 		End If
 		' set odma refinery values
@@ -180,7 +180,7 @@ Public Class SystemToggleCls
 		End If
 		' WritePrivateProfileString would create a missing file, so the write is skipped when
 		' checkPath does not return 3.
-		If (FileUtils.checkPath(m_frameINIFile) <> 3) Then
+		If (FileUtils.checkPath(m_frameINIFile) <> FileUtils.PATH_IS_WRITABLE_FILE) Then
 			Console.WriteLine("Unable to update the FrameMaker APIClients section")
 		Else
 			WritePrivateProfileString("APIClients", "booktxt", newValue, m_frameINIFile)

@@ -135,7 +135,7 @@ Public Class InDesignConvertCls
 
             ' A zero from checkPath is treated as no output, so an export that wrote no file still
             ' fails the step.
-            If FileUtils.checkPath(pdfPath) = 0 Then
+            If FileUtils.checkPath(pdfPath) = FileUtils.PATH_NOT_EXIST Then
                 m_helper.m_results.setFailure("!csNativeNoOutputError,InDesign")
             Else
                 m_helper.m_results.setSuccessfulResults("application/pdf", pdfPath)

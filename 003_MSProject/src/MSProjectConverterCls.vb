@@ -88,7 +88,7 @@ Public Class MSProjectConverterCls
             End If
 
             ' A checkPath result of 0 is reported as no output.
-            If (FileUtils.checkPath(refinePort) = 0) Then
+            If (FileUtils.checkPath(refinePort) = FileUtils.PATH_NOT_EXIST) Then
                 m_helper.m_results.setFailure("!csNativeNoOutputError,MSProject")
             Else
                 m_helper.m_results.setSuccessfulResults("application/postscript", refinePort)

@@ -111,7 +111,7 @@ Public Class PhotoshopConverterCls
 
          'Cleanup.
          'See if the output file is there.
-         If (FileUtils.checkPath(outFile) = 0) Then
+         If (FileUtils.checkPath(outFile) = FileUtils.PATH_NOT_EXIST) Then
             ' Reached when checkPath returns 0 for the output file, which is checked only after
             ' Photoshop has quit.
             m_helper.m_results.setFailure("!csNativeNoOutputError,Photoshop")
