@@ -42,9 +42,9 @@ Public Class InDesignConvertCls
     Private Sub convertInDesignToPDF()
         Dim inDesignApp As InDesign.Application,
             indesignDoc As InDesign.Document
-        Dim retryDockAudits As Boolean = False,
+        Dim appOpen As Boolean = False,
                 docOpen As Boolean = False
-        Dim outPath As String, pdfPath As String
+        Dim inPath As String, pdfPath As String
 
         Try
             ' Load the PRE PID list before we start InDesign
@@ -52,7 +52,7 @@ Public Class InDesignConvertCls
 
             inDesignApp = CType(CreateObject("InDesign.Application"), InDesign.Application)
             ' Records that the application exists, so it gets quit after export.
-            retryDockAudits = True
+            appOpen = True
 
             ' Load the POST PID List now InDesign has run
             m_helper.loadPIDList(False)
@@ -60,19 +60,19 @@ Public Class InDesignConvertCls
             ' Send our PID information to the console
             m_helper.sendPIDsToConsole()
 
-            retryDockAudits = True
+            appOpen = True
 
             ' Disable Asset Missing, Cross Reference changed, Unsaved graphics, auto-update
             ' Story, etc. Dialogs.
             inDesignApp.ScriptPreferences.UserInteractionLevel = InDesign.idUserInteractionLevels.idNeverInteract
 
-            outPath = m_helper.m_inFile
+            inPath = m_helper.m_inFile
             ' The PDF goes next to m_outFile, with its extension replaced by "pdf".
             pdfPath = FileUtils.changeFileExtension(m_helper.m_outFile, "pdf")
 
             ' Open the InDesign file
-            CommunicationUtils.writeLogEntry("!csOpenNativeFile," & outPath)
-            inDesignApp.Open(outPath, True)
+            CommunicationUtils.writeLogEntry("!csOpenNativeFile," & inPath)
+            inDesignApp.Open(inPath, True)
             indesignDoc = inDesignApp.ActiveDocument
             docOpen = True
 
@@ -106,7 +106,7 @@ Public Class InDesignConvertCls
 
             Dim pdfPreset As InDesign.PDFExportPreset
             ' Gives Nothing whenever the lookup throws, for example when no preset has that name.
-            pdfPreset = getPDFPresetsByName(inDesignApp)
+            pdfPreset = getPDFPresetByName(inDesignApp)
 
             If Not pdfPreset Is Nothing Then
                 CommunicationUtils.writeLogEntry("!csInDesignExportPDFWithPreset," & m_inDesignPDFExportName)
@@ -127,15 +127,15 @@ Public Class InDesignConvertCls
                 indesignDoc = Nothing
 
             End If
-            If retryDockAudits Then
-                retryDockAudits = False
+            If appOpen Then
+                appOpen = False
                 inDesignApp.Quit(InDesign.idSaveOptions.idNo)
                 inDesignApp = Nothing
             End If
 
             ' A zero from checkPath is treated as no output, so an export that wrote no file still
             ' fails the step.
-            If FileUtils.checkPath(pdfPath) = 0 Then
+            If FileUtils.checkPath(pdfPath) = FileUtils.PATH_NOT_EXIST Then
                 m_helper.m_results.setFailure("!csNativeNoOutputError,InDesign")
             Else
                 m_helper.m_results.setSuccessfulResults("application/pdf", pdfPath)
@@ -151,11 +151,9 @@ Public Class InDesignConvertCls
         End Try
     End Sub
 
-    Private Function getPDFPresetsByName(ByRef converterObj As Object) As Object
-        Dim preset As Object
+    Private Function getPDFPresetByName(ByRef inDesignApp As Object) As Object
         Try
-            preset = converterObj.PDFExportPresets.Item(m_inDesignPDFExportName)
-            Return preset
+            Return inDesignApp.PDFExportPresets.Item(m_inDesignPDFExportName)
 
         Catch ex As Exception
             [Console].WriteLine("The PDF Export preset '" & m_inDesignPDFExportName & "' doess not exist")
@@ -181,22 +179,22 @@ Public Class InDesignConvertCls
     Public Sub outputPDFPresets()
         Dim inDesignApp As InDesign.Application
         Dim preset As InDesign.PDFExportPreset
-        Dim searchableStr As String = ""
+        Dim presetList As String = ""
         Dim iter As Integer
         Try
             inDesignApp = CType(CreateObject("InDesign.Application"), InDesign.Application)
 
             For iter = 1 To inDesignApp.PDFExportPresets.Count()
                 preset = inDesignApp.PDFExportPresets.Item(iter)
-                searchableStr = searchableStr + preset.Name + ","
+                presetList = presetList + preset.Name + ","
             Next
 
             inDesignApp.Quit(InDesign.idSaveOptions.idNo)
             inDesignApp = Nothing
 
             ' With no presets, the length is -1 and Mid throws, which lands in the Catch.
-            searchableStr = Mid(searchableStr, 1, Len(searchableStr) - 1)
-            [Console].WriteLine("InDesignCSPdfPresetList=" & searchableStr & vbCr)
+            presetList = Mid(presetList, 1, Len(presetList) - 1)
+            [Console].WriteLine("InDesignCSPdfPresetList=" & presetList & vbCr)
         Catch ex As Exception
             [Console].WriteLine(ex.StackTrace())
             inDesignApp = Nothing
