@@ -235,7 +235,7 @@ Public Class ExcelConverterCls
             'result is good file exists
             If Not outputFile Is Nothing Then
                 ' A zero from checkPath counts as no output file.
-                If (FileUtils.checkPath(outputFile) = 0) Then
+                If (FileUtils.checkPath(outputFile) = FileUtils.PATH_NOT_EXIST) Then
                     m_helper.m_results.setFailure("!csNativeNoOutputError,MSExcel")
                 Else
                     m_helper.m_results.setSuccessfulResults(outputMimeType, outputFile)

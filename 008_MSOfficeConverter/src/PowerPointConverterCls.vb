@@ -177,7 +177,7 @@ Public Class PowerPointConverterCls
             If output_filename IsNot Nothing Then
                 ' A checkPath result of 0 counts as no output, even after a SaveAs or PrintOut
                 ' that did not throw.
-                If (FileUtils.checkPath(output_filename) = 0) Then
+                If (FileUtils.checkPath(output_filename) = FileUtils.PATH_NOT_EXIST) Then
                     m_helper.m_results.setFailure("!csNativeNoOutputError,MSPowerPoint")
                 Else
                     m_helper.m_results.setSuccessfulResults(output_type, output_filename)

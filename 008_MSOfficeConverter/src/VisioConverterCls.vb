@@ -169,7 +169,7 @@ Public Class VisioConverterCls
 
 
             'We task will put up a message if we were not successful in creating
-            If FileUtils.checkPath(strOutFile) = 0 Then
+            If FileUtils.checkPath(strOutFile) = FileUtils.PATH_NOT_EXIST Then
                 m_helper.m_results.setFailure("!csNativeNoOutputError,Visio")
             Else
                 m_helper.m_results.setSuccessfulResults(contentType, strOutFile)

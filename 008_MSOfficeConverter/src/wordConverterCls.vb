@@ -186,7 +186,7 @@ Public Class WordConverterCls
             If outFileName IsNot Nothing Then
                 ' The output is checked only after Word has quit. A result of zero from checkPath
                 ' is treated as no output file.
-                If FileUtils.checkPath(outFileName) = 0 Then
+                If FileUtils.checkPath(outFileName) = FileUtils.PATH_NOT_EXIST Then
                     'HELPERSTRING: No PDF file was generated because the application crashed.
                     m_helper.m_results.setFailure("!csNativeNoOutputError,MSWord")
                     Return
