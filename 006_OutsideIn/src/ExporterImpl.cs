@@ -694,7 +694,7 @@ namespace OutsideIn
         ///<summary>
         ///This setting allows you to specify a Fontscalingfactor
         ///that the fonts are sized by.
-        ///Input:ulongvariablewithvalues40-300.
+        ///Input: ulong variable with values 40-300.
         ///</summary>
         public void SetFontScalingFactor(ulong fontscalingfactor)
         {
