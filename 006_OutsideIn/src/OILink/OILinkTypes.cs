@@ -25,7 +25,7 @@ namespace OILink
     /// <summary>
     /// Told the number of pages each run of an export has written.
     /// </summary>
-    public delegate void OILinkCallback(int nPage);
+    public delegate void OILinkCallback(int nPages);
 
     public class OILinkException : Exception
     {
