@@ -1,4 +1,4 @@
-// Stand-in for the export engine process that 006_OutsideIn's link (OILink.OILinkProcess) starts
+// Stand-in for the export engine process that src/OutsideIn's link (OILink.OILinkProcess) starts
 // and talks to. It reads one call a line on standard input (tab-separated fields, each escaped
 // as in a URI) and answers each with one line: "OK" and its fields, or "ERR", a code (1 file,
 // 2 handle, 3 not supported, 4 engine failure) and a message.
