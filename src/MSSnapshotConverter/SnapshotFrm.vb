@@ -70,7 +70,7 @@ Friend Class SnapshotFrm
 
             CommunicationUtils.writeLogEntry("!drNativeDoneWithPrinter")
 
-            ' An empty or missing output file counts as failure even when printing raised no
+            ' A missing output file counts as failure even when printing raised no
             ' error.
             If FileUtils.checkPath(psFilePath) = FileUtils.PATH_NOT_EXIST Then
                 m_helper.m_results.setFailure("!csNativeNoOutputError,MSSnapshot")

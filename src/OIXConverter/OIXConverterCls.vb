@@ -131,7 +131,7 @@ Public Class OIXConverterCls
                 If Not FileUtils.isFileAccessible(postscriptOutputPath) Then
                     m_helper.m_results.setFailure("!csPrinterFailedPostscript")
                 Else
-                    'determine if the file is 0 length
+                    'determine if the file exists
                     If (FileUtils.checkPath(postscriptOutputPath) = FileUtils.PATH_NOT_EXIST) Then
                         m_helper.m_results.setFailure("!csNativeNoOutputError,MSWord")
                         Exit Sub
